@@ -1,0 +1,122 @@
+namespace ECRIS.Court.Entities.NationalNomenclature
+{
+    /// <summary>
+    /// Party role entry; Participant and Se_citeaza are plain bools that default to false on a new
+    /// instance.
+    /// </summary>
+    [System.SerializableAttribute()]
+    public class N_TipParteInDosar : BaseNationalNomenclature
+    {
+        private bool _participant;
+
+        private bool _se_citeaza;
+
+        public override int Id
+        {
+            get
+            {
+                return _id;
+            }
+            set
+            {
+                _id = value;
+            }
+        }
+
+        public override string Nume
+        {
+            get
+            {
+                return _nume;
+            }
+            set
+            {
+                _nume = value;
+            }
+        }
+
+        public override byte Activ
+        {
+            get
+            {
+                return _activ;
+            }
+            set
+            {
+                _activ = value;
+            }
+        }
+
+        public override int? Filtru1
+        {
+            get
+            {
+                return _filtru1;
+            }
+            set
+            {
+                _filtru1 = value;
+            }
+        }
+
+        public override int? Filtru2
+        {
+            get
+            {
+                return _filtru2;
+            }
+            set
+            {
+                _filtru2 = value;
+            }
+        }
+
+        public override int? Filtru3
+        {
+            get
+            {
+                return _filtru3;
+            }
+            set
+            {
+                _filtru3 = value;
+            }
+        }
+
+        public override string Filtru4
+        {
+            get
+            {
+                return _filtru4;
+            }
+            set
+            {
+                _filtru4 = value;
+            }
+        }
+
+        public bool Participant
+        {
+            get
+            {
+                return _participant;
+            }
+            set
+            {
+                _participant = value;
+            }
+        }
+
+        public bool Se_citeaza
+        {
+            get
+            {
+                return _se_citeaza;
+            }
+            set
+            {
+                _se_citeaza = value;
+            }
+        }
+    }
+}
