@@ -59,7 +59,7 @@ Public Class DataEncryptionUtilities
     ''' decrypts it and deserializes into 'Raw' DataSet
     ''' </remarks>
     Public Shared Function DecryptDataSet(ByVal ds As DataSet, ByVal sKey As String) As DataSet
-        Dim DataByteArray() As Byte = ds.Tables("dtPACKAGE").Rows(0).Item("package_image")
+        Dim DataByteArray() As Byte = ds.Tables(0).Rows(0).Item("image")
         Dim DecryptedByteArray() As Byte = DecryptByteArray(DataByteArray, sKey) 'Decrypt Byte Array extracted
 
         Return DeserializeDatasetFromByteArray(DecryptedByteArray)     'deserialize To DataSet

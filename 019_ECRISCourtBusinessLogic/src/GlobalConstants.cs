@@ -13,7 +13,21 @@ namespace ECRIS.Court.BusinessLogic
         /// Numbering starts at 1, and Incheiere is 2.
         /// </summary>
         Executari = 1,
-        Incheiere
+        Incheiere,
+        ExecutionRelated = Executari
+    }
+
+    /// <summary>
+    /// RetVal codes of PermissionController.CheckPermission; the pages show a message per code
+    /// (100, 103, 105, 200 "custom, no access") and grant access only for RetVal above 0 together
+    /// with UserIsAuthorised.
+    /// </summary>
+    public enum PermissionErrors
+    {
+        UserHasAccess = 1,
+        UserHasNoAccess = 100,
+        UnknownInterface = 103,
+        DBError = 105
     }
 
     public enum TipEntitateJudiciara

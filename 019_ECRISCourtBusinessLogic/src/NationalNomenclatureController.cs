@@ -4,7 +4,6 @@ using System.Linq;
 using ECRIS.Court.Entities;
 using ECRIS.Court.Entities.NationalNomenclature;
 using ECRIS.Court.DAL;
-using ECRIS.Court.Entities.Standard;
 using log4net;
 using System.Web;
 using System.Xml.Serialization;
@@ -80,7 +79,7 @@ namespace ECRIS.Court.BusinessLogic
                 SqlClientNationalNomenclature oSqlClientNN = new SqlClientNationalNomenclature();
                 // Only the first row is used below. If the query returns more than one row for the
                 // id, the extra rows are ignored.
-                DataSet ds = oSqlClientNN.Get_N_TipCetatenie(id);
+                DataSet ds = oSqlClientNN.Get_N_TipCetatenie(id, null);
 
                 N_TipCetatenie nn = null;
                 // With no matching row, the method returns null.
@@ -112,7 +111,7 @@ namespace ECRIS.Court.BusinessLogic
                 List<N_TipCetatenie> lista_nomenclatoare = new List<N_TipCetatenie>();
                 // An empty result gives an empty list, never null. The Count check only skips the
                 // loop.
-                DataSet ds = oSqlClientNN.Get_N_TipCetatenie();
+                DataSet ds = oSqlClientNN.Get_N_TipCetatenie(null, null);
 
                 if (ds.Tables[0].Rows.Count > 0)
                 {
@@ -174,7 +173,7 @@ namespace ECRIS.Court.BusinessLogic
             {
                 SqlClientNationalNomenclature oSqlClientNN = new SqlClientNationalNomenclature();
                 List<N_TipAntecedente> lista_nomenclatoare = new List<N_TipAntecedente>();
-                DataSet ds = oSqlClientNN.Get_N_TipAntecedente();
+                DataSet ds = oSqlClientNN.Get_N_TipAntecedente(null, null);
 
                 if (ds.Tables[0].Rows.Count > 0)
                 {
@@ -325,7 +324,7 @@ namespace ECRIS.Court.BusinessLogic
             {
                 SqlClientNationalNomenclature oSqlClientNN = new SqlClientNationalNomenclature();
                 List<N_Judet> lista_nomenclatoare = new List<N_Judet>();
-                DataSet ds = oSqlClientNN.Get_N_Judet();
+                DataSet ds = oSqlClientNN.Get_N_Judet(null, null);
 
                 if (ds.Tables[0].Rows.Count > 0)
                 {
@@ -383,7 +382,7 @@ namespace ECRIS.Court.BusinessLogic
             {
                 SqlClientNationalNomenclature oSqlClientNN = new SqlClientNationalNomenclature();
                 List<N_Professions> lista_nomenclatoare = new List<N_Professions>();
-                DataSet ds = oSqlClientNN.Get_N_Professions();
+                DataSet ds = oSqlClientNN.Get_N_Professions(null, null);
 
                 if (ds.Tables[0].Rows.Count > 0)
                 {
@@ -441,7 +440,7 @@ namespace ECRIS.Court.BusinessLogic
             {
                 SqlClientNationalNomenclature oSqlClientNN = new SqlClientNationalNomenclature();
                 List<N_Languages> lista_nomenclatoare = new List<N_Languages>();
-                DataSet ds = oSqlClientNN.Get_N_Languages();
+                DataSet ds = oSqlClientNN.Get_N_Languages(null, null);
 
                 if (ds.Tables[0].Rows.Count > 0)
                 {
@@ -480,7 +479,7 @@ namespace ECRIS.Court.BusinessLogic
             try
             {
                 SqlClientNationalNomenclature oSqlClientNN = new SqlClientNationalNomenclature();
-                DataSet ds = oSqlClientNN.Get_N_Localitate(id);
+                DataSet ds = oSqlClientNN.Get_N_Localitate(id, null);
 
                 N_Localitate nn = null;
                 if (ds.Tables[0].Rows.Count > 0)
@@ -507,7 +506,7 @@ namespace ECRIS.Court.BusinessLogic
             {
                 SqlClientNationalNomenclature oSqlClientNN = new SqlClientNationalNomenclature();
                 List<N_Localitate> lista_nomenclatoare = new List<N_Localitate>();
-                DataSet ds = oSqlClientNN.Get_N_Localitate();
+                DataSet ds = oSqlClientNN.Get_N_Localitate(null, null);
 
                 if (ds.Tables[0].Rows.Count > 0)
                 {
@@ -563,7 +562,7 @@ namespace ECRIS.Court.BusinessLogic
             try
             {
                 SqlClientNationalNomenclature oSqlClientNN = new SqlClientNationalNomenclature();
-                DataSet ds = oSqlClientNN.Get_N_Institutie(id);
+                DataSet ds = oSqlClientNN.Get_N_Institutie(id, null);
 
                 N_Institutie nn = null;
                 if (ds.Tables[0].Rows.Count > 0)
@@ -731,9 +730,9 @@ namespace ECRIS.Court.BusinessLogic
             try
             {
                 SqlClientNationalNomenclature oSqlClientNN = new SqlClientNationalNomenclature();
-                // The extra filter arguments are null or empty, so only the id restricts the
+                // The extra filter arguments are null, so only the id restricts the
                 // result.
-                DataSet ds = oSqlClientNN.Get_N_TipParteInDosar(id, null, null, null, string.Empty);
+                DataSet ds = oSqlClientNN.Get_N_TipParteInDosar(id, null, null, null);
 
                 N_TipParteInDosar nn = null;
                 if (ds.Tables[0].Rows.Count > 0)
@@ -760,8 +759,7 @@ namespace ECRIS.Court.BusinessLogic
             {
                 SqlClientNationalNomenclature oSqlClientNN = new SqlClientNationalNomenclature();
                 List<N_TipParteInDosar> lista_nomenclatoare = new List<N_TipParteInDosar>();
-                // The order array is passed in the same position that receives string.Empty in the
-                // lookup by id.
+                // The order array is passed last; the lookup by id passes none.
                 DataSet ds = oSqlClientNN.Get_N_TipParteInDosar(null, null, null, null, order);
 
                 if (ds.Tables[0].Rows.Count > 0)
@@ -795,9 +793,8 @@ namespace ECRIS.Court.BusinessLogic
             try
             {
                 SqlClientNationalNomenclature oSqlClientNN = new SqlClientNationalNomenclature();
-                // The empty string is passed where the list method passes the order array, so the
-                // lookup by id requests no explicit ordering.
-                DataSet ds = oSqlClientNN.Get_N_Tara(id, null, string.Empty);
+                // No order array is passed, so the lookup by id requests no explicit ordering.
+                DataSet ds = oSqlClientNN.Get_N_Tara(id, null);
 
                 N_Tara nn = null;
                 if (ds.Tables[0].Rows.Count > 0)
@@ -958,7 +955,7 @@ namespace ECRIS.Court.BusinessLogic
             try
             {
                 SqlClientNationalNomenclature oSqlClientNN = new SqlClientNationalNomenclature();
-                DataSet ds = oSqlClientNN.Get_N_TipDocument(id);
+                DataSet ds = oSqlClientNN.Get_N_TipDocument(id, null);
                 // This method never returns null. If there is no row, the caller gets a new
                 // N_TipDocument with default values, so callers should check Id, not null.
                 N_TipDocument nn = new N_TipDocument();
@@ -1229,8 +1226,8 @@ namespace ECRIS.Court.BusinessLogic
             try
             {
                 SqlClientNationalNomenclature oSqlClientNN = new SqlClientNationalNomenclature();
-                // The empty string is passed as the order argument, as in the other lookups by id.
-                DataSet ds = oSqlClientNN.Get_N_Studii(id, null, string.Empty);
+                // No order is passed, as in the other lookups by id.
+                DataSet ds = oSqlClientNN.Get_N_Studii(id, null);
 
                 N_Studii nn = null;
                 if (ds.Tables[0].Rows.Count > 0)
@@ -1289,9 +1286,9 @@ namespace ECRIS.Court.BusinessLogic
             try
             {
                 SqlClientNationalNomenclature oSqlClientNN = new SqlClientNationalNomenclature();
-                // The empty string is passed as the order argument. The null active filter means
+                // No order is passed. The null active filter means
                 // inactive records are found too.
-                DataSet ds = oSqlClientNN.Get_N_QualityOfAccusedParty(id, null, string.Empty);
+                DataSet ds = oSqlClientNN.Get_N_QualityOfAccusedParty(id, null);
 
                 N_QualityOfAccusedParty nn = null;
                 if (ds.Tables[0].Rows.Count > 0)
@@ -1385,7 +1382,7 @@ namespace ECRIS.Court.BusinessLogic
             {
                 SqlClientNationalNomenclature oSqlClientNN = new SqlClientNationalNomenclature();
                 // The id is the only filter, so an inactive mode is still returned.
-                DataSet ds = oSqlClientNN.Get_N_ModeOfParticipation(id, null, string.Empty);
+                DataSet ds = oSqlClientNN.Get_N_ModeOfParticipation(id, null);
 
                 N_ModeOfParticipation nn = null;
                 if (ds.Tables[0].Rows.Count > 0)
@@ -1455,8 +1452,8 @@ namespace ECRIS.Court.BusinessLogic
             try
             {
                 SqlClientNationalNomenclature oSqlClientNN = new SqlClientNationalNomenclature();
-                // The id is the only filter, and the empty string is the order argument.
-                DataSet ds = oSqlClientNN.Get_N_ModeOfInfractions(id, null, string.Empty);
+                // The id is the only filter, and no order is passed.
+                DataSet ds = oSqlClientNN.Get_N_ModeOfInfractions(id, null);
 
                 N_ModeOfInfractions nn = null;
                 if (ds.Tables[0].Rows.Count > 0)

@@ -192,6 +192,11 @@ namespace ECRIS.Court.DAL
             }
         }
 
+        protected virtual DataSet ExecuteDataSet(string query)
+        {
+            return ExecuteDataSet(query, new SqlParameter[0]);
+        }
+
         protected virtual DataSet ExecuteDataSet(string query, SqlParameter[] param)
         {
             try

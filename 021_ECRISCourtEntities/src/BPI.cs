@@ -22,6 +22,10 @@ namespace ECRIS.Court.Entities
         /// <summary>
         /// Being 0, Success is also the default value.
         /// </summary>
-        Success = 0
+        Success = 0,
+        /// <summary>
+        /// A request the registry accepted, stored while its publication is awaited.
+        /// </summary>
+        Draft = 1
     }
 }

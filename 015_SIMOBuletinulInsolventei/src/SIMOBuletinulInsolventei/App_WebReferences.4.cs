@@ -166,4 +166,30 @@ namespace SIMOBuletinulInsolventei {
             }
         }
     }
+    
+    /// <remarks/>
+    [System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.5420")]
+    public delegate void BuletinulInsolventeiOperationCompletedEventHandler(object sender, BuletinulInsolventeiOperationCompletedEventArgs e);
+    
+    /// <remarks/>
+    [System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.5420")]
+    [System.Diagnostics.DebuggerStepThroughAttribute()]
+    [System.ComponentModel.DesignerCategoryAttribute("code")]
+    public partial class BuletinulInsolventeiOperationCompletedEventArgs : System.ComponentModel.AsyncCompletedEventArgs {
+        
+        private object[] results;
+        
+        internal BuletinulInsolventeiOperationCompletedEventArgs(object[] results, System.Exception exception, bool cancelled, object userState) : 
+                base(exception, cancelled, userState) {
+            this.results = results;
+        }
+        
+        /// <remarks/>
+        public RaspunsBuletinulInsolventei Result {
+            get {
+                this.RaiseExceptionIfNecessary();
+                return ((RaspunsBuletinulInsolventei)(this.results[0]));
+            }
+        }
+    }
 }

@@ -475,6 +475,9 @@ namespace SIMODovadaPublicare {
     }
     
     [System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.5420")]
+    public delegate void DovadaPublicareOperationCompletedEventHandler(object sender, DovadaPublicareOperationCompletedEventArgs e);
+    
+    [System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.5420")]
     [System.ComponentModel.DesignerCategoryAttribute("code")]
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     public partial class DovadaPublicareOperationCompletedEventArgs : System.ComponentModel.AsyncCompletedEventArgs {

@@ -112,4 +112,91 @@ namespace SIMOSearchCompany {
             }
         }
     }
+    
+    [System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.5420")]
+    [System.SerializableAttribute()]
+    [System.Diagnostics.DebuggerStepThroughAttribute()]
+    [System.ComponentModel.DesignerCategoryAttribute("code")]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://verificaredebitor.ws.portal.ixridex.romsys.ro/")]
+    public partial class ResDebitor {
+        
+        private ResDetaliiDebitor[] detaliiDebitorField;
+        
+        [System.Xml.Serialization.XmlElementAttribute("detaliiDebitor", Form=System.Xml.Schema.XmlSchemaForm.Unqualified)]
+        public ResDetaliiDebitor[] detaliiDebitor {
+            get {
+                return this.detaliiDebitorField;
+            }
+            set {
+                this.detaliiDebitorField = value;
+            }
+        }
+    }
+    
+    [System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.5420")]
+    [System.SerializableAttribute()]
+    [System.Diagnostics.DebuggerStepThroughAttribute()]
+    [System.ComponentModel.DesignerCategoryAttribute("code")]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://verificaredebitor.ws.portal.ixridex.romsys.ro/")]
+    public partial class ResDetaliiDebitor {
+        
+        private string cuiField;
+        
+        private string numarInmatriculareField;
+        
+        private string denumireField;
+        
+        [System.Xml.Serialization.XmlElementAttribute(Form=System.Xml.Schema.XmlSchemaForm.Unqualified)]
+        public string cui {
+            get {
+                return this.cuiField;
+            }
+            set {
+                this.cuiField = value;
+            }
+        }
+        
+        [System.Xml.Serialization.XmlElementAttribute(Form=System.Xml.Schema.XmlSchemaForm.Unqualified)]
+        public string numarInmatriculare {
+            get {
+                return this.numarInmatriculareField;
+            }
+            set {
+                this.numarInmatriculareField = value;
+            }
+        }
+        
+        [System.Xml.Serialization.XmlElementAttribute(Form=System.Xml.Schema.XmlSchemaForm.Unqualified)]
+        public string denumire {
+            get {
+                return this.denumireField;
+            }
+            set {
+                this.denumireField = value;
+            }
+        }
+    }
+    
+    [System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.5420")]
+    public delegate void verificaDebitorCompletedEventHandler(object sender, verificaDebitorCompletedEventArgs e);
+    
+    [System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.5420")]
+    [System.Diagnostics.DebuggerStepThroughAttribute()]
+    [System.ComponentModel.DesignerCategoryAttribute("code")]
+    public partial class verificaDebitorCompletedEventArgs : System.ComponentModel.AsyncCompletedEventArgs {
+        
+        private object[] results;
+        
+        internal verificaDebitorCompletedEventArgs(object[] results, System.Exception exception, bool cancelled, object userState) : 
+                base(exception, cancelled, userState) {
+            this.results = results;
+        }
+        
+        public ResDebitor Result {
+            get {
+                this.RaiseExceptionIfNecessary();
+                return ((ResDebitor)(this.results[0]));
+            }
+        }
+    }
 }

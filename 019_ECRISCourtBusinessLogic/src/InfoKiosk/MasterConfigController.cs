@@ -1,7 +1,6 @@
 using System.Web.Security;
 using System.Data;
 using ECRIS.Court.DAL.InfoKiosk;
-using ECRIS.Court.Entities.InfoKiosk;
 
 namespace ECRIS.Court.BusinessLogic.InfoKiosk
 {

@@ -232,8 +232,7 @@ namespace ECRIS.Court.BusinessLogic.Misc
                 string dataTypeFormat = GetDataTypeFormat(dtDataPks.Columns[pk].DataType);
 
                 sb.Append(" WHERE ").Append(pk).Append(" IN (");
-                // j runs up to and including PageSize, so one row past the page size can be taken.
-                for (int i = gridstate.StartIndex, j = 0; i < dtDataPks.Rows.Count && j <= gridstate.PageSize; i++, j++)
+                for (int i = gridstate.StartIndex, j = 0; i < dtDataPks.Rows.Count && j < gridstate.PageSize; i++, j++)
                 {
                     if (j != 0) sb.Append(',');
                     // Key values are written into the SQL text directly; strings and chars are
@@ -272,7 +271,7 @@ namespace ECRIS.Court.BusinessLogic.Misc
             string wherePkFormat = sbWhere.ToString();
             sbWhere = null;
 
-            for (int i = gridstate.StartIndex, j = 0; i < dtDataPks.Rows.Count && j <= gridstate.PageSize; i++, j++)
+            for (int i = gridstate.StartIndex, j = 0; i < dtDataPks.Rows.Count && j < gridstate.PageSize; i++, j++)
             {
                 DataRow dr = dtDataPks.Rows[i];
                 // Each row becomes a parenthesised select joined with UNION ALL; no ORDER BY is

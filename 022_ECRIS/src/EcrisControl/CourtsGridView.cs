@@ -4,7 +4,6 @@ using System.Web.UI.HtmlControls;
 using System.ComponentModel;
 using System.Web.UI;
 using System.Data;
-using ECRIS.Court.BusinessLogic.CourtsWebServices;
 using ECRIS.Court.BusinessLogic;
 
 namespace EcrisControl
@@ -530,12 +529,9 @@ Category("Data")]
                         }
                         else if (value is DataTable)
                         {
-                            // The table is added to a new DataSet so a view can be built over
-                            // Tables[0]; a table that already belongs to another DataSet makes Add
-                            // throw.
-                            _resultDataSet = new DataSet();
-                            _resultDataSet.Tables.Add(value as DataTable);
-                            _resultDataView = new DataView(_resultDataSet.Tables[0]);
+                            // The view is built straight over the table, so a table that
+                            // already belongs to a DataSet (such as ds.Tables(0)) binds too.
+                            _resultDataView = new DataView(value as DataTable);
                         }
                         else if (value is DataView)
                         {

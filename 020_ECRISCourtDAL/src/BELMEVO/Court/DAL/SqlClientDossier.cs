@@ -4,9 +4,9 @@ using System.Data.SqlClient;
 using System.Configuration;
 using System.Text;
 using Microsoft.ApplicationBlocks.Data;
-using BELMEVO.Court.Entities;
+using ECRIS.Court.Entities;
 
-namespace BELMEVO.Court.DAL
+namespace ECRIS.Court.DAL
 {
     public class SqlClientDossier : SqlClientBase
     {

@@ -13,7 +13,18 @@ namespace ECRIS.Court.Controls
         Reset,
         Load,
         Citeste,
-        Default
+        Default,
+        // The actions CommonPage maps to permission letters: C for the searches and Print, A, M,
+        // S and T.
+        Cauta,
+        CautaCaracter,
+        CautaDupaDenumire,
+        CautaDupaNumar,
+        Print,
+        Adaugare,
+        Modificare,
+        Stergere,
+        UpdateDataModificare
     }
 
     

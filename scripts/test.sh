@@ -1,0 +1,30 @@
+#!/bin/bash
+# Builds the whole solution, starts the services the tests need, runs every test assembly
+# under Mono with xunit.runner.console, stops the services and prints the totals.
+set -u
+cd "$(dirname "$0")/.."
+export MONO_IOMAP=all
+ROOT=$(pwd)
+dotnet build Courts.slnx -nologo -v q || { echo "build failed"; echo "0 passed, 1 failed"; exit 1; }
+started=""
+if [ -x stubs/sqlserver/db.sh ] || [ -f stubs/sqlserver/db.sh ]; then
+  bash stubs/sqlserver/db.sh start && started="db"
+fi
+runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
+mkdir -p .run
+status=0
+for dll in tests/*/bin/Debug/net48/*.Tests.dll; do
+  [ -f "$dll" ] || continue
+  name=$(basename "$dll" .dll)
+  mono "$runner" "$dll" -noshadow -xml ".run/$name.xml" || status=1
+done
+[ -n "$started" ] && bash stubs/sqlserver/db.sh stop
+python3 - <<'PY'
+import glob, xml.etree.ElementTree as ET
+p = f = 0
+for x in glob.glob('.run/*.Tests.xml'):
+    for a in ET.parse(x).getroot().iter('assembly'):
+        p += int(a.get('passed', 0)); f += int(a.get('failed', 0)) + int(a.get('errors', 0))
+print(f"{p} passed, {f} failed")
+PY
+exit $status
