@@ -37,7 +37,7 @@ Public Class CParam
         Next i
     End Sub
 
-    Default Public Property [Param](ByVal Name) 'As String
+    Default Public Property Item(ByVal Name) 'As String
         Get
             ' An unknown name yields an empty string, not an error.
             Dim Val As String = ""
@@ -49,7 +49,7 @@ Public Class CParam
                     Exit For
                 End If
             Next I
-            Param = Val
+            Item = Val
         End Get
         Set(ByVal value)
             Dim I As Integer

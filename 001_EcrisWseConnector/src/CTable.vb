@@ -256,10 +256,10 @@ Public Class CTable
 
         For i = HeaderName.StartIndex To HeaderName.StopIndex
 
-            obj.HeaderName.Add(HeaderName.Item(i))
-            obj.HeaderSort.Add(HeaderSort.Item(i))
-            obj.HeaderSortAsc.Add(HeaderSortAsc.Item(i))
-            obj.HeaderSortDesc.Add(HeaderSortDesc.Item(i))
+            obj.HeaderName.Add(HeaderName.Data(i))
+            obj.HeaderSort.Add(HeaderSort.Data(i))
+            obj.HeaderSortAsc.Add(HeaderSortAsc.Data(i))
+            obj.HeaderSortDesc.Add(HeaderSortDesc.Data(i))
 
         Next
 

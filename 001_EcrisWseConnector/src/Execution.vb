@@ -938,7 +938,7 @@ Public Class Execution
                         ' by Execution_ID. The ByRef argument is set here too, so after a later
                         ' failure it still holds the id of a row that was rolled back. Callers
                         ' must check the return value, not the id.
-                        celID = .Item("execution_id")
+                        celID = .Param("execution_id")
                         newgeneratedExecutionID = celID
                         Me.Execution_ID = celID
                         If Update(oTransaction) = 0 Then

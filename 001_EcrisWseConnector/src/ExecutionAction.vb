@@ -983,7 +983,7 @@ Public Class ExecutionAction
             ' The first address of the current penitentiary type wins, and any later one is
             ' ignored.
             For Each addressItem As Address In allAddressList
-                If CInt(addressItem.AdresaDetalii.Tip_adresa) = AddressType.IsCurrentPenitenciaryAddress Then
+                If CInt(addressItem.AdresaDetalii.Tip_adresa) = ECRISUtils.ExecutionsObjects.PersonAddressType.Penitenciar Then
                     currentPenitentiaryAddress = addressItem
                     Exit For
                 End If

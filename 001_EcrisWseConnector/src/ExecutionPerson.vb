@@ -186,7 +186,7 @@ Public Class ExecutionPerson
             ' characters, so any added ID passes the test. For example, "id=3 OR id=7 OR " becomes
             ' "id=3 OR id=7".
             If querystring.Length > 7 Then querystring = querystring.Substring(0, querystring.Length - 4)
-            Dim sqlObj As New ECRIS.Court.BusinessLogic.CSQL_sql
+            Dim sqlObj As New EcrisWseConnector.CSQL_sql
             sqlObj.Open("SELECT name FROM v_N_ModeOfInfractions where " & querystring)
             While Not sqlObj.EOF
                 ' Names are appended to any existing value, not replacing it. Each name ends with

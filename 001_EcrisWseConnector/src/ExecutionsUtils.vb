@@ -446,7 +446,7 @@ Public Class ExecutionsUtils
         Dim registry_book_id As Integer? = Nothing
 
         If cm.Run = 0 Then
-            registry_book_id = cm.Outputs("registry_book_id")
+            registry_book_id = cm.Param("registry_book_id")
             Return registry_book_id
         End If
 
@@ -1035,7 +1035,7 @@ Public Class ExecutionsUtils
         End If
     End Function
 
-    Public Function GetMoneyValueAsDecimal(ByVal value As String, ByVal emptyValue) As Object
+    Public Function GetMoneyValueAsDecimal(ByVal value As String, ByVal emptyValue As Object) As Object
         ' Returns the parsed amount, or emptyValue when the value is empty or cannot be parsed.
         Dim result As Decimal = 0
         If HasValue(value) Then
@@ -1051,7 +1051,7 @@ Public Class ExecutionsUtils
         Return result
     End Function
 
-    Public Function TryParseDecimal(ByVal value, ByRef returnVal As Decimal) As Boolean
+    Public Function TryParseDecimal(ByVal value As Object, ByRef returnVal As Decimal) As Boolean
         ' Both "." and "," become the current culture's decimal separator, so "12.50" and "12,50"
         ' both parse as 12.5. A value that also uses a thousands separator, such as "1.234,50",
         ' ends up with two decimal separators and fails to parse. The value must be a string; the

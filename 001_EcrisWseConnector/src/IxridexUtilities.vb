@@ -120,6 +120,13 @@ Partial Public Class IxridexUtilities
         FormatWordDocument(filePath)
     End Sub
 
+    ''' <summary>
+    ''' Lays out the summons or communication file as a letter: A4 portrait, 10pt, 0.7in margins.
+    ''' </summary>
+    Public Shared Sub FormatWordDocument(filePath As String)
+        ReportsUtilities.FormatWordDocument(filePath, False, False, 10, 0.7)
+    End Sub
+
     Public Shared Function FormatHtmlDocument(innerHtml As String)
         Dim html As String = String.Empty
         html &= "<!DOCTYPE html PUBLIC ""-//W3C//DTD XHTML 1.0 Transitional//EN"" ""http://www.w3.org/TR/xhtml1/DTD/xhtml1-transitional.dtd"">" & vbCrLf

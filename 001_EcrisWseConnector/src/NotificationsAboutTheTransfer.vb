@@ -22,9 +22,9 @@ Public Class NotificationsAboutTheTransfer
       Parameters(2) = New SqlParameter("@DateOfResponse", SqlDbType.DateTime)   'data
       Parameters(3) = New SqlParameter("@Status", SqlDbType.Int)      'stare
       With Parameters
-        .Item(1).Value = MetaData.LogUniqueStamp
-        .Item(2).Value = DBNull.Value
-        .Item(3).Value = status
+        Parameters(1).Value = MetaData.LogUniqueStamp
+        Parameters(2).Value = DBNull.Value
+        Parameters(3).Value = status
       End With
       SqlHelper.ExecuteNonQuery(connStr, CommandType.StoredProcedure, "EvaluationRequestUpdate", Parameters)
       Dim iValue As Integer = Convert.ToInt32(Parameters(0).Value)

@@ -23,8 +23,6 @@ Partial Public Class PageBase
 
 #Region "Fields"
 
-    Public where
-    Public pagina_curenta_temp
 
 
 
@@ -250,7 +248,7 @@ Partial Public Class PageBase
         cmd.Run()
     End Sub
 
-    Public Shared Sub Log_Generic_Error(ByVal pageName As String, ByVal errorMessage As String, ByVal id_user As Long)
+    Public Shared Sub Log_Generic_Error(ByVal pageName As String, ByVal errorMessage As String, Optional ByVal id_user As Long = -1)
         Const SP_NAME As String = "Eroare_Istoric_Adauga"
         Dim connStr = ConfigurationManager.ConnectionStrings("ConnectionString").ConnectionString
 

@@ -6,30 +6,6 @@ Imports System.IO
 Partial Public Class PageBase
     Inherits System.Web.UI.Page
 
-    ' prefixul folosit pentru tagul <title> 
-    Public PageTitlePrefix As String
-
-    Public mesaj_permisiuni As String
-    Public pagina_curenta_temp
-    Public id_dosar
-    Public actiune As String
-    Public id_user As Integer
-
-    Public actiune__ As String
-
-    Public id_interface
-
-    Public pagina_referer As String
-
-    Public cmd As CStoredProc
-
-    Public pagina_curenta, nume_fisier, id_sedinta
-
-    Public Const act_Adauga_ As String = "adauga"
-    Public Const act_Modifica_ As String = "modifica"
-    Public Const act_Sterge_ As String = "sterge"
-    Public Const act_Cauta_ As String = "cauta"
-
     Public Function SalvareComunicare(ByVal id_comunicare, ByVal director, ByVal continut)
 
         Dim fs = Nothing

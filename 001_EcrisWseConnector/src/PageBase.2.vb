@@ -16,7 +16,6 @@ Partial Public Class PageBase
 #Region "Global variables"
 
     Public where
-    Public count As Integer
 
 #End Region
 

@@ -14,9 +14,7 @@ Imports Microsoft.Office.Interop
 Public Partial Class PageBase
     Inherits System.Web.UI.Page
 
-    Public where
 
-    Public count As Integer
 
 
     ' field obligatoriu pentru pagina autosubmit.aspx

@@ -7,8 +7,6 @@ Imports ECRIS.Comm.Remoting
 Partial Public Class PageBase
     Inherits System.Web.UI.Page
 
-    Public where
-    Public count As Integer
 
     Public Sub RenderTable(ByVal writeMethodName As String)
         Dim sort, q
@@ -106,9 +104,9 @@ Partial Public Class PageBase
         Dim rowColor As String
 
         Dim finalPunishmentText As String
-        Dim utilExecution As ECRIS.Court.BusinessLogic.ExecutionsUtils
+        Dim utilExecution As EcrisWseConnector.ExecutionsUtils
 
-        utilExecution = New ECRIS.Court.BusinessLogic.ExecutionsUtils(Me)
+        utilExecution = New EcrisWseConnector.ExecutionsUtils(Me)
 
         rowColor = utilExecution.GetExecutionStageColor(sql.Da("Stage_Name"))
 

@@ -238,7 +238,7 @@ Partial Public Class PageBase
 #End Region
 
     Sub lst_dosar_parte_infractiuni()
-        lstmain("lst_dosar_parti_stanga_InitList", "lst_dosar_parti_stanga_WriteLine")
+        lstmain("lst_dosar_parte_infractiuni_InitList", "lst_dosar_parte_infractiuni_WriteLine")
     End Sub
 
 #End Region

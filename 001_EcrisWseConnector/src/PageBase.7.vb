@@ -6,8 +6,6 @@ Imports System.Web.UI.WebControls
 Partial Public Class PageBase
     Inherits System.Web.UI.Page
 
-    Public where
-    Public count As Integer
 
     Sub lst_dosar_executare_civila_InitList()
         If DoDefaultSort() Then

@@ -11,8 +11,6 @@ Imports ECRIS.Court.Entities.External
 Partial Public Class PageBase
     Inherits System.Web.UI.Page
 
-    Public where
-    Public count As Integer
 
 #Region " Functionalities"
 

@@ -12,8 +12,6 @@ Imports ECRIS.Court.Entities
 Partial Public Class PageBase
     Inherits System.Web.UI.Page
 
-    Public where
-    Public id_dosar
 
 
 #Region "Liste - dosare_nou_intrate"

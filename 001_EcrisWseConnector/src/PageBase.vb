@@ -106,6 +106,13 @@ Partial Public Class PageBase
         End Get
     End Property
 
+    ' the installation is a CYLALIA one when the master config says so (este_instalare_CYLALIA = 1)
+    Protected ReadOnly Property IsCYLALIAInstallation() As Boolean
+        Get
+            Return Utilities.GetMasterConfigParameterINT("este_instalare_CYLALIA") = 1
+        End Get
+    End Property
+
 
 #Region "Private Classes"
 

@@ -113,7 +113,7 @@ Public Class RemoteBusinessActions
                 ' a failure from here on is reported but does not undo it. EvaluationReportImage
                 ' must hold bytes when DocumentID is positive; a DBNull there fails the cast.
                 If idDoc > 0 Then
-                    Dim objAttachment As New Attachment
+                    Dim objAttachment As New ECRIS.Court.Entities.Attachment
                     Dim objAc As New Main.AttachmentController
 
                     objAttachment.DocumentId = idDoc
@@ -429,7 +429,7 @@ Public Class RemoteBusinessActions
 
                 'Folosim id-ul obiectului , daca exista cheie primara
                 If hasAttachment Then
-                    Dim objAttachment As New Attachment
+                    Dim objAttachment As New ECRIS.Court.Entities.Attachment
                     Dim objAc As New Main.AttachmentController
                     ' Expects a document row for the new dossier to be visible in this
                     ' transaction, which is why the query runs on tran. If no row exists,

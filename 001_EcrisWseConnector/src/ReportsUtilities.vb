@@ -407,6 +407,31 @@ Public Class ReportsUtilities
         writeFile.Close()
     End Sub
 
+    ''' <summary>
+    ''' Lays out the report file (HTML that Word opens) for printing: A3 or A4, landscape or portrait,
+    ''' the font size in points and the same margin on every side, in inches. Word reads the page
+    ''' from the @page rule of the section that wraps the body.
+    ''' </summary>
+    Public Shared Sub FormatWordDocument(ByVal filePathName As String, ByVal isA3 As Boolean, ByVal isLandscape As Boolean, _
+                                         ByVal fontSize As Integer, ByVal margin As Double)
+        Dim html As String = GetFileToString(filePathName)
+        Dim sizes() As String = IIf(isA3, New String() {"29.7cm", "42cm"}, New String() {"21cm", "29.7cm"})
+        If isLandscape Then Array.Reverse(sizes)
+        Dim inv As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
+        Dim style As String = String.Format(inv, "<style type=""text/css""> @page Section1 {{ size:{0} {1}; mso-page-orientation:{2}; margin:{3}in; }} " & _
+            "div.Section1 {{ page:Section1; }} body, div, p, table, td, th {{ font-size:{4}pt; }} </style>", _
+            sizes(0), sizes(1), IIf(isLandscape, "landscape", "portrait"), margin, fontSize)
+
+        Dim b As Integer = html.IndexOf("<body", StringComparison.OrdinalIgnoreCase)
+        b = If(b < 0, 0, html.IndexOf(">", b) + 1)
+        Dim e As Integer = html.LastIndexOf("</body>", StringComparison.OrdinalIgnoreCase)
+        If e < b Then e = html.Length
+        html = html.Insert(e, "</div>").Insert(b, "<div class=""Section1"">")
+        Dim h As Integer = html.IndexOf("</head>", StringComparison.OrdinalIgnoreCase)
+        html = html.Insert(If(h < 0, 0, h), style)
+        PutStringToFile(html, filePathName)
+    End Sub
+
     Public Shared Function GetFileToString(ByVal filePathName As String) As String
         ' Reading uses the same encoding as PutStringToFile so characters round-trip.
         Dim readFile As New IO.StreamReader(filePathName, System.Text.Encoding.Default)
