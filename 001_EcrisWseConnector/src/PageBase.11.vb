@@ -367,7 +367,7 @@ Partial Public Class PageBase
             director += "\"
         End If
         Dim cale_fisier As String = director & id_citatie & ".html"
-        Dim FSO = Server.CreateObject("Scripting.FileSystemObject")
+        Dim FSO = Interaction.CreateObject("Scripting.FileSystemObject")
         If FSO.FileExists(cale_fisier) = False Then
             Response.Write("<div class=mesajEroare>Eroare la citirea citaţiei (" & cale_fisier & "). " & Err.Description & "</div>")
             Return Nothing
@@ -394,7 +394,7 @@ Partial Public Class PageBase
         End If
         cale_fisier = director & nume_fisier & ".html"
 
-        FSO = Server.CreateObject("Scripting.FileSystemObject")
+        FSO = Interaction.CreateObject("Scripting.FileSystemObject")
         If FSO.FileExists(cale_fisier) = False Then
             Response.Write("<div class=mesajEroare>Eroare la citirea textului (" & cale_fisier & "). " & Err.Description & "</div>")
             Return Nothing
@@ -417,7 +417,7 @@ Partial Public Class PageBase
         Dim d = Nothing
         Dim fso = Nothing
         Try
-            fso = Server.CreateObject("Scripting.FileSystemObject")
+            fso = Interaction.CreateObject("Scripting.FileSystemObject")
             d = fso.GetFolder(director)
         Catch ex As Exception
             If Err.Number <> 0 Then

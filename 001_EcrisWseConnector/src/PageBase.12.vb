@@ -13,7 +13,7 @@ Partial Public Class PageBase
         Dim f1 = Nothing
 
         Try
-            fs = Server.CreateObject("Scripting.FileSystemObject")
+            fs = CreateObject("Scripting.FileSystemObject")
             f1 = fs.GetFolder(director)
         Catch ex As Exception
             If Err.Number Then
@@ -142,7 +142,7 @@ Partial Public Class PageBase
         End If
 
         Try
-            fs = Server.CreateObject("Scripting.FileSystemObject")
+            fs = CreateObject("Scripting.FileSystemObject")
             f1 = fs.GetFolder(sDirectory)
         Catch ex As Exception
             If Err.Number Then
@@ -201,7 +201,7 @@ Partial Public Class PageBase
     ''' and it always returns True.
     ''' </summary>
     Public Function StergeDocument(ByVal id_document, ByVal director)
-        Dim fs = Server.CreateObject("Scripting.FileSystemObject")
+        Dim fs = CreateObject("Scripting.FileSystemObject")
 
         If Not IsNullValue(id_document) And Len(Trim(id_document)) > 0 And Not IsNullValue(director) And Len(Trim(director)) > 0 Then
 
@@ -246,7 +246,7 @@ Partial Public Class PageBase
     ''' </summary>
     Public Function MutareDocument(ByVal document_sursa, ByVal document_destinatie)
 
-        Dim fs = Server.CreateObject("Scripting.FileSystemObject")
+        Dim fs = CreateObject("Scripting.FileSystemObject")
         Dim f
 
         If fs.FileExists(document_sursa) = False Then

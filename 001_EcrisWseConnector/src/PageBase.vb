@@ -384,7 +384,7 @@ Partial Public Class PageBase
         Return 0
     End Function
     Public Function ConnectToDB() As Object
-        Dim conn As ADODB.Connection = CType(Server.CreateObject("ADODB.Connection"), ADODB.Connection)
+        Dim conn As ADODB.Connection = CType(CreateObject("ADODB.Connection"), ADODB.Connection)
         conn.ConnectionTimeout = 360
         ' The -1 is ADO's "unspecified" connect option; the user and password come from the
         ' configured connection string, not these empty arguments.
@@ -401,7 +401,7 @@ Partial Public Class PageBase
     ''' to close it.
     ''' </summary>
     Public Function ConnectToArhiveDB() As ADODB.Connection
-        Dim conn As ADODB.Connection = (CType(Server.CreateObject("ADODB.Connection"), ADODB.Connection))
+        Dim conn As ADODB.Connection = (CType(CreateObject("ADODB.Connection"), ADODB.Connection))
         conn.ConnectionTimeout = 360
         conn.Open("Provider=SQLOLEDB;" + connectionStrArchive, "", "", -1)
         Return conn

@@ -108,7 +108,7 @@ Public Class CStoredProc
         ' The page is stored as a PageBase and used for error output, so it must derive from
         ' PageBase.
         myPage = _page
-        Cmd_local = _page.Server.CreateObject("ADODB.Command")
+        Cmd_local = CreateObject("ADODB.Command")
         ' Uses the connection kept in the session under "conexiune".
         Cmd_local.ActiveConnection = _page.Session("conexiune")
         Count = 0

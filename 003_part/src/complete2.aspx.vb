@@ -36,7 +36,7 @@ Partial Class complete2
     Protected data_disponibil, date_pauza As Object
     Protected hasGap As Boolean
 
-    Public combo_obiecte As combo_ierarhic_multiselection
+    Public combo_obiecte As Combo_Ierarhic
 
     Protected WithEvents uxMainMenu As Global._controls_TopMenu
     Protected WithEvents mpMessage As Global._controls_wcMessagePlaceholder

@@ -1,8 +1,8 @@
 Partial Public Class DosarComponente
 
-    Protected data_decizie_componenta As Global.CEditDate
+    Protected data_decizie_componenta As Global.EcrisWseConnector.CEditDate
 
-    Protected data_componenta As Global.CEditDate
+    Protected data_componenta As Global.EcrisWseConnector.CEditDate
 
     Protected id_comp As Object
 
@@ -26,27 +26,27 @@ Partial Public Class DosarComponente
 
     Protected data As Object
 
-    Protected c_numar As Global.CTitlu_Camp_Form
+    Protected c_numar As Global.EcrisWseConnector.CTitlu_Camp_Form
 
-    Protected c_data As Global.CTitlu_Camp_Form
+    Protected c_data As Global.EcrisWseConnector.CTitlu_Camp_Form
 
-    Protected c_id_institutie As Global.CTitlu_Camp_Form
+    Protected c_id_institutie As Global.EcrisWseConnector.CTitlu_Camp_Form
 
-    Protected c_id_tip_decizie As Global.CTitlu_Camp_Form
+    Protected c_id_tip_decizie As Global.EcrisWseConnector.CTitlu_Camp_Form
 
-    Protected c_data_decizie As Global.CTitlu_Camp_Form
+    Protected c_data_decizie As Global.EcrisWseConnector.CTitlu_Camp_Form
 
-    Protected c_id_tipstadiuprocesual As Global.CTitlu_Camp_Form
+    Protected c_id_tipstadiuprocesual As Global.EcrisWseConnector.CTitlu_Camp_Form
 
-    Protected c_nr_volume As Global.CTitlu_Camp_Form
+    Protected c_nr_volume As Global.EcrisWseConnector.CTitlu_Camp_Form
 
-    Protected cb As Global.CCombo
+    Protected cb As Global.EcrisWseConnector.CCombo
 
-    Protected c As Global.CStoredProc
+    Protected c As Global.EcrisWseConnector.CStoredProc
 
     Protected id_tip_decizie_id_categorie As Object
 
-    Protected cc As Global.CStoredProc
+    Protected cc As Global.EcrisWseConnector.CStoredProc
 
     Protected eroare As Object
 
@@ -58,15 +58,15 @@ Partial Public Class DosarComponente
 
     Protected text_decizie As Object
 
-    Protected cbactiv As Global.CComboActiv
+    Protected cbactiv As Global.EcrisWseConnector.CComboActiv
 
-    Protected combo_tip_solutie As Global.Combo_Tree
+    Protected combo_tip_solutie As Global.EcrisWseConnector.Combo_Tree
 
-    Protected c_data_ordonata As Global.CTitlu_Camp_Form
+    Protected c_data_ordonata As Global.EcrisWseConnector.CTitlu_Camp_Form
 
-    Protected c_numar_ordonata As Global.CTitlu_Camp_Form
+    Protected c_numar_ordonata As Global.EcrisWseConnector.CTitlu_Camp_Form
 
-    Protected data_ordonata_componenta As Global.CEditDate
+    Protected data_ordonata_componenta As Global.EcrisWseConnector.CEditDate
 
     Protected data_ordonata_ziua As Object
 

@@ -9,7 +9,7 @@ Public Class ModificareRepartizareDosare
     Private components As System.ComponentModel.Container
 
     Protected sDate As CEditDate
-    Protected cal As calendar
+    Protected cal As EcrisWseConnector.calendar
     Protected combo As CCombo
     Protected ora
     Protected id_sedinta_old
@@ -65,7 +65,7 @@ Public Class ModificareRepartizareDosare
 
             sqlx = New CSQL_sql(Page)
             sDate = New CEditDate(Page)
-            cal = New calendar(Page)
+            cal = New EcrisWseConnector.calendar(Page)
             combo = New CCombo(Page)
 
             Me.ID = GetParamValue("id")

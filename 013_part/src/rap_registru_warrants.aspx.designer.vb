@@ -43,7 +43,7 @@ Partial Public Class rap_registru_warrants
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents WcComboRedactors As _controls_wcDropDownListActive
+    Protected WithEvents WcComboRedactors As _controls_wcCombo
 
     '''<summary>
     '''ddlJudges control.

@@ -60,12 +60,12 @@ Public Class AdminRedactor
 
     Protected ReadOnly Property Profile() As System.Web.Profile.DefaultProfile
         Get
-            Return Page.Context.Profile
+            Return Context.Profile
         End Get
     End Property
     Protected ReadOnly Property ApplicationInstance() As ASP.global_asax
         Get
-            Return Page.Context.ApplicationInstance
+            Return Context.ApplicationInstance
         End Get
     End Property
     ''' <summary>

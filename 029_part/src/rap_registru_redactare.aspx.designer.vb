@@ -45,7 +45,7 @@ Partial Public Class rap_registru_redactare
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents WcComboRedactors As _controls_wcDropDownListActive
+    Protected WithEvents WcComboRedactors As _controls_wcCombo
 
     '''<summary>
     '''ddlMagistrati control.
@@ -54,7 +54,7 @@ Partial Public Class rap_registru_redactare
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents ddlMagistrati As _controls_wcDropDownListActive
+    Protected WithEvents ddlMagistrati As _controls_wcCombo
 
     '''<summary>
     '''phMagistrati control.
@@ -72,7 +72,7 @@ Partial Public Class rap_registru_redactare
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents ddlJudges As _controls_wcDropDownListActive
+    Protected WithEvents ddlJudges As _controls_wcCombo
 
     '''<summary>
     '''lblRefDate control.
@@ -126,7 +126,7 @@ Partial Public Class rap_registru_redactare
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents WcComboComplet As _controls_wcDropDownListActive
+    Protected WithEvents WcComboComplet As _controls_wcCombo
 
     '''<summary>
     '''txtNRtextbox control.

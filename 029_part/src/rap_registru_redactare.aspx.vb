@@ -123,9 +123,9 @@ Partial Public Class rap_registru_redactare
             .SetValue(New SqlParameter("@read_count", SqlDbType.Int, 4, ParameterDirection.Output, False, CType(0, Byte), CType(0, Byte), String.Empty, DataRowVersion.Default, 0), 2)
             .SetValue(New SqlParameter("@iErrorCode", SqlDbType.Int, 4, ParameterDirection.Output, False, CType(0, Byte), CType(0, Byte), String.Empty, DataRowVersion.Default, 0), 3)
 
-            .Item(0).Value = GetFilterString()
+            sqlparam(0).Value = GetFilterString()
             If WcMessagePlaceholder1.IsErrorMessage Then
-                .Item(0).Value = " 1 = 0 "
+                sqlparam(0).Value = " 1 = 0 "
             End If
 
         End With
@@ -650,19 +650,19 @@ Partial Public Class rap_registru_redactare
                 .SetValue(New SqlParameter("@numar_year", SqlDbType.Int, 4), 3)
                 .SetValue(New SqlParameter("@iErrorCode", SqlDbType.Int, 4, ParameterDirection.Output, False, CType(0, Byte), CType(0, Byte), String.Empty, DataRowVersion.Default, 0), 4)
 
-                .Item(0).Value = Long.Parse(CType(current_row.FindControl("lblDocumentID"), Label).Text)
-                .Item(1).Value = Integer.Parse(CType(current_row.FindControl("lblRedactorID"), Label).Text)
+                sqlparam(0).Value = Long.Parse(CType(current_row.FindControl("lblDocumentID"), Label).Text)
+                sqlparam(1).Value = Integer.Parse(CType(current_row.FindControl("lblRedactorID"), Label).Text)
                 If iNumber > 0 Then
-                    .Item(2).Value = iNumber
+                    sqlparam(2).Value = iNumber
                 Else
-                    .Item(2).Value = DBNull.Value
+                    sqlparam(2).Value = DBNull.Value
                 End If
                 iYear = 0
                 If Not Trim(DirectCast(current_row.FindControl("lblYearDataPronuntare"), Label).Text).Equals(String.Empty) Then
                     iYear = Integer.Parse(CType(current_row.FindControl("lblYearDataPronuntare"), Label).Text)
-                    .Item(3).Value = Integer.Parse(CType(current_row.FindControl("lblYearDataPronuntare"), Label).Text)
+                    sqlparam(3).Value = Integer.Parse(CType(current_row.FindControl("lblYearDataPronuntare"), Label).Text)
                 Else
-                    .Item(3).Value = DBNull.Value
+                    sqlparam(3).Value = DBNull.Value
                 End If
 
             End With
@@ -702,7 +702,7 @@ Partial Public Class rap_registru_redactare
                         .SetValue(New SqlParameter("@Year", SqlDbType.Int, 4), 0)
                         .SetValue(New SqlParameter("@iErrorCode", SqlDbType.Int, 4, ParameterDirection.Output, False, CType(0, Byte), CType(0, Byte), String.Empty, DataRowVersion.Default, 0), 1)
 
-                        .Item(0).Value = Integer.Parse(CType(current_row.FindControl("lblYearDataPronuntare"), Label).Text)
+                        sqlparam(0).Value = Integer.Parse(CType(current_row.FindControl("lblYearDataPronuntare"), Label).Text)
                     End With
                     SqlHelper.ExecuteNonQuery(Me.ConnectionString, CommandType.StoredProcedure, "Redactors_RefreshCounters", sqlparam)
                 End If

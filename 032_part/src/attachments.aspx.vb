@@ -41,7 +41,7 @@ Partial Public Class Attachments
             Response.Redirect(Session("url"))
         End If
 
-        If Attachment.CheckDocument(_documentId) = False Then
+        If EcrisWseConnector.Attachment.CheckDocument(_documentId) = False Then
             Response.Redirect(Session("url"))
         End If
 

@@ -340,7 +340,7 @@ Public Class rap_registru_informativ
         ' Concluzie cu rezultatul cautarii
         ' --------------------------------------------------------------------
         Me.divTitle2.InnerHtml = "<b>" & Me.divTitle2.InnerHtml & "</b>" & flFilterList.ResultText
-        CType(Session("SessionParameters"), ecris.wf.core.clPageSessionParameters).PRINT = True
+        CType(Session("SessionParameters"), clPageSessionParameters).PRINT = True
 
         ' Intoarce filtru de cautare
         Return flFilterList.ResultFilter

@@ -92,7 +92,7 @@ Class Alerts
         ' Hearings on or before the configured start date are never listed. A missing
         ' HearingSolutionStartDateAlert key makes ToString throw.
         Dim SQL = "select id_dosar, numar_national, data, tipstadiuprocesual, obiectdosar, NumarNumber, NumarYear, DelayedDays " & _
-            " FROM dbo.v_AlertsWithoutSolution WHERE id_departament = " & ECRIS.Court.BusinessLogic.Utilities.Department_id & " AND data > '" & System.Configuration.ConfigurationManager.AppSettings("HearingSolutionStartDateAlert").ToString() & "'"
+            " FROM dbo.v_AlertsWithoutSolution WHERE id_departament = " & Utilities.Department_id & " AND data > '" & System.Configuration.ConfigurationManager.AppSettings("HearingSolutionStartDateAlert").ToString() & "'"
         Dim fields As String() = {"id_dosar", "id_sedinta"}
 
         ' The sort matches BindFirstGrid, with id_dosar breaking ties between hearings on the same
@@ -119,7 +119,7 @@ Class Alerts
 
     Protected Function gbSecond_GetNewGridData(ByVal sender As Object, ByVal e As System.EventArgs) As DataFetcher.GridState
         Dim SQL = "SELECT numar_national, id_dosar, data_pronuntare, RemainingSuspensionDays, substring(numar_national,1,CHARINDEX('/',numar_national)-1) as NumarNumber, REVERSE(substring(REVERSE(numar_national),1,CHARINDEX('/',REVERSE(numar_national))-1)) as NumarYear FROM v_Dosar_Suspended WHERE (id_departament = " _
-            & ECRIS.Court.BusinessLogic.Utilities.Department_id & ") AND RemainingSuspensionDays <= 90"
+            & Utilities.Department_id & ") AND RemainingSuspensionDays <= 90"
         Dim fields As String() = {"id_dosar"}
 
         Return New DataFetcher.GridState(ConnectionString, SQL, fields) With {.SortExpression = " RemainingSuspensionDays ASC"}

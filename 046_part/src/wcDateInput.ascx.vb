@@ -89,6 +89,34 @@ Partial Class _controls_wcDateInput
     End Function
 
     ''' <summary>
+    ''' True when each filled box holds a day (1-31), a month (1-12) or a four-digit year, so a
+    ''' partial date such as month and year passes; three filled boxes must make a real date.
+    ''' </summary>
+    Public Function isValid() As Boolean
+        Dim z, l, a As Integer
+        If Not (Me.date_z.Text.Equals(String.Empty) OrElse (Integer.TryParse(Me.date_z.Text, z) AndAlso z >= 1 AndAlso z <= 31)) Then Return False
+        If Not (Me.date_l.Text.Equals(String.Empty) OrElse (Integer.TryParse(Me.date_l.Text, l) AndAlso l >= 1 AndAlso l <= 12)) Then Return False
+        If Not (Me.date_a.Text.Equals(String.Empty) OrElse (Integer.TryParse(Me.date_a.Text, a) AndAlso a >= 1000 AndAlso a <= 9999)) Then Return False
+        Return Me.isEmpty() OrElse Me.isValidStrict()
+    End Function
+
+    ''' <summary>
+    ''' True when all three boxes are empty or together make a real date. The boxes' date becomes
+    ''' the one dDate returns (Nothing when they are empty).
+    ''' </summary>
+    Public Function isValidStrict() As Boolean Implements IwcDateInput.isValidStrict
+        If Me.isEmptyStrict() Then
+            Me._date = Nothing
+            Return True
+        End If
+        Dim z, l, a As Integer
+        If Not (Integer.TryParse(Me.date_z.Text, z) AndAlso Integer.TryParse(Me.date_l.Text, l) AndAlso Integer.TryParse(Me.date_a.Text, a)) Then Return False
+        If a < 1000 OrElse a > 9999 OrElse l < 1 OrElse l > 12 OrElse z < 1 OrElse z > Date.DaysInMonth(a, l) Then Return False
+        Me._date = New Date(a, l, z)
+        Return True
+    End Function
+
+    ''' <summary>
     ''' Empties only the boxes. The date returned by dDate keeps its last value.
     ''' </summary>
     Public Sub Clear()
@@ -96,7 +124,7 @@ Partial Class _controls_wcDateInput
         Me.date_l.Text = String.Empty
         Me.date_a.Text = String.Empty
     End Sub
-    Public Property dDate() As Date
+    Public Property dDate() As Date Implements IwcDateInput.dDate
         Set(ByVal value As Date)
             Me._date = value
             ' For a Date, Nothing is Date.MinValue, so MinValue stands for "no date" and clears

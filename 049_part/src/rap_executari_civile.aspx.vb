@@ -63,7 +63,7 @@ Public Class rap_executari_civile2
             ' This is kept apart from sWhere because it ends in "AND " and goes in front of a
             ' predicate. Parsing with the invariant culture lets only an integer into the SQL
             ' text; any other text throws, and the click handler shows the error.
-            execution_mode_query = String.Format(" modalitate_executare = {0} AND ", Integer.Parse(rblExecutionMode.SelectedValue, Globalization.NumberStyles.Integer, Globalization.CultureInfo.InvariantCulture))
+            execution_mode_query = String.Format(" modalitate_executare = {0} AND ", Integer.Parse(rblExecutionMode.SelectedValue, System.Globalization.NumberStyles.Integer, System.Globalization.CultureInfo.InvariantCulture))
         End If
 
         If txbnumar_national.Text <> String.Empty Then
@@ -94,7 +94,7 @@ Public Class rap_executari_civile2
         End If
 
         If cddlTipStadiu.SelectedValue <> "0" Then
-            sWhere.AppendFormat(" AND id_tipstadiuprocesual ={0}", Long.Parse(cddlTipStadiu.SelectedValue, Globalization.NumberStyles.Integer, Globalization.CultureInfo.InvariantCulture))
+            sWhere.AppendFormat(" AND id_tipstadiuprocesual ={0}", Long.Parse(cddlTipStadiu.SelectedValue, System.Globalization.NumberStyles.Integer, System.Globalization.CultureInfo.InvariantCulture))
         End If
 
         If (dpDateFrom.isValid And Not dpDateFrom.isEmpty()) Then

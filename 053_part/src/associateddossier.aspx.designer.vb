@@ -19,7 +19,7 @@ Partial Public Class DosarAssociatedDossier
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents WcAltNrDosar1 As Global.ASP._controls_wcAltNrDosar
+    Protected WithEvents WcAltNrDosar1 As Global._controls_wcAltNrDosar
 
     '''<summary>
     '''WcFMenu1 control.
@@ -28,7 +28,7 @@ Partial Public Class DosarAssociatedDossier
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents WcFMenu1 As Global.ASP._controls_wcFMenu
+    Protected WithEvents WcFMenu1 As Global._controls_wcFMenu
 
     '''<summary>
     '''WcMessagePlaceholder1 control.
@@ -37,7 +37,7 @@ Partial Public Class DosarAssociatedDossier
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents WcMessagePlaceholder1 As Global.ASP._controls_wcMessagePlaceholder
+    Protected WithEvents WcMessagePlaceholder1 As Global._controls_wcMessagePlaceholder
 
     '''<summary>
     '''CourtsGridView1 control.

@@ -530,11 +530,11 @@ Partial Class DosarCreare
         _save_sps.AddVarChar("id_departamente", 50)
 
         If ConvertToInt(tip_sursa) = 0 Then
-            _save_sps.set_ParamAsID("id_institutie_src", id_institutie_src)
+            _save_sps.ParamAsID("id_institutie_src") = id_institutie_src
             _save_sps.Param("text_src") = DBNull.Value
         Else
             _save_sps.Param("id_institutie_src") = DBNull.Value
-            _save_sps.set_ParamNotEmptyString("text_src", text_src)
+            _save_sps.ParamNotEmptyString("text_src") = text_src
         End If
         _save_sps.AddVarCharNotEmpty("nr_dosar_src", nr_dosar_src, 50)
         _save_sps.AddVarCharNotEmpty("nr_document", nr_document, 50)
@@ -561,7 +561,7 @@ Partial Class DosarCreare
 
         If Utilities.HasValue(minori_arestati) Then
             minori_arestati = "|" & Replace(minori_arestati, ", ", "|") & "|"
-            _save_sps.set_ParamNotEmptyString("minori_arestati", minori_arestati)
+            _save_sps.ParamNotEmptyString("minori_arestati") = minori_arestati
         Else
             _save_sps.Param("minori_arestati") = "|0|"
         End If

@@ -4,7 +4,7 @@ Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports System.Data.SqlClient
 Imports System.Data
-Partial Class _controls_Executions_DossierObjectFrameworkContainer
+Partial Public Class _controls_Executions_DossierObjectFrameworkContainer
     Inherits System.Web.UI.UserControl
 
 
@@ -474,10 +474,10 @@ Partial Class _controls_Executions_DossierObjectFrameworkContainer
     Public Sub row_AssociationValueChanged(ByVal sender As Object, ByVal e As AssociationTypeChangedEventArgs)
         ' Change types other than these two are ignored.
         Select Case e.ChangeTypeRequired
-            Case OFChangeType.eAddSibling
+            Case OFChangeType.AddRow
                 AddNewRow()
 
-            Case OFChangeType.eRemoveLast
+            Case OFChangeType.RemoveLastRow
                 RemoveLastRow()
 
         End Select

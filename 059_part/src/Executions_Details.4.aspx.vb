@@ -315,7 +315,7 @@ Partial Class Executions_Details
                 exec.ConfirmationOfBegining_Institution = Utilities.GetValueAsInt(uxConvictionConfirmation_Institution.SelectedValue)
                 exec.DateOfStartOfExecution = uxDateOfStartOfExecution.ValueN
 
-                Dim dc As New System.Data.SqlClient.SqlConnection(ECRIS.Court.BusinessLogic.Utilities.ConnectionString)
+                Dim dc As New System.Data.SqlClient.SqlConnection(Utilities.ConnectionString)
                 dc.Open()
 
                 ' Update runs inside one transaction on its own connection. The transaction is

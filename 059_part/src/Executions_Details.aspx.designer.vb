@@ -594,4 +594,16 @@ Partial Public Class Executions_Details
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
     Protected WithEvents uxConvictionMainPunish_PeriodOfAttemp_Days As Global.ECRIS.Court.Controls.TextBoxForNumerics
+
+    '''<summary>
+    '''Master property.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated property.
+    '''</remarks>
+    Public Shadows ReadOnly Property Master() As Global.ClientMasterPageForExecutions
+        Get
+            Return CType(MyBase.Master, Global.ClientMasterPageForExecutions)
+        End Get
+    End Property
 End Class

@@ -103,16 +103,16 @@ Partial Public Class Executions_Details
 
         ' Each transfer control gets its notification type here, before InitData starts tracking
         ' it by execution ID.
-        TransferStatusControl1.NotificationType = NotificationTypes.EXECUTION_SUPERVISION
+        TransferStatusControl1.NotificationType = NotificationTypes.SupervisionRequest
         TransferStatusControl1._ButtonText = Resources.GlobalResources.Request_for_Supervision
         TransferStatusControl1._ButtonWidth = New Unit(60, UnitType.Percentage)
 
-        TransferStatusExecutionSend.NotificationType = NotificationTypes.EXECUTION_SEND_EXECUTION
+        TransferStatusExecutionSend.NotificationType = NotificationTypes.ExecutionNotification
         TransferStatusExecutionSend._ButtonText = "Trimite poziţie de executare"
         TransferStatusExecutionSend._ButtonWidth = New Unit(100, UnitType.Percentage)
 
 
-        TransferStatusWarrant.NotificationType = NotificationTypes.EXECUTION_SEND_WARRANT
+        TransferStatusWarrant.NotificationType = NotificationTypes.WarrantTransfer
         TransferStatusWarrant._ButtonText = "Trimite mandatul"
         TransferStatusWarrant._ButtonWidth = New Unit(100, UnitType.Percentage)
 

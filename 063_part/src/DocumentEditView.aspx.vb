@@ -234,6 +234,22 @@ Partial Public Class DocumentEditView
     End Sub
 
 
+    ''' <summary>
+    ''' Opens the temporary copy in Word, brings its macro code up to the template version and
+    ''' saves it in place, so Page_Load can stream it.
+    ''' </summary>
+    Private Sub CreateWordDocument(ByVal filepath As String)
+        wdApp = New Word.Application
+        Try
+            wdDoc = wdApp.Documents.Open(filepath)
+            CheckUpdateMacroCode(wdDoc)
+            wdDoc.Save()
+            wdDoc.Close()
+        Finally
+            wdApp.Quit()
+        End Try
+    End Sub
+
     Private Sub CreateDropDownList(ByVal sqlStatement As String, ByVal fieldName As String, ByVal paramName As String, ByVal paramNumber As Integer, ByVal action As String, ByVal controlIndex As Integer, ByVal createTextField As Boolean, ByVal showErrorMessageOnEmpty As Boolean)
         Dim RS As CSQL_sql
         RS = New CSQL_sql(Me.Page)

@@ -38,7 +38,7 @@ Partial Class _contents_dossiers_dosar_documente
     Protected WithEvents lblDate As Label
     Protected WithEvents dtData As _controls_wcDateInput
     Protected WithEvents lblRegistru As Label
-    Protected WithEvents ddlRegistru As _controls_wcDropDownListActive
+    Protected WithEvents ddlRegistru As _controls_wcCombo
     Protected WithEvents lblCodECLI As Label
     Protected WithEvents litCodECLI As Literal
     Protected WithEvents phRegistru As PlaceHolder
@@ -348,7 +348,7 @@ Partial Class _contents_dossiers_dosar_documente
         Utilities.SetItemAlegati(Me.ddlExecutionObjects)
 
         If Not Me._id_document = 0 Then
-            Dim attCount As Integer = Attachment.GetAttachmentCount(Me._id_document)
+            Dim attCount As Integer = EcrisWseConnector.Attachment.GetAttachmentCount(Me._id_document)
             If attCount > 0 Then
                 If attCount = 1 Then lblAttachment.Text = Resources.GlobalResources.dosar_document_OneAttachment_Text Else lblAttachment.Text = String.Format(Resources.GlobalResources.dosar_document_numberOfAttachments_Text, attCount)
             Else

@@ -33,7 +33,7 @@ Partial Class Executions_Actions
         SetDefaults()
         ' The transfer control is set up on every request, postbacks included, so it keeps its
         ' type and caption.
-        TransferStatusControl1.NotificationType = NotificationTypes.ActionTransfer
+        TransferStatusControl1.NotificationType = NotificationTypes.ActionRequest
         TransferStatusControl1._ButtonText = "Trimite actiune la alta instanta"
         If Not IsPostBack Then
             ' Parameters are read only on the first load. After that, mode, action ID and

@@ -6,7 +6,7 @@ Imports System.Web.UI.WebControls
 Imports System.IO
 Imports System.Web
 Imports System.Data.SqlClient
-Imports ReportsUtilities
+Imports EcrisWseConnector.ReportsUtilities
 Imports ECRIS.Court.Controls
 Imports ECRIS.Court.Entities
 

@@ -255,7 +255,7 @@ Partial Public Class Executions_PreviousObjectsUnmerged
     '''</remarks>
     Protected ReadOnly Property Profile() As Global.System.Web.Profile.DefaultProfile
         Get
-            Return CType(CType(Me, Global.System.Web.UI.Page).Context.Profile, Global.System.Web.Profile.DefaultProfile)
+            Return CType(Me.Context.Profile, Global.System.Web.Profile.DefaultProfile)
         End Get
     End Property
 
@@ -267,7 +267,7 @@ Partial Public Class Executions_PreviousObjectsUnmerged
     '''</remarks>
     Protected ReadOnly Property ApplicationInstance() As Global.ASP.global_asax
         Get
-            Return CType(CType(Me, Global.System.Web.UI.Page).Context.ApplicationInstance, Global.ASP.global_asax)
+            Return CType(Me.Context.ApplicationInstance, Global.ASP.global_asax)
         End Get
     End Property
 

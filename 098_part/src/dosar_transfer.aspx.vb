@@ -260,7 +260,7 @@ Partial Class _contents_dossiers_dosar_transfer
         ViewState("checked") = True
         Dim result As Boolean
         Dim dosarController As New DossierController
-        Dim dosar_obiect As DossierObject = dosarController.GetDossierObjectByNumarNational(txtNumarNational.Text.Trim)
+        Dim dosar_obiect As Dossier = dosarController.GetDossierObjectByNumarNational(txtNumarNational.Text.Trim)
 
         If dosar_obiect IsNot Nothing Then
             result = True

@@ -9,7 +9,7 @@ Imports System.Web.UI.WebControls.WebControl
 Imports System.Data
 Imports Microsoft.ApplicationBlocks.Data
 Imports System.Data.SqlClient
-Imports ReportsUtilities
+Imports EcrisWseConnector.ReportsUtilities
 
 Partial Class RapPar05_CondicaSedintelor
     Inherits CommonPage

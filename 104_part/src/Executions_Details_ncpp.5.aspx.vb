@@ -11,7 +11,7 @@ Partial Class Executions_Details_ncpp
     ''' </summary>
     ''' <param name="exec"></param>
     ''' <remarks></remarks>
-    Protected Sub GetExecutionPunishmentDataAndState(ByRef exec As ECRIS.Court.Entities.Execution)
+    Protected Sub GetExecutionPunishmentDataAndState(ByRef exec As Execution)
         ' The result panel is made visible whenever the punishment values are read from it.
         uxJFPunishmentResultSpor.Visible = True
 
@@ -65,7 +65,7 @@ Partial Class Executions_Details_ncpp
     ''' </summary>
     ''' <param name="exec"></param>
     ''' <remarks></remarks>
-    Protected Sub GetMainPunishmentDetails(ByRef exec As ECRIS.Court.Entities.Execution)
+    Protected Sub GetMainPunishmentDetails(ByRef exec As Execution)
         ' Every field the form can fill is cleared first, so values left from an earlier way of
         ' execution do not survive when the user switches to another. The blocks below refill only
         ' the fields that belong to the selected way.
@@ -245,7 +245,7 @@ Partial Class Executions_Details_ncpp
     ''' </summary>
     ''' <param name="exec"></param>
     ''' <remarks></remarks>
-    Protected Sub GetSecondaryPunishmentDetails(ByRef exec As ECRIS.Court.Entities.Execution)
+    Protected Sub GetSecondaryPunishmentDetails(ByRef exec As Execution)
 
         ''[P2] Вид възпитателна мярка - Educational measure, Public Order                      
         exec.PunishmentSecondaryDetails.EducativeMeasures_ID = uxConvictionSecondPunish_EducativeMeasures.SelectedValue
@@ -296,7 +296,7 @@ Partial Class Executions_Details_ncpp
     ''' </summary>
     ''' <param name="exec"></param>
     ''' <remarks></remarks>
-    Protected Sub GetPunishmentFines(ByRef exec As ECRIS.Court.Entities.Execution)
+    Protected Sub GetPunishmentFines(ByRef exec As Execution)
 
         '[F1] В полза на държавата
         exec.PunishmentFines.AmendsForTheState.GetValuesFromControls(uxConvictionFines_AmendsForTheState, _

@@ -48,7 +48,7 @@ Partial Class Executions_Details_ncpp
         ' With an invalid ID the form stays empty and nothing is loaded.
         If Not IsIDValid Then Exit Sub
 
-        Dim exec As New Entities.Execution(id_execution.Value)
+        Dim exec As New Execution(id_execution.Value)
         exec.Load()
 
         InitExecutionTransferControls(exec)
@@ -97,7 +97,7 @@ Partial Class Executions_Details_ncpp
         TransferStatusExecutionSend.StartTrackingOfNotificationStatus(exec.Execution_ID)
         TransferStatusWarrant.StartTrackingOfNotificationStatus(exec.Execution_ID)
 
-        Dim supervisionReq As New Entities.SupervisionRequest(exec.Execution_ID)
+        Dim supervisionReq As New SupervisionRequest(exec.Execution_ID)
         supervisionReq.Load()
 
         ' The feedback block is shown only when a supervision request exists for this execution.

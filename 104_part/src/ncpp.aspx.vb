@@ -154,15 +154,15 @@ Partial Public Class Executions_Details_ncpp
     Protected Sub InitPage()
         ' Each transfer control is tied to one notification type: supervision request, execution
         ' data, or warrant.
-        TransferStatusControl1.NotificationType = NotificationTypes.RequestForSupervision
+        TransferStatusControl1.NotificationType = NotificationTypes.SupervisionRequest
         TransferStatusControl1._ButtonText = Resources.GlobalResources.Request_for_Supervision
         TransferStatusControl1._ButtonWidth = New Unit(60, UnitType.Percentage)
 
-        TransferStatusExecutionSend.NotificationType = NotificationTypes.ExecutionSend
+        TransferStatusExecutionSend.NotificationType = NotificationTypes.ExecutionNotification
         TransferStatusExecutionSend._ButtonText = "Trimite poziţie de executare"
         TransferStatusExecutionSend._ButtonWidth = New Unit(100, UnitType.Percentage)
 
-        TransferStatusWarrant.NotificationType = NotificationTypes.SendWarrant
+        TransferStatusWarrant.NotificationType = NotificationTypes.WarrantTransfer
         TransferStatusWarrant._ButtonText = "Trimite mandatul"
         TransferStatusWarrant._ButtonWidth = New Unit(100, UnitType.Percentage)
 

@@ -488,7 +488,7 @@ Partial Class _controls_Executions_DossierObjectFrameworkRow
 
         Dim postBtn As Button = DirectCast(e.Item.FindControl("uxSearchResultButton"), Button)
 
-        postBtn.Text = Global.Resources.GlobalResources.Select
+        postBtn.Text = Global.Resources.GlobalResources._Select
 
 
     End Sub

@@ -10,7 +10,7 @@ using Microsoft.ApplicationBlocks.Data;
 /// This page lists user-management log entries from the current log table or from a monthly archive
 /// table, enriching each row with data parsed from its stored form data.
 /// </summary>
-public class AdminUsersEventLog : global::PageBase, System.Web.SessionState.IRequiresSessionState {
+public class AdminUsersEventLog : global::EcrisWseConnector.PageBase, System.Web.SessionState.IRequiresSessionState {
     /// <summary>
     /// TopMenu1 control.
     /// </summary>

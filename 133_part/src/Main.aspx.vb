@@ -9,7 +9,7 @@ Imports Microsoft.ApplicationBlocks.Data
 
 
 Public Class Main
-    Inherits ECRIS.Court.BusinessLogic.CommonPage
+    Inherits CommonPage
     Implements System.Web.SessionState.IRequiresSessionState
 
     Protected WithEvents messagesPlaceHolder As Global._controls_wcMessagePlaceholder
