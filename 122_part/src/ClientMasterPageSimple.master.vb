@@ -3,7 +3,7 @@ Imports log4net
 Imports System.Web.UI.WebControls
 Imports System.Web.UI.HtmlControls
 Imports ADODB
-Partial Class ClientMasterPageSimple
+Partial Public Class ClientMasterPageSimple
     Inherits PageBaseForSimpleMaster
     Protected WithEvents TopMenu1 As _controls_TopMenu
     Protected WithEvents ContentPlaceHolder1 As System.Web.UI.WebControls.ContentPlaceHolder

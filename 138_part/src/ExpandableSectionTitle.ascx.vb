@@ -81,6 +81,8 @@ Public Class _controls_Executions_ExpandableSectionTitle
             ' arrow.
             uxExpandableLink.Text = CStr(IIf(uxExpandableRegionHidden.Value = "show", _HideLinkText, _ShowLinkText))
             uxExpandStateImage.ImageUrl = CStr(IIf(uxExpandableRegionHidden.Value = "show", ResolveUrl("~/imagesNEW/arrow_up.gif"), ResolveUrl("~/imagesNEW/arrow_down.gif")))
+            ' A click switches the hidden field between "show" and "inv" and applies it to the section, the link and the arrow.
+            uxExpandableLink.Attributes("onclick") = String.Format("var h=document.getElementById('{0}'),v=h.value=='show'?'inv':'show';h.value=v;document.getElementById('{1}').className=v;this.innerHTML=v=='show'?'{2}':'{3}';document.getElementById('{4}').src=v=='show'?'{5}':'{6}';", HiddenRegionClientID, _dataSectionClientId, _HideLinkText, _ShowLinkText, ImageClientID, ResolveUrl("~/imagesNEW/arrow_up.gif"), ResolveUrl("~/imagesNEW/arrow_down.gif"))
         End If
     End Sub
     'End Page_... Methods
