@@ -1,0 +1,1 @@
+<%@ Application Inherits="GlobalApplication" Language="C#" %>

@@ -1,0 +1,46 @@
+#!/bin/bash
+# Starts the program: PostgreSQL and the SQL Server stand-in (stubs/sqlserver/db.sh, which creates
+# the databases from database/ when they are new), then fastcgi-mono-server4 behind lighttpd on
+# 127.0.0.1, serving the site root 048_ASP/src, and prints the address.
+# "scripts/start.sh stop" stops them. Runtime files (pids, socket, config, logs) go to .run/.
+# The port is 8090 unless PORT says otherwise.
+set -u
+cd "$(dirname "$0")/.."
+ROOT=$(pwd)
+RUN=$ROOT/.run
+SITE=$ROOT/048_ASP/src
+PORT=${PORT:-8090}
+export MONO_IOMAP=all
+
+stop() {
+  [ -f "$RUN/lighttpd.pid" ] && kill "$(cat "$RUN/lighttpd.pid")" 2>/dev/null
+  [ -f "$RUN/mono.pid" ] && kill "$(cat "$RUN/mono.pid")" 2>/dev/null
+  rm -f "$RUN/lighttpd.pid" "$RUN/mono.pid" "$RUN/mono.sock"
+  bash stubs/sqlserver/db.sh stop
+}
+
+if [ "${1:-}" = stop ]; then
+  stop
+  exit 0
+fi
+
+mkdir -p "$RUN"
+[ -f "$SITE/bin/App.dll" ] || dotnet build Courts.slnx -nologo -v q || exit 1
+bash stubs/sqlserver/db.sh start || exit 1
+
+# The database-object hashes Application_Start reads, made again when database/ changed.
+if [ ! -f "$SITE/dbobjects.dat" ] || [ -n "$(find database -name '*.sql' -newer "$SITE/dbobjects.dat")" ]; then
+  mcs -nologo -r:"$SITE/bin/ECRISCourtBusinessLogic.dll" -r:System.Data -r:System.Xml -out:"$RUN/dbobjects.exe" scripts/dbobjects.cs \
+    && MONO_PATH="$SITE/bin" mono "$RUN/dbobjects.exe" database "$SITE" || { stop; exit 1; }
+fi
+
+sed -e "s#@SITE@#$SITE#g" -e "s#@RUN@#$RUN#g" -e "s#@PORT@#$PORT#g" scripts/lighttpd.conf.in > "$RUN/lighttpd.conf"
+rm -f "$RUN/mono.sock"
+setsid fastcgi-mono-server4 /applications=/:"$SITE" /socket=unix:"$RUN/mono.sock" > "$RUN/mono.log" 2>&1 < /dev/null &
+echo $! > "$RUN/mono.pid"
+for i in $(seq 30); do [ -S "$RUN/mono.sock" ] && break; sleep 1; done
+lighttpd -f "$RUN/lighttpd.conf" || { stop; exit 1; }
+
+# The first request starts the application (Application_Start) and compiles the pages.
+python3 -c "import urllib.request as u; u.urlopen('http://127.0.0.1:$PORT/index.aspx', timeout=300)" 2>/dev/null
+echo "http://127.0.0.1:$PORT/"
