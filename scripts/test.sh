@@ -6,10 +6,9 @@ cd "$(dirname "$0")/.."
 export MONO_IOMAP=all
 ROOT=$(pwd)
 dotnet build Courts.slnx -nologo -v q || { echo "build failed"; echo "0 passed, 1 failed"; exit 1; }
-started=""
-if [ -x stubs/sqlserver/db.sh ] || [ -f stubs/sqlserver/db.sh ]; then
-  bash stubs/sqlserver/db.sh start && started="db"
-fi
+# The database stand-in and the site (the HTTP tests read the site at http://127.0.0.1:$PORT/).
+export PORT=${PORT:-8090}
+bash scripts/start.sh || { bash scripts/start.sh stop; echo "start failed"; echo "0 passed, 1 failed"; exit 1; }
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
 mkdir -p .run
 status=0
@@ -18,7 +17,7 @@ for dll in tests/*/bin/Debug/net48/*.Tests.dll; do
   name=$(basename "$dll" .dll)
   mono "$runner" "$dll" -noshadow -xml ".run/$name.xml" || status=1
 done
-[ -n "$started" ] && bash stubs/sqlserver/db.sh stop
+bash scripts/start.sh stop
 python3 - <<'PY'
 import glob, xml.etree.ElementTree as ET
 p = f = 0
