@@ -1,0 +1,1 @@
+<%@ Control Language="C#" Inherits="_controls_wcFMenu" AutoEventWireup="false" %>

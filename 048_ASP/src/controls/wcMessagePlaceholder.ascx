@@ -1,0 +1,2 @@
+<%@ Control Language="C#" Inherits="_controls_wcMessagePlaceholder" AutoEventWireup="false" %>
+<div id="divSystemMessages" runat="server"></div>
