@@ -44,9 +44,35 @@ Public Class WebTests
 
     <Fact>
     Public Sub MainPageShowsTheCounts()
-        Dim html As String = LogIn("admin").Html
-        Assert.Matches("uxAlertsCount""[^>]*>\d+</a>", html)
-        Assert.Matches("Documente de redactat: \d+, din care cu termenul depăşit: \d+", html)
+        ' A dossier of the first department, heard today, with a decision the administrator drafts.
+        Dim db As New System.Data.SqlClient.SqlConnection("Data Source=127.0.0.1,1433;Initial Catalog=ecris_cdms_2007;User ID=ecris;Password=ecris;Encrypt=False")
+        db.Open()
+        Dim cmd As New System.Data.SqlClient.SqlCommand(
+            "DECLARE @d int, @s int " &
+            "INSERT INTO Dosar (numar, numar_national, data, data_initiala, id_departament, id_tipcategoriecaz, id_tipstadiuprocesual, id_tipobiectdosar, obiectdosar, automat, data_repartizare, creator) " &
+            "SELECT 9999, '9999/' + CAST(id AS varchar) + '/' + CAST(YEAR(GETDATE()) AS varchar), GETDATE(), GETDATE(), 1, 1, 1, 1, N'contract de împrumut', 1, GETDATE(), 1 FROM Institutie WHERE curenta = 1 " &
+            "SET @d = SCOPE_IDENTITY() " &
+            "INSERT INTO Dosar_Registru_Unic (numar_national, an, id_dosar) VALUES (9999, YEAR(GETDATE()), @d) " &
+            "INSERT INTO Sedinta (data, id_complet, id_departament, ora) VALUES (CONVERT(datetime, CONVERT(varchar(10), GETDATE(), 120), 120), 1, 1, '09:00') " &
+            "SET @s = SCOPE_IDENTITY() " &
+            "INSERT INTO Sedinta_Dosar (id_sedinta, id_dosar) VALUES (@s, @d) " &
+            "INSERT INTO Document (id_dosar, id_departament, id_tipdocument, numar, numar_int, data, id_personal_redactare) " &
+            "SELECT @d, 1, 1, '1', 1, GETDATE(), id_personal FROM Personal WHERE utilizator = 'admin'", db)
+        cmd.ExecuteNonQuery()
+        Try
+            Dim html As String = LogIn("admin").Html
+            Assert.Matches("uxAlertsCount""[^>]*>0</a>", html)
+            Assert.Contains("Documente de redactat: 1, din care cu termenul depăşit: 0", html)
+            Assert.Matches("9999/\d+/" & Date.Today.Year, html)
+            Assert.Matches("contract de (î|&#238;)mprumut", html)
+        Finally
+            cmd.CommandText = "DELETE FROM Document WHERE id_dosar IN (SELECT id_dosar FROM Dosar WHERE numar = 9999) " &
+                "DELETE FROM Sedinta_Dosar WHERE id_dosar IN (SELECT id_dosar FROM Dosar WHERE numar = 9999) " &
+                "DELETE FROM Sedinta WHERE id_sedinta NOT IN (SELECT id_sedinta FROM Sedinta_Dosar) " &
+                "DELETE FROM Dosar_Registru_Unic WHERE numar_national = 9999 DELETE FROM Dosar WHERE numar = 9999"
+            cmd.ExecuteNonQuery()
+            db.Close()
+        End Try
     End Sub
 
     <Fact>
