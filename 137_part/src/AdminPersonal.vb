@@ -13,6 +13,7 @@ Public Class AdminPersonal
     Protected WithEvents btnSearch As Global.ECRIS.Court.Controls.CourtButton
     Protected WithEvents grdPersonal As Global.EcrisControl.CourtsGridView
     Protected WithEvents frmPersonal As Global.System.Web.UI.HtmlControls.HtmlForm
+    Protected WithEvents phCampuri As Global.System.Web.UI.WebControls.PlaceHolder
 
     Protected id_persoana_crt
     Protected rc, fr, nidx, oidx, lc, lv
@@ -64,6 +65,7 @@ Public Class AdminPersonal
         If (IsNull(id_functie) Or id_functie = "") Then id_functie = 0
 
         btnModify.OnClientClick = "modifica(this.form," & id_persoana_crt & ");"
+        phCampuri.SetRenderMethodDelegate(AddressOf ScrieCampuri)
 
         If id_persoana_crt <> 0 And (actiune = "cauta" Or actiune = "") Then
             str_sql = "SELECT nume, prenume,id_departament,utilizator,camera,telefon,activ,id_functie " & _
@@ -363,6 +365,29 @@ Public Class AdminPersonal
 
         Return (eroare_nr = 0)
     End Function
+
+    ' The form's fields, written at phCampuri as the markup wrote them inline (the titles and the lists write into the response).
+    Private Sub ScrieCampuri(ByVal w As HtmlTextWriter, ByVal container As Control)
+        Dim camp = Sub(c As CTitlu_Camp_Form, titlu As String, name As String, value As Object, tip As String)
+                       w.Write("<tr><td>") : If c Is Nothing Then w.Write(titlu) Else c.Scrie()
+                       w.Write("</td><td><input type=""" & tip & """ name=""" & name & """ value=""" & Inloc(value) & """ /></td></tr>")
+                   End Sub
+        combo = New CCombo(Me)
+        w.Write("<input type=""hidden"" name=""actiune"" /><input type=""hidden"" name=""id_persoana_crt"" /><table>")
+        camp(c_nume, "", "nume", nume, "text")
+        camp(c_prenume, "", "prenume", prenume, "text")
+        w.Write("<tr><td>") : c_departament.Scrie() : w.Write("</td><td>")
+        combo.FillCombo("id_departament", "SELECT id_departament, nume FROM v_Departament WITH(NOLOCK) ORDER BY nume", id_departament)
+        w.Write("</td></tr>")
+        camp(c_username, "", "utilizator", utilizator, "text")
+        camp(c_parola, "", "parola", "", "password")
+        camp(c_cf_parola, "", "cf_parola", "", "password")
+        camp(Nothing, "Cameră", "camera", camera, "text")
+        camp(Nothing, "Telefon", "telefon", telefon, "text")
+        w.Write("<tr><td>") : c_functie.Scrie() : w.Write("</td><td>")
+        combo.FillCombo("id_functie", "SELECT id_functie, nume FROM v_L_Functie WITH(NOLOCK) ORDER BY nume", id_functie)
+        w.Write("</td></tr><tr><td>Activ</td><td><input type=""checkbox"" name=""activ""" & IIf(activ = "on", " checked", "") & " /></td></tr></table>")
+    End Sub
 
 
 End Class

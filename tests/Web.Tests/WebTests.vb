@@ -112,6 +112,35 @@ Public Class WebTests
     End Sub
 
     <Fact>
+    Public Sub AdministratorAddsAndModifiesAUser()
+        ' The staff administration (137): the list, a person added through the form, loaded and
+        ' given another password; the user logs in with it.
+        Dim b As Browser = LogIn("admin", page:="admin/index.aspx")
+        Assert.EndsWith("/admin/personal.aspx", b.Url)
+        Assert.Contains(">Ionescu Maria</a></td><td>grefier</td>", b.Html)
+        Dim fields() As String = {"nume", "Test", "prenume", "Ana", "id_departament", "1", "utilizator", "test137", "id_functie", "3", "activ", "on", "parola", "p1"}
+        Try
+            b.Post("btnAdd", fields.Concat({"cf_parola", "p2", "actiune", "adauga"}).ToArray())
+            Assert.Contains("Sunt diferenţe între câmpul PAROLĂ şi câmpul CONFIRMARE PAROLĂ.", b.Html)
+            b.Post("btnAdd", fields.Concat({"cf_parola", "p1", "actiune", "adauga"}).ToArray())
+            Assert.Contains("Persoana a fost adăugată.", b.Html)
+            Dim id As String = Regex.Match(b.Get("admin/personal.aspx"), "id_persoana_crt=(\d+)"">Test Ana</a>").Groups(1).Value
+            Assert.Contains("name=""utilizator"" value=""test137""", b.Get("admin/personal.aspx?id_persoana_crt=" & id))
+            fields(13) = "p3"
+            b.Post("btnModify", fields.Concat({"cf_parola", "p3", "actiune", "modifica", "id_persoana_crt", id}).ToArray())
+            Assert.Contains("Informaţiile despre persoană au fost modificate.", b.Html)
+            Assert.EndsWith("/index.aspx", LogIn("test137", "p1").Url)
+            Assert.EndsWith("/main.aspx", LogIn("test137", "p3").Url)
+        Finally
+            Using db As New System.Data.SqlClient.SqlConnection("Data Source=127.0.0.1,1433;Initial Catalog=ecris_cdms_2007;User ID=ecris;Password=ecris;Encrypt=False")
+                db.Open()
+                Dim cmd As New System.Data.SqlClient.SqlCommand("DELETE FROM Sesiune WHERE id_personal IN (SELECT id_personal FROM Personal WHERE utilizator = 'test137') DELETE FROM Personal WHERE utilizator = 'test137'", db)
+                cmd.ExecuteNonQuery()
+            End Using
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ErrorPageShowsTheMessageEncoded()
         Assert.Contains("<span id=""lblEroare"">Mesaj &amp; test</span>", New Browser().Get("error.aspx?e=Mesaj+%26+test"))
     End Sub
