@@ -1,6 +1,9 @@
 Imports System.Data
 Imports System.Data.SqlClient
 
+' The tests share one site and one database: they run one after another.
+<Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
+
 ' The tests' own reads and writes in the courts database (through the SQL Server stand-in): the
 ' data a job starts from, what it left, and the cleaning after.
 Public Module Db
