@@ -10,10 +10,10 @@ Partial Class lib_GetEvaluationReport
     Dim RequestGUID As Guid
 
     Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        If (Not (Request.Params("GUID")) Is Nothing AndAlso Not String.IsNullOrEmpty(Request.Params("GUID").ToString())) Then
+        If (Not (Request.Params("RequestGUID")) Is Nothing AndAlso Not String.IsNullOrEmpty(Request.Params("RequestGUID").ToString())) Then
             ' If GUID is missing or unparsable, RequestGUID keeps its default value and Render
             ' still queries with it.
-            Guid.TryParse(Request.Params("GUID").ToString(), RequestGUID)
+            Guid.TryParse(Request.Params("RequestGUID").ToString(), RequestGUID)
 
         End If
 

@@ -36,8 +36,10 @@ Partial Public Class SolutionsFromOtherCourts
     End Property
 #End Region
    Public cmb_y As Combo_Tree_Dinamic
+   Protected WithEvents phCampuri As System.Web.UI.WebControls.PlaceHolder
    Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)
       cmb_y = New Combo_Tree_Dinamic(Me)
+      phCampuri.SetRenderMethodDelegate(AddressOf ScrieCampuri)
       MyBase.OnLoad(e)
       divTitle.InnerText = Resources.GlobalResources.Solutions_from_other_Courts
       ' Cleared on every request so a message shows only for the request that set it.
@@ -48,6 +50,16 @@ Partial Public Class SolutionsFromOtherCourts
       End If
    End Sub
 #Region "Methods"
+    ' The filter fields the search reads from the form: the session date, the decision type and
+    ' the source court.
+    Private Sub ScrieCampuri(ByVal w As System.Web.UI.HtmlTextWriter, ByVal container As System.Web.UI.Control)
+        w.Write("Data şedinţei: <input name=""data_dosar_ziua"" size=""2"" value=""" & data_dosar_ziua & """ />/<input name=""data_dosar_luna"" size=""2"" value=""" & data_dosar_luna & """ />/<input name=""data_dosar_anul"" size=""4"" value=""" & data_dosar_anul & """ /> Soluţia: ")
+        cmb_y.nume = "id_tip_decizie" : cmb_y.tabela = "v_N_TipDecizie" : cmb_y.latime = 400 : cmb_y.valoare_cheie_selectata = id_tip_decizie
+        cmb_y.Create()
+        w.Write(" Instanţa: ")
+        comboSursa = New CComboActiv(Me)
+        comboSursa.FillCombo("id_inst_sursa", "SELECT id, nume, CAST(1 AS bit) AS activ FROM v_Institutie ORDER BY nume", id_inst_sursa)
+    End Sub
     Protected Sub InitGrid()
         whereParameters = New List(Of SqlParameter)
         SetWhereContent()

@@ -1,0 +1,61 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+' The hearing pages (issue 11), run as a user does them over HTTP: a hearing's summary and
+' result, the court fees, the hearing list print, the document editor, the summons print, the
+' solutions from other courts, the alerts, the mail queue, the forgotten dossiers and the
+' evaluation reports. Each test brings its own dossier (numbers 1100..1199) and cleans up.
+Public Class HearingsTests
+
+    Private Shared Function LogIn(ByVal user As String) As Browser
+        Dim b As New Browser()
+        b.Get("index.aspx")
+        b.Post("btnLogin", "utilizator", user, "parola", user)
+        Return b
+    End Function
+
+    <Fact>
+    Public Sub EvaluationReportIsStreamedByItsRequest()
+        ' The report a probation service answered with, as InteractionProbation links it.
+        Dim guid As Guid = System.Guid.NewGuid()
+        Db.Exec("INSERT INTO EvaluationRequests (RequestGUID, DosarID, SolutionID, Report, Status) VALUES ('" & guid.ToString() & "', 0, 42, 0x0102FF, 4)")
+        Try
+            Dim b As New Browser()
+            b.Get("lib/GetEvaluationReport.aspx?RequestGUID=" & guid.ToString())
+            Assert.Equal(New Byte() {1, 2, 255}, b.Bytes)
+            Assert.Contains("filename=ReferatDeEvaluare_000042.doc", b.Headers("content-disposition"))
+            Assert.Contains("File not found!", b.Get("lib/GetEvaluationReport.aspx?RequestGUID=" & System.Guid.NewGuid().ToString()))
+        Finally
+            Db.Exec("DELETE FROM EvaluationRequests WHERE RequestGUID = '" & guid.ToString() & "'")
+        End Try
+    End Sub
+
+    ' The name a server control posts under (inside the master page's naming containers).
+    Private Shared Function FieldName(ByVal html As String, ByVal id As String) As String
+        Return Regex.Match(html, "name=""([^""]*\$" & id & ")""").Groups(1).Value
+    End Function
+
+    <Fact>
+    Public Sub SolutionsFromOtherCourtsAreListedAndSearched()
+        ' Two solutions another court sent: the list shows both, the search by the session date,
+        ' the decision type, the court and the number keeps one.
+        Db.Exec("INSERT INTO Institutie (id, nume) VALUES (9111, N'Judecătoria Test 1111')")
+        Db.Exec("INSERT INTO SolutionsFromOtherCourts (source_numar_national, source_institute_id, source_session_date, source_solution_type_id, source_solution_document_number, d_numar_national) VALUES " &
+                "('1111/9111/2024', 9111, '20240305', 2, 'H-1111', '1111/2/2024'), ('1112/9111/2024', 9111, '20240306', 3, 'H-1112', '1112/2/2024')")
+        Try
+            Dim b As Browser = LogIn("admin")
+            b.Get("solutionsfromothercourts.aspx")
+            Assert.Contains("Judecătoria Test 1111", b.Html)
+            Assert.Contains("H-1111", b.Html)
+            Assert.Contains("H-1112", b.Html)
+            b.Post(FieldName(b.Html, "butCauta"), FieldName(b.Html, "numar_national"), "1112/9111/2024", "data_dosar_ziua", "6", "data_dosar_luna", "3", "data_dosar_anul", "2024", "id_tip_decizie", "3", "id_inst_sursa", "9111")
+            Assert.Contains("H-1112", b.Html)
+            Assert.DoesNotContain("H-1111", b.Html)
+            ' Another decision type finds nothing.
+            b.Post(FieldName(b.Html, "butCauta"), "id_tip_decizie", "2")
+            Assert.DoesNotContain("H-1112", b.Html)
+        Finally
+            Db.Exec("DELETE FROM SolutionsFromOtherCourts WHERE source_institute_id = 9111 DELETE FROM Institutie WHERE id = 9111")
+        End Try
+    End Sub
+End Class
