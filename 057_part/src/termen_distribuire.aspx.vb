@@ -15,6 +15,7 @@ Partial Public Class AdminTermenDistribuire
     Protected c_nume As CTitlu_Camp_Form
     Protected c_zile_start As CTitlu_Camp_Form
     Protected c_zile_stop As CTitlu_Camp_Form
+    Protected WithEvents phCampuri As Global.System.Web.UI.WebControls.PlaceHolder
 
     Protected Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         rs = New CSQL_sql(Me.Page)
@@ -39,6 +40,7 @@ Partial Public Class AdminTermenDistribuire
         End If
 
         nume = GetParamValue("nume")
+        phCampuri.SetRenderMethodDelegate(AddressOf ScrieCampuri)
         Try
             ' The stored record is loaded only when no action is pending. On a button postback,
             ' the posted values are kept so they can be validated and saved.
@@ -257,5 +259,18 @@ Partial Public Class AdminTermenDistribuire
         End If
         Return blnValidate
     End Function
+
+    ' The form's fields, written at phCampuri as the markup wrote them inline (the titles write into the response).
+    Private Sub ScrieCampuri(ByVal w As HtmlTextWriter, ByVal container As Control)
+        Dim camp = Sub(c As CTitlu_Camp_Form, name As String, value As Object)
+                       w.Write("<tr><td>") : c.Scrie()
+                       w.Write("</td><td><input type=""text"" name=""" & name & """ value=""" & Inloc(value) & """ /></td></tr>")
+                   End Sub
+        w.Write("<input type=""hidden"" name=""actiune"" /><input type=""hidden"" name=""id_tiptermen"" value=""" & id_tiptermen & """ /><table>")
+        camp(c_nume, "nume", nume)
+        camp(c_zile_start, "zile_start", zile_start)
+        camp(c_zile_stop, "zile_stop", zile_stop)
+        w.Write("</table>")
+    End Sub
 
 End Class
