@@ -1,0 +1,136 @@
+Imports System.Data
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+' The data the executions' tests (issue 16) start from: penal dossiers numbered 1600-1699 of the
+' first department, each with a party and a solution given in a hearing, and the executions made
+' of them; Clean removes them all.
+Public Module ExecutionsData
+    Public Const P As String = "ctl00$ContentPlaceHolder1$"
+
+    Public Function LogIn(Optional ByVal user As String = "admin") As Browser
+        Dim b As New Browser()
+        b.Get("index.aspx")
+        b.Post("btnLogin", "utilizator", user, "parola", user)
+        Return b
+    End Function
+
+    ' A dossier numar/2/2024 of the matter (2 penal) with the party "Popescu Ion" and a decision
+    ' (Hotărâre nr. 55 of 05/03/2024) given in its hearing; returns its id.
+    Public Function Dossier(ByVal numar As Integer, Optional ByVal matter As Integer = 2) As Long
+        Return CLng(Db.Scalar(
+            "DECLARE @d bigint, @s bigint, @doc bigint " &
+            "INSERT INTO Dosar (numar, numar_national, data, data_initiala, id_departament, id_tipcategoriecaz, id_tipstadiuprocesual, id_tipobiectdosar, obiectdosar, creator) " &
+            "VALUES (" & numar & ", '" & numar & "/2/2024', '2024-01-10', '2024-01-10', 1, " & matter & ", 1, 2, N'furt calificat', 1) " &
+            "SET @d = SCOPE_IDENTITY() " &
+            "INSERT INTO Parte (id_dosar, nume) VALUES (@d, N'Popescu Ion') " &
+            "INSERT INTO Sedinta (data, id_complet, id_departament) VALUES ('2024-03-05', 1, 1) " &
+            "SET @s = SCOPE_IDENTITY() " &
+            "INSERT INTO Sedinta_Dosar (id_sedinta, id_dosar) VALUES (@s, @d) " &
+            "INSERT INTO Document (id_dosar, id_departament, id_tipdocument, numar, data) VALUES (@d, 1, 1, '55', '2024-03-05') " &
+            "SET @doc = SCOPE_IDENTITY() " &
+            "INSERT INTO Sedinta_Dosar_Document (id_sedinta, id_dosar, id_document) VALUES (@s, @d, @doc) " &
+            "SELECT @d"))
+    End Function
+
+    ' An execution numbered number of the dossier's decision, made as the creation page makes it.
+    Public Function Execution(ByVal id_dosar As Long, ByVal number As Integer) As Long
+        Return CLng(Db.Scalar(
+            "DECLARE @id bigint, @sdd bigint, @p bigint " &
+            "SELECT @sdd = id_sedinta_dosar_document FROM Sedinta_Dosar_Document WHERE id_dosar = " & id_dosar & " " &
+            "SELECT @p = id_parte FROM Parte WHERE id_dosar = " & id_dosar & " " &
+            "EXEC Executions_Penal_Create " & id_dosar & ", " & number & ", 1, @sdd, @p, '', 1, 1, @id OUTPUT " &
+            "SELECT @id"))
+    End Function
+
+    Public Sub Clean()
+        Const dossiers As String = "(SELECT id_dosar FROM Dosar WHERE numar BETWEEN 1600 AND 1699)"
+        Const executions As String = "(SELECT id_execution FROM Executions_Penal WHERE Dossier_ID IN " & dossiers & ")"
+        Db.Exec("DELETE FROM Executions_Penal_Alerts WHERE ExecutionID IN " & executions & " " &
+                "DELETE FROM Executions_Penal_SupervisionRequest WHERE ID IN " & executions & " " &
+                "DELETE FROM Executions_Penal_ObjectDetails WHERE ExecutionObjectID IN (SELECT id FROM Executions_Penal_Objects WHERE Execution_ID IN " & executions & ") " &
+                "DELETE FROM Executions_Penal_Objects WHERE Execution_ID IN " & executions & " " &
+                "DELETE FROM Executions_Penal WHERE id_execution IN " & executions & " " &
+                "DELETE FROM Sedinta_Dosar_Document WHERE id_dosar IN " & dossiers & " " &
+                "DELETE FROM Document WHERE id_dosar IN " & dossiers & " " &
+                "DELETE FROM Sedinta WHERE id_sedinta IN (SELECT id_sedinta FROM Sedinta_Dosar WHERE id_dosar IN " & dossiers & ") " &
+                "DELETE FROM Sedinta_Dosar WHERE id_dosar IN " & dossiers & " " &
+                "DELETE FROM Parte WHERE id_dosar IN " & dossiers & " " &
+                "DELETE FROM Dosar WHERE numar BETWEEN 1600 AND 1699")
+    End Sub
+End Module
+
+' Page 123 (Executions_CreateSearch.aspx): an execution created from a dossier's decision, the
+' number it is given, and the search of the executions.
+Public Class ExecutionsCreateSearchTests
+    Implements IDisposable
+
+    Public Sub New()
+        Clean()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Clean()
+    End Sub
+
+    ' The dossier's data loaded by its number, the decision chosen, the execution created.
+    Private Shared Function Prepare(ByVal b As Browser, ByVal number As String) As Browser
+        b.Get("Executions_CreateSearch.aspx")
+        b.Post(P & "uxGetDossierData", P & "uxDossierNumber", number)
+        b.PostBack(P & "uxDocumentsList", "", P & "uxDocumentsList", Regex.Match(b.Html, "<option value=""(\d+)"">Hotăr").Groups(1).Value)
+        Return b
+    End Function
+
+    <Fact>
+    Public Sub ExecutionIsCreatedFromTheDecisionOfADossier()
+        Dim id_dosar As Long = Dossier(1601)
+        Dim b As Browser = Prepare(LogIn(), "1601/2/2024")
+        Assert.Contains(">Popescu Ion</option>", b.Html)
+        Assert.Matches("uxExecutionNumberAutoValueLabel"">1<", b.Html)
+        b.Post(P & "uxCreateButton", "actiune", "adauga", P & "uxPersonList", Regex.Match(b.Html, "<option value=""(\d+)"">Popescu Ion").Groups(1).Value)
+        Dim row As DataRow = Db.Table("SELECT id_execution, ExecutionNumber, ExecutionNumberYear, RegistryBook_ID, Person_FullName, DocumentNumber, IsNCPP FROM Executions_Penal WHERE Dossier_ID = " & id_dosar).Rows(0)
+        Assert.EndsWith("/Executions_Details_ncpp.aspx?id_execution=" & row("id_execution").ToString(), b.Url)
+        Assert.Equal("1|2024|1|Popescu Ion|55|True", String.Join("|", row("ExecutionNumber"), row("ExecutionNumberYear"), row("RegistryBook_ID"), row("Person_FullName"), row("DocumentNumber"), row("IsNCPP")))
+        ' The dossier's object is the execution's main object.
+        Assert.Equal(1, CInt(Db.Scalar("SELECT COUNT(*) FROM Executions_Penal_Objects WHERE IsMainDossierObject = 1 AND TipObject_ID = 2 AND Execution_ID = " & row("id_execution").ToString())))
+    End Sub
+
+    <Fact>
+    Public Sub TheNextNumberFillsAGapAndAUsedNumberIsRefused()
+        Dim id_dosar As Long = Dossier(1602)
+        Execution(id_dosar, 1) : Execution(id_dosar, 2) : Execution(id_dosar, 4)
+        Dim b As Browser = Prepare(LogIn(), "1602/2/2024")
+        Assert.Matches("uxExecutionNumberAutoValueLabel"">3<", b.Html)
+        b.Post(P & "uxCreateButton", "actiune", "adauga", P & "uxPersonList", Regex.Match(b.Html, "<option value=""(\d+)"">Popescu Ion").Groups(1).Value,
+               P & "ExecutionNumber", "uxExecutionNumberManualRadio", P & "uxExecutionNumberManualValueTextBox", "2")
+        Assert.Contains("Numărul executării este incorect.", b.Html)
+        Assert.Equal(3, CInt(Db.Scalar("SELECT COUNT(*) FROM Executions_Penal WHERE Dossier_ID = " & id_dosar)))
+    End Sub
+
+    <Fact>
+    Public Sub OnlyAPenalDossierOfTheDepartmentIsLoaded()
+        Dossier(1603, matter:=1)
+        Dim b As Browser = LogIn()
+        b.Get("Executions_CreateSearch.aspx")
+        b.Post(P & "uxGetDossierData", P & "uxDossierNumber", "1603/2/2024")
+        Assert.Contains("Numărul dosarului este incorect.", b.Html)
+        Assert.DoesNotContain(">Popescu Ion</option>", b.Html)
+    End Sub
+
+    <Fact>
+    Public Sub ExecutionsAreFoundByDossierAndByNumber()
+        Execution(Dossier(1604), 7)
+        Execution(Dossier(1605), 8)
+        Dim b As Browser = LogIn()
+        b.Get("Executions_CreateSearch.aspx")
+        b.Post(P & "uxSearchButton", "actiune", "cauta", P & "uxSearchDossierNumber", "1604/2/2024")
+        Assert.Contains(">1604/2/2024</a>", b.Html)
+        Assert.DoesNotContain(">1605/2/2024</a>", b.Html)
+        b.Post(P & "uxSearchButton", "actiune", "cauta", P & "uxSearchDossierNumber", "", P & "uxSearchExecutionNumber", "8/2024")
+        Assert.Contains(">1605/2/2024</a>", b.Html)
+        Assert.DoesNotContain(">1604/2/2024</a>", b.Html)
+        b.Post(P & "uxDisplayFullListButton")
+        Assert.Contains(">1604/2/2024</a>", b.Html)
+        Assert.Contains(">1605/2/2024</a>", b.Html)
+    End Sub
+End Class
