@@ -67,3 +67,71 @@ BEGIN
     RETURN 0
 END
 GO
+
+-- The files attached to a document (attachments.aspx, 032).
+CREATE TABLE Attachment (
+    AttachmentId bigint IDENTITY(1,1) PRIMARY KEY,
+    DocumentId bigint NOT NULL,
+    AttachmentName nvarchar(255) NOT NULL,
+    Extension varchar(20) NULL,
+    MimeType varchar(100) NULL,
+    AttachmentSize bigint NOT NULL,
+    AttachmentContent varbinary(max) NOT NULL,
+    Description nvarchar(255) NULL,
+    DateCreated datetime NOT NULL DEFAULT GETDATE()
+)
+GO
+CREATE VIEW v_Attachment AS
+SELECT AttachmentId, DocumentId, AttachmentName, Extension, MimeType, AttachmentSize, AttachmentContent, Description, DateCreated
+FROM Attachment
+GO
+CREATE PROCEDURE InsertAttachment
+    @AttachmentName nvarchar(255),
+    @Extension varchar(20),
+    @MimeType varchar(100),
+    @AttachmentSize bigint,
+    @AttachmentContent varbinary(max),
+    @Description nvarchar(255),
+    @DocumentId bigint
+AS
+BEGIN
+    SET NOCOUNT ON
+    INSERT INTO Attachment (DocumentId, AttachmentName, Extension, MimeType, AttachmentSize, AttachmentContent, Description)
+    VALUES (@DocumentId, @AttachmentName, @Extension, @MimeType, @AttachmentSize, @AttachmentContent, @Description)
+END
+GO
+CREATE PROCEDURE DeleteAttachment
+    @AttachmentId bigint
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM Attachment WHERE AttachmentId = @AttachmentId
+END
+GO
+
+-- The e-mails sent for a document (dosar_istoric_mail.aspx, 124): a batch (MailSending) per
+-- sending, by a user, and its recipients (MailSendingDetail) with their status and answer.
+CREATE TABLE MailSending (
+    id_mailsending int IDENTITY(1,1) PRIMARY KEY,
+    id_dosar bigint NOT NULL,
+    id_document bigint NOT NULL,
+    id_utilizator int NOT NULL,
+    data_creare datetime NOT NULL DEFAULT GETDATE()
+)
+GO
+CREATE VIEW v_MailSending AS
+SELECT m.id_mailsending, m.id_dosar, m.id_document, m.id_utilizator, m.data_creare, p.nume + ' ' + p.prenume AS utilizator
+FROM MailSending m LEFT OUTER JOIN Personal p ON p.id_personal = m.id_utilizator
+GO
+CREATE TABLE MailSendingDetail (
+    id_mailsendingdetail int IDENTITY(1,1) PRIMARY KEY,
+    id_mailsending int NOT NULL,
+    adrese_email varchar(1000) NOT NULL,
+    data_trimitere datetime NULL,
+    status nvarchar(100) NULL,
+    data_raspuns datetime NULL
+)
+GO
+CREATE VIEW v_MailSendingDetail AS
+SELECT id_mailsendingdetail, id_mailsending, adrese_email, data_trimitere, status, data_raspuns FROM MailSendingDetail
+GO

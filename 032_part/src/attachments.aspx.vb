@@ -45,6 +45,15 @@ Partial Public Class Attachments
             Response.Redirect(Session("url"))
         End If
 
+        ' The grid's file links (aid) download the attachment.
+        If Request("aid") IsNot Nothing Then
+            Dim r As DataRow = New EcrisWseConnector.Attachment().GetAttachFile(CLng(Request("aid"))).Tables(0).Rows(0)
+            Response.ContentType = r("MimeType").ToString()
+            Response.AddHeader("Content-Disposition", "attachment; filename=" & r("AttachmentName").ToString())
+            Response.BinaryWrite(CType(r("AttachmentContent"), Byte()))
+            Response.End()
+        End If
+
         Initialize()
 
         Binding()
@@ -95,7 +104,7 @@ Partial Public Class Attachments
         _attachment.Extension = Path.GetExtension(file1.FileName)
 
         If (file1.InputStream.CanRead) Then
-            ReDim _attachment.AttachmentContent(_attachment.AttachmentSize)
+            ReDim _attachment.AttachmentContent(_attachment.AttachmentSize - 1)
             file1.InputStream.Read(_attachment.AttachmentContent, 0, _attachment.AttachmentSize)
         End If
     End Sub

@@ -12,6 +12,7 @@ Public Class dosar_istoric_mail
     Protected WithEvents btnSearch As System.Web.UI.WebControls.Button
     Protected WithEvents grdMail As EcrisControl.NewCourtGridView
     Protected WithEvents grdDetail As EcrisControl.NewCourtGridView
+    Protected WithEvents phCampuri As System.Web.UI.WebControls.PlaceHolder
     Protected gb As EcrisControl.GridBinder
     Protected gbDetail As EcrisControl.GridBinder
     Private components As System.ComponentModel.Container
@@ -75,7 +76,13 @@ Public Class dosar_istoric_mail
         If sDate.ToStr() = "" AndAlso Me.actiune.Length > 0 Then
             sDate.InitStr(DateTime.Now.ToString())
         End If
+        phCampuri.SetRenderMethodDelegate(AddressOf ScrieCampuri)
+    End Sub
 
+    ' The title with the dossier's number and the date filter, as the markup wrote them inline.
+    Private Sub ScrieCampuri(ByVal w As HtmlTextWriter, ByVal container As Control)
+        myTitle.Link("Istoric e-mail")
+        w.Write("Data: ") : sDate.Write("dt")
     End Sub
     Protected Sub btnSearch_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         ' Searching, paging and sorting clear the chosen batch, so the detail grid never shows a

@@ -177,6 +177,9 @@ sealed class Sql
         }
     }
 
+    // A number where a datetime is expected counts days from 1900-01-01 (DATEDIFF(d, 0, x)).
+    string DateArg(ScalarExpression x) => x is IntegerLiteral ? "(timestamp '1900-01-01' + " + E(x) + " * interval '1 day')" : E(x);
+
     static string PartName(ScalarExpression e) => e is ColumnReferenceExpression c ? Lit(c.MultiPartIdentifier.Identifiers[^1].Value) : e is Literal l ? Lit(l.Value) : null;
 
     string Func(FunctionCall f)
@@ -202,8 +205,8 @@ sealed class Sql
             case "ISNULL": return "public.isnull(" + Args() + ")";
             case "GETDATE": case "SYSDATETIME": case "CURRENT_TIMESTAMP": return "public.getdate()";
             case "GETUTCDATE": case "SYSUTCDATETIME": return "(statement_timestamp() AT TIME ZONE 'UTC')::timestamp(3)";
-            case "DATEADD": return "public.dateadd(" + PartName(a[0]) + ", " + E(a[1]) + ", " + E(a[2]) + ")";
-            case "DATEDIFF": return "public.datediff(" + PartName(a[0]) + ", " + E(a[1]) + ", " + E(a[2]) + ")";
+            case "DATEADD": return "public.dateadd(" + PartName(a[0]) + ", " + E(a[1]) + ", " + DateArg(a[2]) + ")";
+            case "DATEDIFF": return "public.datediff(" + PartName(a[0]) + ", " + DateArg(a[1]) + ", " + DateArg(a[2]) + ")";
             case "DATEPART": return "public.datepart(" + PartName(a[0]) + ", " + E(a[1]) + ", " + sc.DateFirst + ")";
             case "DATENAME": return "public.datename(" + PartName(a[0]) + ", " + E(a[1]) + ")";
             case "YEAR": case "MONTH": case "DAY": return "public.datepart('" + name.ToLowerInvariant() + "', " + E(a[0]) + ")";

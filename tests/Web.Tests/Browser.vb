@@ -115,6 +115,8 @@ Public Class Browser
         Dim request As HttpWebRequest = CType(WebRequest.Create(address), HttpWebRequest)
         request.CookieContainer = cookies
         request.AllowAutoRedirect = True
+        ' As a browser does, the page last read is the referrer of the next request.
+        If Url IsNot Nothing Then request.Referer = Url
         request.Timeout = 300000
         If body IsNot Nothing Then
             request.Method = "POST"

@@ -29,7 +29,10 @@ Public Class PartiDocumenteTests
     ' Everything the tests of this group made, by dossier number.
     Private Shared Sub Clean(ByVal numar As Integer)
         Dim d As String = "(SELECT id_dosar FROM Dosar WHERE numar = " & numar & ")"
-        Db.Exec("DELETE FROM Department_Movement WHERE id_dosar IN " & d & " DELETE FROM Dosar WHERE numar = " & numar)
+        Db.Exec("DELETE FROM Department_Movement WHERE id_dosar IN " & d &
+                " DELETE FROM Attachment WHERE DocumentId IN (SELECT id_document FROM Document WHERE id_dosar IN " & d & ")" &
+                " DELETE FROM MailSendingDetail WHERE id_mailsending IN (SELECT id_mailsending FROM MailSending WHERE id_dosar IN " & d & ")" &
+                " DELETE FROM MailSending WHERE id_dosar IN " & d & " DELETE FROM Document WHERE id_dosar IN " & d & " DELETE FROM Dosar WHERE numar = " & numar)
     End Sub
 
     <Fact>
@@ -62,6 +65,65 @@ Public Class PartiDocumenteTests
             Assert.DoesNotContain("<td>06/03/2024</td>", b.Html)
         Finally
             Clean(9101)
+        End Try
+    End Sub
+
+    ' A document of the dossier, of type 3 (an incoming claim) unless told; its id.
+    Private Shared Function NewDocument(ByVal dosar As Long, Optional ByVal tip As Integer = 3) As Long
+        Return CLng(Db.Scalar("INSERT INTO Document (id_dosar, id_departament, id_tipdocument, numar, data) VALUES (" & dosar & ", 1, " & tip & ", '1', GETDATE()) SELECT SCOPE_IDENTITY()"))
+    End Function
+
+    <Fact>
+    Public Sub AttachmentIsUploadedDownloadedAndDeleted()
+        ' attachments.aspx (032): only the file types of the AllowFileType setting are taken; the file
+        ' comes back whole from its link, and the delete button removes it.
+        Dim d As Long = NewDossier(9102)
+        Dim doc As Long = NewDocument(d)
+        Try
+            Dim b As Browser = LogIn("admin")
+            b.Get("attachments.aspx?did=" & doc & "&id_dosar=" & d)
+            Dim p As String = "ctl00$ContentPlaceHolder1$"
+            b.Upload(p & "btnUpload", p & "uxFileUpload", "nota.exe", {1, 2, 3}, p & "txtDescription", "program")
+            Assert.Contains("Tipuri de fişiere permise: pdf, doc, docx, rtf, txt, jpg, tif", b.Html)
+            Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Attachment WHERE DocumentId = " & doc)))
+            b.Upload(p & "btnUpload", p & "uxFileUpload", "nota.txt", System.Text.Encoding.UTF8.GetBytes("nota de şedinţă"), p & "txtDescription", "nota grefierului")
+            Dim link As String = WebUtility.HtmlDecode(Regex.Match(b.Html, "href=""(attachments\.aspx\?did=\d+&amp;aid=\d+)"">nota\.txt</a>").Groups(1).Value)
+            Assert.Contains("<td>nota grefierului</td>", b.Html)
+            Dim page As String = b.Url
+            b.Get(link)
+            Assert.Equal("nota de şedinţă", System.Text.Encoding.UTF8.GetString(b.Bytes))
+            b.Get(page)
+            b.Post(p & "CourtsGridView1$ctl02$btnDelete")
+            Assert.Equal(200, b.Status)
+            Assert.DoesNotContain("nota.txt", b.Html)
+            Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Attachment WHERE DocumentId = " & doc)))
+        Finally
+            Clean(9102)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub MailHistoryShowsTheBatchesAndTheirRecipients()
+        ' dosar_istoric_mail.aspx (124): a document's e-mail batches, filtered by day; a chosen
+        ' batch shows its recipients and is bolded.
+        Dim d As Long = NewDossier(9103)
+        Dim doc As Long = NewDocument(d, 1)
+        Try
+            Db.Exec("INSERT INTO MailSending (id_dosar, id_document, id_utilizator, data_creare) VALUES (" & d & ", " & doc & ", 1, '2024-03-05 10:00') " &
+                    "INSERT INTO MailSending (id_dosar, id_document, id_utilizator, data_creare) VALUES (" & d & ", " & doc & ", 2, '2024-03-07 11:00') " &
+                    "INSERT INTO MailSendingDetail (id_mailsending, adrese_email, data_trimitere, status) SELECT id_mailsending, CASE id_utilizator WHEN 1 THEN 'parte@exemplu.ro' ELSE 'avocat@exemplu.ro' END, data_creare, N'trimis' FROM MailSending WHERE id_document = " & doc)
+            Dim b As Browser = LogIn("admin")
+            b.Get("dosar_istoric_mail.aspx?id_dosar=" & d & "&id_document=" & doc)
+            Assert.Contains("<td>Ionescu Maria</td><td>07/03/2024 11:00</td>", b.Html)
+            Assert.Contains("<td>Administrator Sistem</td><td>05/03/2024 10:00</td>", b.Html)
+            b.Post("ctl00$ContentPlaceHolder1$btnSearch", "dt_z", "05", "dt_l", "03", "dt_a", "2024")
+            Assert.DoesNotContain("Ionescu Maria", b.Html)
+            b.PostBack("ctl00$ContentPlaceHolder1$grdMail$ctl02$lnkSelect", "")
+            Assert.Contains("<td><b>Administrator Sistem</b></td>", b.Html)
+            Assert.Contains("<td>parte@exemplu.ro</td><td>05/03/2024 10:00</td><td>trimis</td>", b.Html)
+            Assert.DoesNotContain("avocat@exemplu.ro", b.Html)
+        Finally
+            Clean(9103)
         End Try
     End Sub
 End Class
