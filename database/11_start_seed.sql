@@ -106,7 +106,7 @@ INSERT INTO local_interfaces (nume, fisiere_asoc, admin, reloadable, DossierRela
 (N'Dosar - relaţii', '|dosar_relatie.aspx|', 0, 0, 1),
 (N'Dosar - mişcări', '|dosar_movements.aspx|', 0, 0, 1),
 (N'Dosar - versiuni', '|dosar_versions.aspx|', 0, 0, 1),
-(N'Dosar - obiecte', '|obiect.aspx|', 0, 0, 1),
+(N'Nomenclator obiecte dosar', '|obiect.aspx|', 0, 1, 0),
 (N'Dosar - transfer', '|dosar_transfer.aspx|', 0, 0, 1),
 (N'Dosar - taxe', '|dosar_taxe_edit.aspx|', 0, 0, 1),
 (N'Dosar - istoric e-mail', '|dosar_istoric_mail.aspx|', 0, 0, 1),

@@ -19,6 +19,7 @@ Public Class AdminCaleFisiere
     Protected WithEvents btnReset As Button
     Protected WithEvents grdCaleFisiere As CourtsGridView
     Protected WithEvents frmCaleFisiere As HtmlForm
+    Protected WithEvents phCampuri As PlaceHolder
 
     Protected eroare As Boolean
     Protected id_cale_fisier As Integer = 0
@@ -30,6 +31,7 @@ Public Class AdminCaleFisiere
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Try
             rs = New CSQL_sql(Me.Page)
+            phCampuri.SetRenderMethodDelegate(AddressOf ScrieCampuri)
 
             actiune = GetParamValue("actiune")
             If GetParamValue("id_cale_fisier") <> "" Then
@@ -128,7 +130,7 @@ Public Class AdminCaleFisiere
                 spExecute.Run()
 
                 If spExecute.Param("RetVal") <> 0 Then
-                    mpMessage.ErrorMessage = "Nu se poate adăuga calea."
+                    mpMessage.ErrorMessage = "Nu se poate modifica calea."
                 Else
                     mpMessage.SuccesfulMessage = "Calea a fost modificată."
 
@@ -141,9 +143,11 @@ Public Class AdminCaleFisiere
                     ResetFields()
                 End If
                 spExecute = Nothing
+            Else
+                mpMessage.ErrorMessage = "Completaţi toate câmpurile obligatorii."
             End If
         Catch ex As Exception
-            mpMessage.ErrorMessage = "Nu se poate adăuga calea.<br />" & ex.Message
+            mpMessage.ErrorMessage = "Nu se poate modifica calea.<br />" & ex.Message
         End Try
     End Sub
 
@@ -297,5 +301,19 @@ Public Class AdminCaleFisiere
 
         Return toate_bune
     End Function
+
+    Protected Sub grdCaleFisiere_RowDataBound(ByVal sender As Object, ByVal e As GridViewRowEventArgs) Handles grdCaleFisiere.RowDataBound
+        If e.Row.RowType = DataControlRowType.DataRow Then e.Row.Cells(1).Text = FormatDocumentType(DataBinder.Eval(e.Row.DataItem, "tip"))
+    End Sub
+
+    ' The form's fields, written at phCampuri as the markup wrote them inline.
+    Private Sub ScrieCampuri(ByVal w As HtmlTextWriter, ByVal container As Control)
+        w.Write("<input type=""hidden"" name=""actiune"" /><input type=""hidden"" name=""id_cale_fisier"" value=""" & id_cale_fisier & """ />")
+        w.Write("<input type=""text"" name=""cale_fisier"" size=""80"" maxlength=""200"" value=""" & Inloc(cale_fisier) & """ /> <select name=""tip_fisier"">")
+        For i As Integer = 0 To 2
+            w.Write("<option value=""" & i & """" & IIf(tip_fisier = i, " selected", "") & ">" & FormatDocumentType(i) & "</option>")
+        Next
+        w.Write("</select> <input type=""checkbox"" name=""activ"" value=""1""" & IIf(activ = 1, " checked", "") & " />Activ")
+    End Sub
 
 End Class

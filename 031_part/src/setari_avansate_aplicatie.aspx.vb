@@ -18,6 +18,7 @@ Public Class AdminSetariAvansateAplicatie
     Protected WithEvents btnSearch As ECRIS.Court.Controls.CourtButton
     Protected WithEvents grdSetariAvansate As EcrisControl.CourtsGridView
     Protected WithEvents frmAvansate As System.Web.UI.HtmlControls.HtmlForm
+    Protected WithEvents phCampuri As System.Web.UI.WebControls.PlaceHolder
 
     Protected _masterConfigController As New MasterConfigController
     Protected nume_parametru, valoare_int, valoare_str, valoare_data_ziua, valoare_data_luna, valoare_data_anul As Object
@@ -108,6 +109,7 @@ Public Class AdminSetariAvansateAplicatie
 
             c_descriere = New CTitlu_Camp_Form(Page)
             c_descriere.text = "Descriere"
+            phCampuri.SetRenderMethodDelegate(AddressOf ScrieCampuri)
 
             ' The grid is bound only on the first load. Postbacks rebind inside the handlers,
             ' after any data change.
@@ -422,5 +424,25 @@ Public Class AdminSetariAvansateAplicatie
 
         Return eroare_nr = 0
     End Function
+
+    ' The form's fields, written at phCampuri as the markup wrote them inline.
+    Private Sub ScrieCampuri(ByVal w As HtmlTextWriter, ByVal container As Control)
+        Dim camp = Sub(c As CTitlu_Camp_Form, html As String)
+                       w.Write("<tr><td>") : c.Scrie() : w.Write("</td><td>" & html & "</td></tr>")
+                   End Sub
+        Dim text = Function(name As String, value As Object, size As Integer) "<input type=""text"" name=""" & name & """ size=""" & size & """ value=""" & Inloc(value) & """ />"
+        w.Write("<input type=""hidden"" name=""actiune"" /><table>")
+        camp(c_nume_parametru, text("nume_parametru", nume_parametru, 50))
+        Dim tipuri() As String = {"Numeric", "Dată calendaristică", "Şir de caractere"}, optiuni As String = ""
+        For i As Integer = 1 To 3
+            optiuni &= "<option value=""" & i & """" & IIf(CStr(tip) = CStr(i), " selected", "") & ">" & tipuri(i - 1) & "</option>"
+        Next
+        camp(c_tip_parametru, "<select name=""tip"">" & optiuni & "</select>")
+        camp(c_valoare_int, text("valoare_int", valoare_int, 10))
+        camp(c_valoare_data, text("valoare_data_ziua", valoare_data_ziua, 2) & "/" & text("valoare_data_luna", valoare_data_luna, 2) & "/" & text("valoare_data_anul", valoare_data_anul, 4))
+        camp(c_valoare_str, text("valoare_str", valoare_str, 80))
+        camp(c_descriere, text("descriere", descriere, 80))
+        w.Write("</table>")
+    End Sub
 
 End Class

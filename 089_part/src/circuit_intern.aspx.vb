@@ -1,6 +1,6 @@
 Imports System.Data
 
-Partial Class AdminCircuitIntern
+Partial Public Class AdminCircuitIntern
     Inherits PageBase
     Implements System.Web.SessionState.IRequiresSessionState
 
@@ -11,6 +11,7 @@ Partial Class AdminCircuitIntern
     Protected WithEvents btnModifica As ECRIS.Court.Controls.CourtButton
     Protected WithEvents btnSterge As ECRIS.Court.Controls.CourtButton
     Protected WithEvents grdLocatieIntern As EcrisControl.CourtsGridView
+    Protected WithEvents phCampuri As System.Web.UI.WebControls.PlaceHolder
     Protected id_circuit
     Protected c_nume As CTitlu_Camp_Form
 
@@ -31,6 +32,7 @@ Partial Class AdminCircuitIntern
         Try
             c_nume = New CTitlu_Camp_Form(Page)
             c_nume.text = "Locaţie"
+            phCampuri.SetRenderMethodDelegate(AddressOf ScrieCampuri)
             actiune = Me.GetParamValue("actiune")
             id_circuit = Me.GetParamValue("id_circuit")
             nume = Me.GetParamValue("nume")
@@ -204,6 +206,13 @@ Partial Class AdminCircuitIntern
         Return result
 
     End Function
+
+    ' The form's fields, written at phCampuri as the markup wrote them inline.
+    Private Sub ScrieCampuri(ByVal w As HtmlTextWriter, ByVal container As Control)
+        w.Write("<input type=""hidden"" name=""actiune"" /><input type=""hidden"" name=""id_circuit"" value=""" & Inloc(id_circuit) & """ />")
+        c_nume.Scrie()
+        w.Write(" <input type=""text"" name=""nume"" maxlength=""100"" value=""" & Inloc(nume) & """ />")
+    End Sub
 
 #End Region
 

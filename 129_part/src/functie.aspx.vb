@@ -13,6 +13,7 @@ Public Class AdminFunctie
     Protected WithEvents btnModify As Global.ECRIS.Court.Controls.CourtButton
     Protected WithEvents btnDelete As Global.ECRIS.Court.Controls.CourtButton
     Protected WithEvents grdFunctie As Global.EcrisControl.CourtsGridView
+    Protected WithEvents phCampuri As Global.System.Web.UI.WebControls.PlaceHolder
 
     Protected id_functie
     Protected c_nume As CTitlu_Camp_Form
@@ -39,6 +40,7 @@ Public Class AdminFunctie
             ' postback.
             c_nume = New CTitlu_Camp_Form(Page)
             c_nume.text = "Nume funcţie"
+            phCampuri.SetRenderMethodDelegate(AddressOf ScrieCampuri)
 
             ' A function is loaded into the form only when no action is requested and an id is
             ' given. CLng throws on a non-numeric id, and the Catch below shows that message.
@@ -226,5 +228,11 @@ Public Class AdminFunctie
             Exit Function
         End If
     End Function
+
+    ' The hidden fields and the name's title, written at phCampuri as the markup wrote them inline.
+    Private Sub ScrieCampuri(ByVal w As HtmlTextWriter, ByVal container As Control)
+        w.Write("<input type=""hidden"" name=""actiune"" /><input type=""hidden"" name=""id_functie"" value=""" & Inloc(id_functie) & """ />")
+        c_nume.Scrie()
+    End Sub
 
 End Class

@@ -124,7 +124,7 @@ sealed class DataType
                 decimal d = v switch { bool b => b ? 1 : 0, string s => decimal.Parse(s.Trim(), NumberStyles.Float, inv), DateTime dt => (dt - new DateTime(1900, 1, 1)).Days, _ => System.Convert.ToDecimal(v, inv) };
                 if (v is string s2 && s2.Trim().Contains('.')) throw new TsqlError(245, 16, 1, $"Conversion failed when converting the varchar value '{s2}' to data type {Kind}.");
                 d = decimal.Truncate(d);
-                return Kind == "int" ? (object)decimal.ToInt32(d) : Kind == "bigint" ? decimal.ToInt64(d) : decimal.ToInt16(d);
+                return Kind == "int" ? (object)decimal.ToInt32(d) : Kind == "bigint" ? (object)decimal.ToInt64(d) : decimal.ToInt16(d);
             }
             case "bit": return v switch { bool b => b, string s => s.Trim() == "1" || s.Trim().Equals("true", StringComparison.OrdinalIgnoreCase) || (decimal.TryParse(s, NumberStyles.Float, inv, out var n) && n != 0), _ => System.Convert.ToDecimal(v, inv) != 0 };
             case "decimal": return Math.Round(v is string s3 ? decimal.Parse(s3.Trim(), NumberStyles.Float, inv) : v is bool b2 ? (b2 ? 1 : 0) : System.Convert.ToDecimal(v, inv), Scale, MidpointRounding.AwayFromZero);

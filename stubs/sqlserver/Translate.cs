@@ -202,7 +202,8 @@ sealed class Sql
         string distinct = f.UniqueRowFilter == UniqueRowFilter.Distinct ? "DISTINCT " : "";
         switch (name)
         {
-            case "ISNULL": return "public.isnull(" + Args() + ")";
+            // Two untyped texts (literals, text or NULL variables) are typed text, as SQL Server types them varchar.
+            case "ISNULL": return "public.isnull(" + (Untyped(a[0]) && Untyped(a[1]) ? "(" + E(a[0]) + ")::text, " + E(a[1]) : Args()) + ")";
             case "GETDATE": case "SYSDATETIME": case "CURRENT_TIMESTAMP": return "public.getdate()";
             case "GETUTCDATE": case "SYSUTCDATETIME": return "(statement_timestamp() AT TIME ZONE 'UTC')::timestamp(3)";
             case "DATEADD": return "public.dateadd(" + PartName(a[0]) + ", " + E(a[1]) + ", " + DateArg(a[2]) + ")";
@@ -301,6 +302,7 @@ sealed class Sql
     }
 
     bool IsText(ScalarExpression e) => e is StringLiteral || (e is VariableReference v && sc.Value(v.Name) is string);
+    bool Untyped(ScalarExpression e) => IsText(e) || e is NullLiteral || (e is VariableReference v && sc.Var(v.Name) == "NULL");
 
     static string CompareOp(BooleanComparisonType t) => t switch
     {

@@ -29,6 +29,7 @@ END LOOP; END $$;
 -- ISNULL: the common type of both, or the first one's (bit with an integer).
 CREATE OR REPLACE FUNCTION public.isnull(anycompatible, anycompatible) RETURNS anycompatible LANGUAGE sql IMMUTABLE AS 'SELECT coalesce($1, $2)';
 CREATE OR REPLACE FUNCTION public.isnull(boolean, integer) RETURNS boolean LANGUAGE sql IMMUTABLE AS 'SELECT coalesce($1, $2 <> 0)';
+CREATE OR REPLACE FUNCTION public.isnull(integer, boolean) RETURNS integer LANGUAGE sql IMMUTABLE AS 'SELECT coalesce($1, $2::int)';
 CREATE OR REPLACE FUNCTION public.isnull(citext, integer) RETURNS citext LANGUAGE sql IMMUTABLE AS 'SELECT coalesce($1, $2::text::citext)';
 -- A text column with a literal ('') stays text (the literal would otherwise be read as integer).
 CREATE OR REPLACE FUNCTION public.isnull(citext, text) RETURNS citext LANGUAGE sql IMMUTABLE AS 'SELECT coalesce($1, $2::citext)';
