@@ -1,8 +1,8 @@
 -- Nomenclatures and settings of the administration (issue 12): the file paths (AdminCaleFisiere),
 -- the court rooms (sala), the internal locations of the dossier circuit (circuit_intern), the
 -- job titles (functie), the local document types (tipdocument_local), the dossier-object
--- nomenclature with its deadline types (obiect, L_TipTermen in 21_distribution.sql), and the editing periods per matter
--- (AssignEditingPeriodsToMatters). Procedures return 0 on success unless said otherwise.
+-- nomenclature with its deadline type (obiect; L_TipTermen is in 21_distribution.sql) and the
+-- editing periods per matter (AssignEditingPeriodsToMatters). Procedures return 0 on success unless said otherwise.
 USE ecris_cdms_2007
 GO
 
