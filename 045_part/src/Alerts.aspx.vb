@@ -3,7 +3,7 @@ Imports System.Web.UI
 Imports ECRIS.Court.BusinessLogic.Misc
 Imports ECRIS.Court.BusinessLogic
 
-Class Alerts
+Public Class Alerts
     Inherits CommonPage
     Implements System.Web.SessionState.IRequiresSessionState
 

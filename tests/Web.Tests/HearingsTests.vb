@@ -30,6 +30,52 @@ Public Class HearingsTests
         End Try
     End Sub
 
+    ' A dossier of the first department (number numar/2/year), heard daysAgo days ago by panel C1;
+    ' returns its id and the hearing's.
+    Private Shared Function NewHearing(ByVal numar As Integer, ByVal daysAgo As Integer) As Long()
+        Dim t As System.Data.DataTable = Db.Table(
+            "DECLARE @d bigint, @s bigint " &
+            "INSERT INTO Dosar (numar, numar_national, data, data_initiala, id_departament, id_tipcategoriecaz, id_tipstadiuprocesual, id_tipobiectdosar, obiectdosar, creator) " &
+            "VALUES (" & numar & ", '" & numar & "/2/' + CAST(YEAR(GETDATE()) AS varchar), GETDATE(), GETDATE(), 1, 1, 1, 1, N'pretenţii', 1) " &
+            "SET @d = SCOPE_IDENTITY() " &
+            "INSERT INTO Sedinta (data, id_complet, id_departament, ora) VALUES (DATEADD(d, -" & daysAgo & ", CONVERT(datetime, CONVERT(varchar(10), GETDATE(), 120), 120)), 1, 1, '09:00') " &
+            "SET @s = SCOPE_IDENTITY() " &
+            "INSERT INTO Sedinta_Dosar (id_sedinta, id_dosar) VALUES (@s, @d) " &
+            "SELECT @d AS d, @s AS s")
+        Return New Long() {CLng(t.Rows(0)("d")), CLng(t.Rows(0)("s"))}
+    End Function
+
+    ' Removes the dossiers numbered from..to, their hearings and what hangs on them.
+    Private Shared Sub DropDossiers(ByVal from As Integer, ByVal [to] As Integer)
+        Dim ids As String = "(SELECT id_dosar FROM Dosar WHERE numar BETWEEN " & from & " AND " & [to] & ")"
+        Db.Exec("DELETE FROM Sedinta_Dosar WHERE id_dosar IN " & ids & " " &
+                "DELETE FROM Sedinta WHERE id_sedinta NOT IN (SELECT id_sedinta FROM Sedinta_Dosar) " &
+                "DELETE FROM Document WHERE id_dosar IN " & ids & " DELETE FROM Dosar WHERE numar BETWEEN " & from & " AND " & [to])
+    End Sub
+
+    <Fact>
+    Public Sub AlertsListHearingsWithoutSolutionSuspendedDossiersAndPrisonerMovements()
+        ' Heard five days ago with no decision: listed; heard today: not yet. Suspended five months
+        ' ago: about a month left. A prisoner moved an hour ago: listed; four days ago: not.
+        NewHearing(1101, 5)
+        NewHearing(1102, 0)
+        Dim suspended As Long() = NewHearing(1103, 150)
+        Db.Exec("UPDATE Sedinta_Dosar SET id_tipdecizie = 5, data_pronuntare = DATEADD(m, -5, GETDATE()) WHERE id_sedinta = " & suspended(1))
+        Db.Exec("INSERT INTO NotificationAboutPrisonerMovement (LastName, FirstName, SourcePenitentiary, DestPenitentiary, dtTransferDate) VALUES " &
+                "(N'Deţinut1104', N'Ion', N'Jilava', N'Rahova', DATEADD(hh, -1, GETDATE())), (N'Deţinut1105', N'Ion', N'Jilava', N'Rahova', DATEADD(d, -4, GETDATE()))")
+        Try
+            Dim html As String = LogIn("admin").Get("Alerts.aspx")
+            Assert.Matches(">1101/2/\d+</a></td><td>[^<]+</td><td>Fond</td><td>pretenţii</td><td>5</td>", html)
+            Assert.DoesNotContain(">1102/2/", html)
+            Assert.Matches(">1103/2/\d+</a></td><td>[^<]+</td><td>(2[89]|3[0-3])</td>", html)
+            Assert.Contains("Deţinut1104", html)
+            Assert.DoesNotContain("Deţinut1105", html)
+        Finally
+            DropDossiers(1101, 1103)
+            Db.Exec("DELETE FROM NotificationAboutPrisonerMovement WHERE LastName LIKE N'Deţinut110%'")
+        End Try
+    End Sub
+
     ' The name a server control posts under (inside the master page's naming containers).
     Private Shared Function FieldName(ByVal html As String, ByVal id As String) As String
         Return Regex.Match(html, "name=""([^""]*\$" & id & ")""").Groups(1).Value
