@@ -201,7 +201,9 @@ namespace Core.Tests
                 ctx.Response.ContentLength64 = reply.Length;
                 ctx.Response.OutputStream.Write(reply, 0, reply.Length);
                 ctx.Response.Close();
-                listener.Stop();
+                // No listener.Stop() here: under Mono, stopping while the reply is still going out
+                // writes a second, empty response after it, which the client reads as part of the
+                // body. The listener ends with the test run.
                 return posted;
             });
         }
