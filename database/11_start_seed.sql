@@ -29,6 +29,8 @@ GO
 -- Pages at the top of the menus are reloadable (they open in any department); pages of one
 -- dossier are dossier related. A page name that is part of another's (alerts.aspx) comes first,
 -- since the permission check takes the first interface whose files contain the page name.
+-- The users' log (log_users.aspx) reads the log of interfaces 66 (personal.aspx) and 102
+-- (grup_permisiuni.aspx, a change of rights).
 INSERT INTO local_interfaces (nume, fisiere_asoc, admin, reloadable, DossierRelated) VALUES
 (N'Pagina principală', '|main.aspx|', 0, 1, 0),
 (N'Alerte', '|Alerts.aspx|', 0, 1, 0),
@@ -95,7 +97,7 @@ INSERT INTO local_interfaces (nume, fisiere_asoc, admin, reloadable, DossierRela
 (N'Dosar - statistica părţii', '|dosar_parte_statistica.aspx|DosarParteStatistica.aspx|StatisticalParte.aspx|', 0, 0, 1),
 (N'Dosar - şedinţe', '|dosar_sedinta.aspx|', 0, 0, 1),
 (N'Dosar - rezultatul şedinţei', '|dosar_sedinta_rezultat.aspx|', 0, 0, 1),
-(N'Dosar - documente', '|dosar_documente.aspx|', 0, 0, 1),
+(N'Administrare - personal', '|personal.aspx|', 1, 0, 0),
 (N'Dosar - editare document', '|DocumentEditView.aspx|', 0, 0, 1),
 (N'Dosar - ataşamente', '|attachments.aspx|', 0, 0, 1),
 (N'Dosar - comunicări prealabile', '|dosar_comunicarep_creare.aspx|comunicarep_tiparire.aspx|', 0, 0, 1),
@@ -118,10 +120,10 @@ INSERT INTO local_interfaces (nume, fisiere_asoc, admin, reloadable, DossierRela
 (N'Executare - obiecte anterioare', '|Executions_PreviousObjects.aspx|', 0, 0, 1),
 (N'Executare - obiecte anterioare necomasate', '|Executions_PreviousObjectsUnmerged.aspx|', 0, 0, 1),
 (N'Executare - şablon', '|execution_template.aspx|', 0, 0, 1),
-(N'Administrare - personal', '|personal.aspx|', 1, 0, 0),
+(N'Dosar - documente', '|dosar_documente.aspx|', 0, 0, 1),
 (N'Administrare - departamente', '|departamente.aspx|', 1, 0, 0),
 (N'Administrare - funcţii', '|functie.aspx|', 1, 0, 0),
-(N'Administrare - grupuri de permisiuni', '|grup_permisiuni.aspx|', 1, 0, 0),
+(N'Administrare - ştergeri de obiecte secundare', '|logofsecondaryobjectdeletions.aspx|', 1, 0, 0),
 (N'Administrare - săli', '|sala.aspx|', 1, 0, 0),
 (N'Administrare - circuit intern', '|circuit_intern.aspx|', 1, 0, 0),
 (N'Administrare - termene de distribuire', '|termen_distribuire.aspx|', 1, 0, 0),
@@ -131,7 +133,7 @@ INSERT INTO local_interfaces (nume, fisiere_asoc, admin, reloadable, DossierRela
 (N'Administrare - căi fişiere', '|AdminCaleFisiere.aspx|', 1, 0, 0),
 (N'Administrare - setări avansate', '|setari_avansate_aplicatie.aspx|', 1, 0, 0),
 (N'Administrare - instituţii la executări civile', '|AdminInstitutesChangeAtCivilExecutions.aspx|', 1, 0, 0),
-(N'Administrare - ştergeri de obiecte secundare', '|logofsecondaryobjectdeletions.aspx|', 1, 0, 0),
+(N'Administrare - grupuri de permisiuni', '|grup_permisiuni.aspx|', 1, 0, 0),
 (N'Administrare - jurnal operaţii', '|log.aspx|', 1, 0, 0),
 (N'Administrare - jurnal utilizatori', '|log_users.aspx|', 1, 0, 0),
 (N'Administrare - erori', '|errors.aspx|', 1, 0, 0),

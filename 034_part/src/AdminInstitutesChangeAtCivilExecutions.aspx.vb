@@ -105,11 +105,12 @@ Partial Class AdminInstitutesChangeAtCivilExecutions
         sSQL.Append("	and L.date like '%&denumire=%' ")
 
         _day = txtDay.Text
-        ' An empty box or "0" means no day filter. Only the day of the month is compared here.
+        ' An empty box or "0" means the whole month of the chosen year.
         If Not String.IsNullOrEmpty(_day) AndAlso Not _day.Trim() = "0" Then
             Dim dayNumber As Integer = Integer.Parse(_day.Trim())
             sSQL.Append("	and day(L.data) = " & dayNumber.ToString())
         End If
+        sSQL.Append("	and month(L.data) = " & CInt(ddlMonth.SelectedValue) & " and year(L.data) = " & CInt(ddlYear.SelectedValue) & " ")
 
         sSQL.Append("	ORDER BY L.[data] desc ")
         ' The export reads this query text from the session, so it must hold the same query the

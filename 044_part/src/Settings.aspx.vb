@@ -32,6 +32,10 @@ Partial Class Admin_InfoKiosk_Settings
         c_nume.text = "Numele parametru:"
         c_titlu.text = "Titlu:"
         c_descriere.text = "Descriere:"
+        ' The titles are written where the markup has their placeholders, red when eronat.
+        FindControl("phNume").SetRenderMethodDelegate(Sub(w, c) c_nume.Scrie())
+        FindControl("phTitlu").SetRenderMethodDelegate(Sub(w, c) c_titlu.Scrie())
+        FindControl("phDescriere").SetRenderMethodDelegate(Sub(w, c) c_descriere.Scrie())
         ' The id comes from the request on every load, postbacks included, so edit and delete act
         ' on the id in the URL.
         param_id = ConvertToInt(GetParamValue("id"))

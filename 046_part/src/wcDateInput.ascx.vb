@@ -42,6 +42,9 @@ Partial Class _controls_wcDateInput
 
     Protected Overrides Sub OnLoad(ByVal e As EventArgs)
         MyBase.OnLoad(e)
+        ' The posted boxes give dDate, so a postback that does not validate them (paging, sorting)
+        ' still reads the date they show.
+        Me.isValidStrict()
     End Sub
 
     Protected Overrides Sub OnPreRender(ByVal e As EventArgs)

@@ -34,6 +34,9 @@ Partial Class Admin_InfoKiosk_Competences
     c_descriere = New CTitlu_Camp_Form(Me.Page)
     c_nume.text = "Numele parametru:"
     c_descriere.text = "Descriere:"
+    ' The titles are written where the markup has their placeholders, red when eronat.
+    FindControl("phNume").SetRenderMethodDelegate(Sub(w, c) c_nume.Scrie())
+    FindControl("phDescriere").SetRenderMethodDelegate(Sub(w, c) c_descriere.Scrie())
 
     ' Read from the request on every load, so the reset to 0 in the handlers lasts only for the
     ' current request.

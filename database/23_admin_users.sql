@@ -1,0 +1,115 @@
+-- Objects of the administration's logs and settings (issue pages-admin-users): the log of deleted
+-- secondary objects of dossiers (logofsecondaryobjectdeletions.aspx), the archive of the operation
+-- log (log.aspx, log_users.aspx), the info kiosk's competences (InfoKiosk/Competences.aspx) and the
+-- configuration of the backup (Backup.aspx).
+USE ecris_cdms_2007
+GO
+
+-- One row per secondary object (an object type other than the main one) deleted from a dossier,
+-- with the dossier's complexity before and after, the time, the user and his address.
+CREATE TABLE SecondaryObjectsDeletionLog (
+    SecondaryObjectsDeletionLogId int IDENTITY(1,1) PRIMARY KEY,
+    DossierId bigint NOT NULL,
+    TipObiectDosar int NOT NULL,
+    ComplexityOfDossierBefore decimal(10,2) NULL,
+    ComplexityOfDossierAfter decimal(10,2) NULL,
+    DeletionTime datetime NOT NULL DEFAULT GETDATE(),
+    userID int NULL,
+    userName nvarchar(101) NULL,
+    ip varchar(50) NULL
+)
+GO
+CREATE VIEW v_SecondaryObjectsDeletionLog AS
+SELECT SecondaryObjectsDeletionLogId, DossierId, TipObiectDosar, ComplexityOfDossierBefore, ComplexityOfDossierAfter,
+       DeletionTime, userID, userName, ip
+FROM SecondaryObjectsDeletionLog
+GO
+
+-- The backup (Backup.aspx) writes ecris_cdms_2007_<yyyyMMddHHmm>.bak and Ecris_Log_<...>.bak into
+-- db_backup_location, joined to the file name as it stands (so it ends with a separator); a
+-- relative folder is the server's default backup folder's (the checkout here), the page checks it
+-- from its own working folder (also the checkout). db_backup_password protects the media set.
+INSERT INTO Master_Config (nume_parametru, tip_valoare, valoare_str, descriere) VALUES
+('db_backup_location', 'varchar', '.run/backup/', N'Folderul copiilor de siguranţă (se termină cu separatorul)'),
+('db_backup_password', 'varchar', '', N'Parola copiilor de siguranţă')
+GO
+
+-- The operation log's archive: SyncronizeLog moves the entries of the months before the last
+-- twelve from LogCdms into one table a month, LogCdmsYYYYMM (made with LogCdms's columns when
+-- missing), and notes the time of the move in ArchiveInfo. The log pages search LogCdms for the
+-- last year and an archived month in its table.
+USE ecris_log
+GO
+CREATE TABLE dbo.ArchiveInfo (
+    id int IDENTITY(1,1) PRIMARY KEY,
+    last_date datetime NOT NULL
+)
+GO
+CREATE PROCEDURE dbo.SyncronizeLog
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @limit datetime, @month varchar(6), @sql nvarchar(2000)
+    SET @limit = DATEADD(month, -12, CONVERT(datetime, CONVERT(varchar(6), GETDATE(), 112) + '01', 112))
+    WHILE EXISTS (SELECT 1 FROM dbo.LogCdms WHERE data < @limit)
+    BEGIN
+        SELECT @month = CONVERT(varchar(6), MIN(data), 112) FROM dbo.LogCdms WHERE data < @limit
+        IF OBJECT_ID('ecris_log.dbo.LogCdms' + @month, 'U') IS NULL
+        BEGIN
+            SET @sql = N'CREATE TABLE dbo.LogCdms' + @month + N' (id bigint NOT NULL PRIMARY KEY, data datetime NOT NULL, '
+                + N'id_sesiune bigint NULL, id_department int NULL, id_utilizator int NULL, id_local_interfaces int NULL, '
+                + N'id_dosar bigint NULL, ip varchar(16) NULL, metoda varchar(4) NULL, actiune varchar(1) NULL, '
+                + N'date varchar(max) NULL, autorizare bit NULL, mesaj varchar(500) NULL)'
+            EXEC (@sql)
+        END
+        SET @sql = N'INSERT INTO dbo.LogCdms' + @month + N' (id, data, id_sesiune, id_department, id_utilizator, id_local_interfaces, id_dosar, ip, metoda, actiune, date, autorizare, mesaj) '
+            + N'SELECT id, data, id_sesiune, id_department, id_utilizator, id_local_interfaces, id_dosar, ip, metoda, actiune, date, autorizare, mesaj '
+            + N'FROM dbo.LogCdms WHERE CONVERT(varchar(6), data, 112) = ''' + @month + N''''
+        EXEC (@sql)
+        DELETE FROM dbo.LogCdms WHERE CONVERT(varchar(6), data, 112) = @month
+    END
+    INSERT INTO dbo.ArchiveInfo (last_date) VALUES (GETDATE())
+END
+GO
+
+-- The info kiosk's competences (database of InfoKioskConnectionString): listed through
+-- v_Competenta; uspCompetenta_Save adds one (NULL @id) or changes that one, uspCompetenta_Delete
+-- removes it.
+USE ecris_infokiosk
+GO
+CREATE TABLE dbo.Competenta (
+    id_competenta int IDENTITY(1,1) NOT NULL CONSTRAINT PK_Competenta PRIMARY KEY,
+    nume nvarchar(250) NOT NULL,
+    descriere nvarchar(1000) NULL
+)
+GO
+CREATE VIEW dbo.v_Competenta
+AS
+SELECT id_competenta, nume, descriere FROM dbo.Competenta
+GO
+CREATE PROCEDURE dbo.uspCompetenta_Save
+    @id int = NULL,
+    @name nvarchar(250),
+    @description nvarchar(1000)
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF @id IS NULL
+    BEGIN
+        INSERT INTO dbo.Competenta (nume, descriere) VALUES (@name, @description)
+        RETURN SCOPE_IDENTITY()
+    END
+    UPDATE dbo.Competenta SET nume = @name, descriere = @description WHERE id_competenta = @id
+    IF @@ROWCOUNT = 0
+        RAISERROR('Competenţa %d nu există.', 16, 1, @id)
+    RETURN @id
+END
+GO
+CREATE PROCEDURE dbo.uspCompetenta_Delete
+    @id int
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.Competenta WHERE id_competenta = @id
+END
+GO
