@@ -4,13 +4,12 @@ Imports System.Text.RegularExpressions
 Imports Xunit
 
 ' The nomenclatures and settings of the administration (issue 12), run as the administrator does
-' them over HTTP from the administration menu (or the main menu, for the dossier objects and the
-' editing periods). Their data is named "test12" and cleaned up after.
+' them over HTTP from the administration menu. Their data is named "test12" and cleaned up after.
 Public Class AdminNomenclaturesTests
 
-    Private Shared Function LogIn(Optional ByVal page As String = "admin/index.aspx") As Browser
+    Private Shared Function LogIn() As Browser
         Dim b As New Browser()
-        b.Get(page)
+        b.Get("admin/index.aspx")
         b.Post("btnLogin", "utilizator", "admin", "parola", "admin")
         Return b
     End Function
@@ -85,8 +84,6 @@ Public Class AdminNomenclaturesTests
             b.Post("btnModifica", "nume", "test12 birou b", "actiune", "modifica")
             Assert.Contains("Modificarea a fost efectuată cu succes.", b.Html)
             Assert.Contains(">test12 birou b</a>", b.Html)
-            ' The grid's export reads the list's query from the session.
-            Assert.Contains("export/export_sql_csv.aspx", b.Html)
             b.Get("admin/circuit_intern.aspx?id_circuit=" & c)
             b.Post("btnSterge", "actiune", "sterge")
             Assert.Contains("Ştergerea a fost efectuată cu succes.", b.Html)
@@ -99,6 +96,18 @@ Public Class AdminNomenclaturesTests
         Finally
             Db.Exec("DELETE FROM Locatie_Intern WHERE nume LIKE 'test12%'")
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub InternalCircuitListIsExported()
+        ' The grid's export links open the list last shown, as a table, CSV or XML.
+        Dim b As Browser = LogIn()
+        Dim html As String = b.Get("admin/circuit_intern.aspx")
+        Assert.Contains("afisare_pagina('../export/export_sql_csv.aspx')", html)
+        Assert.Contains("""nume"",""id_locatie_intern""" & vbCrLf & """Registratură"",""1""", b.Get("export/export_sql_csv.aspx"))
+        Assert.Contains("attachment; filename=export.csv", b.Headers("Content-Disposition"))
+        Assert.Contains("<nume>Arhivă</nume>", b.Get("export/export_sql_xml.aspx"))
+        Assert.Contains("<th>nume</th><th>id_locatie_intern</th></tr><tr><td>Registratură</td><td>1</td>", b.Get("export/export_sql_html.aspx"))
     End Sub
 
     <Fact>
@@ -285,7 +294,7 @@ Public Class AdminNomenclaturesTests
     Public Sub EditingPeriodsAreAssignedAndModified()
         Db.Exec("INSERT INTO N_TipObiectDosar (id_tipobiectdosar, denumire, id_tipcategoriecaz) VALUES (9012, 'test12 obiect', 2)")
         Try
-            Dim b As Browser = LogIn("index.aspx")
+            Dim b As Browser = LogIn()
             FromMenu(b, "Perioade de redactare")
             ' The search for the object lists it in every stage, without a period yet.
             b.Post("btnCauta", "ddlObiect$DropDownList1", "9012")
@@ -314,7 +323,7 @@ Public Class AdminNomenclaturesTests
         Db.Exec("INSERT INTO N_TipObiectDosar (id_tipobiectdosar, denumire, id_tipcategoriecaz, complexitate) VALUES (9012, 'test12 obiect', 2, 3) " &
                 "INSERT INTO L_TipTermen (tiptermen, zile_start, zile_stop) VALUES ('test12 termen', 0, 30)")
         Try
-            Dim b As Browser = LogIn("index.aspx")
+            Dim b As Browser = LogIn()
             FromMenu(b, "Obiecte dosar")
             Dim p As String = "ctl00$ContentPlaceHolder1$"
             b.Post(p & "btnCauta", p & "txtObjectName", "test12", p & "WcComboIdCategorieCaz$DropDownList1", "2")
