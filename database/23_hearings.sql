@@ -85,3 +85,102 @@ BEGIN
     RETURN 0
 END
 GO
+
+-- Court fees of a dossier (dosar_taxe_edit): a fee (id_parinte NULL) that a payer owes by a date
+-- (data) for a hearing, and the payments made against it (id_parinte: the fee).
+CREATE TABLE N_TipTaxa (id int NOT NULL PRIMARY KEY, nume nvarchar(200) NOT NULL, activ bit NOT NULL DEFAULT 1)
+GO
+CREATE VIEW v_N_TipTaxa AS SELECT id, nume, activ FROM N_TipTaxa
+GO
+CREATE TABLE N_TaxaTemeiLegal (id int NOT NULL PRIMARY KEY, nume nvarchar(300) NOT NULL, activ bit NOT NULL DEFAULT 1)
+GO
+CREATE TABLE Sedinta_Dosar_Taxa (
+    id_sedinta_dosar_taxa bigint IDENTITY(1,1) PRIMARY KEY,
+    id_dosar bigint NOT NULL,
+    id_sedinta bigint NULL,
+    id_tiptaxa int NOT NULL,
+    data datetime NOT NULL,
+    valoare decimal(18,2) NOT NULL,
+    platitor nvarchar(200) NULL,
+    id_parte bigint NULL,
+    id_parinte bigint NULL,
+    id_temeilegal int NULL,
+    id_facilitate int NULL
+)
+GO
+CREATE VIEW v_Sedinta_Dosar_Taxa AS
+SELECT t.id_sedinta_dosar_taxa, t.id_dosar, t.id_sedinta, t.id_tiptaxa, n.nume AS tip_taxa, t.data, t.valoare, t.platitor,
+       t.id_parte, t.id_parinte, t.id_temeilegal
+FROM Sedinta_Dosar_Taxa t INNER JOIN N_TipTaxa n ON n.id = t.id_tiptaxa
+GO
+-- Each fee or payment with what it asks (de_plata, by termen_de_plata), what was paid against it
+-- and what is left.
+CREATE VIEW v_Sedinta_Dosar_Taxa_Sumar AS
+SELECT t.id_sedinta_dosar_taxa, t.id_dosar, t.id_sedinta, t.id_parte, t.id_parinte, t.id_tiptaxa, n.nume AS tip_taxa,
+       l.nume AS temei_legal, t.platitor, t.data AS termen_de_plata, t.valoare AS de_plata,
+       ISNULL(p.platit, 0) AS platit, t.valoare - ISNULL(p.platit, 0) AS rest_de_plata
+FROM Sedinta_Dosar_Taxa t
+INNER JOIN N_TipTaxa n ON n.id = t.id_tiptaxa
+LEFT OUTER JOIN N_TaxaTemeiLegal l ON l.id = t.id_temeilegal
+LEFT OUTER JOIN (SELECT id_parinte, SUM(valoare) AS platit FROM Sedinta_Dosar_Taxa WHERE id_parinte IS NOT NULL GROUP BY id_parinte) p
+       ON p.id_parinte = t.id_sedinta_dosar_taxa
+GO
+-- @data is day/month/year, @valoare a number with a decimal point; 0 for @id_parinte and
+-- @id_sedinta means none. RETURN 1 when the dossier does not exist.
+CREATE PROCEDURE Sedinta_Dosar_Taxa_Adauga
+    @id_dosar bigint,
+    @id_tip_taxa int,
+    @data varchar(10),
+    @valoare varchar(15),
+    @platitor varchar(200),
+    @id_parte bigint,
+    @id_parinte bigint,
+    @id_sedinta bigint
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF NOT EXISTS (SELECT 1 FROM Dosar WHERE id_dosar = @id_dosar) RETURN 1
+    INSERT INTO Sedinta_Dosar_Taxa (id_dosar, id_sedinta, id_tiptaxa, data, valoare, platitor, id_parte, id_parinte)
+    VALUES (@id_dosar, NULLIF(@id_sedinta, 0), @id_tip_taxa, CONVERT(datetime, @data, 103), CONVERT(decimal(18,2), @valoare),
+            @platitor, @id_parte, NULLIF(@id_parinte, 0))
+    RETURN 0
+END
+GO
+-- RETURN 1 when the fee or payment (@ID) is not one of the dossier's.
+CREATE PROCEDURE Sedinta_Dosar_Taxa_Modifica
+    @id_dosar bigint,
+    @ID int,
+    @id_tip_taxa int,
+    @data varchar(10),
+    @valoare varchar(15),
+    @platitor varchar(200),
+    @id_parte bigint,
+    @id_parinte bigint,
+    @id_sedinta bigint
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE Sedinta_Dosar_Taxa
+    SET id_tiptaxa = @id_tip_taxa, data = CONVERT(datetime, @data, 103), valoare = CONVERT(decimal(18,2), @valoare),
+        platitor = @platitor, id_parte = @id_parte, id_parinte = NULLIF(@id_parinte, 0), id_sedinta = NULLIF(@id_sedinta, 0)
+    WHERE id_sedinta_dosar_taxa = @ID AND id_dosar = @id_dosar
+    IF @@ROWCOUNT = 0 RETURN 1
+    RETURN 0
+END
+GO
+-- A fee goes with its payments. RETURN 1 when it does not exist.
+CREATE PROCEDURE Sedinta_Dosar_Taxa_Sterge
+    @id bigint
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF NOT EXISTS (SELECT 1 FROM Sedinta_Dosar_Taxa WHERE id_sedinta_dosar_taxa = @id) RETURN 1
+    DELETE FROM Sedinta_Dosar_Taxa WHERE id_parinte = @id
+    DELETE FROM Sedinta_Dosar_Taxa WHERE id_sedinta_dosar_taxa = @id
+    RETURN 0
+END
+GO
+INSERT INTO N_TipTaxa (id, nume) VALUES (1, N'Taxă judiciară de timbru'), (2, N'Timbru judiciar'), (3, N'Amendă judiciară')
+GO
+INSERT INTO N_TaxaTemeiLegal (id, nume) VALUES (1, N'OUG 80/2013 art. 3'), (2, N'OUG 80/2013 art. 4')
+GO

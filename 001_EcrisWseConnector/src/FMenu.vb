@@ -90,7 +90,7 @@ Public Class FMenu
             Case "dosar_citative.aspx"
                 menuClass(7) = "Selected"
                 imgClass(7) = "FMenuSel"
-            Case "dosar_taxe.aspx"
+            Case "dosar_taxe_edit.aspx"
                 menuClass(8) = "Selected"
                 imgClass(8) = "FMenuSel"
             Case "dosar_sedinta.aspx"
@@ -131,7 +131,7 @@ Public Class FMenu
         WriteElementLi(menuClass(5), imgClass(5), "dosar_documente.aspx", "Documente în dosar")
         WriteElementLi(menuClass(6), imgClass(6), "dosar_termene.aspx", "Termene")
         WriteElementLi(menuClass(7), imgClass(7), "dosar_citative.aspx", "Citaţii/Citative/Comunicări")
-        WriteElementLi(menuClass(8), imgClass(8), "dosar_taxe.aspx", "Taxe")
+        WriteElementLi(menuClass(8), imgClass(8), "dosar_taxe_edit.aspx", "Taxe")
         ' With no session found, the item is written as plain text with no link.
         If Utilities.HasValue(id_sedinta, True) Then
             myPage.Response.Write("<li class=""" & menuClass(9) & """><a class=""" & imgClass(9) & """ href=""" & myPage.ResolveUrl("~/dosar_sedinta.aspx?id_dosar=") & _id_dosar & "&id_sedinta=" & id_sedinta & """ >Şedinţa</a></li>" & vbCrLf)

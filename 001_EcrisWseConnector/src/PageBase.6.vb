@@ -157,7 +157,7 @@ Partial Public Class PageBase
 
     Public Sub lst_dosar_taxe_WriteLine(ByVal sql, ByVal rec_no)
         Response.Write("<TD align=center>")
-        Response.Write("<a href=""javascript:window.parent.afisare_pagina('dosar_taxe.aspx?id_dosar=" & sql.Da("id_dosar") & "&id_sedinta_dosar_taxa=" & sql.Da("id_sedinta_dosar_taxa") & "');""><b>" & rec_no & "</b></a>")
+        Response.Write("<a href=""javascript:window.parent.afisare_pagina('dosar_taxe_edit.aspx?id_dosar=" & sql.Da("id_dosar") & "&id_sedinta_dosar_taxa=" & sql.Da("id_sedinta_dosar_taxa") & "');""><b>" & rec_no & "</b></a>")
         Response.Write("</TD>")
 
         Response.Write("<TD> ")
@@ -168,7 +168,7 @@ Partial Public Class PageBase
         Response.Write("</TD>")
 
         Response.Write("<TD> ")
-        Response.Write("<a href=""javascript:window.parent.afisare_pagina('dosar_taxe.aspx?id_dosar=" & sql.Da("id_dosar") & "&id_sedinta_dosar_taxa=" & sql.Da("id_sedinta_dosar_taxa") & "');""><b>" & Inloc(sql.Da("platitor")) & "</b></a>")
+        Response.Write("<a href=""javascript:window.parent.afisare_pagina('dosar_taxe_edit.aspx?id_dosar=" & sql.Da("id_dosar") & "&id_sedinta_dosar_taxa=" & sql.Da("id_sedinta_dosar_taxa") & "');""><b>" & Inloc(sql.Da("platitor")) & "</b></a>")
         Response.Write("</TD>")
         Response.Write("<TD> ")
         Response.Write(Date2String(sql.Da("termen_de_plata")))

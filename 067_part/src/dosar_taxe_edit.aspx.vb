@@ -23,6 +23,38 @@ Public Class DosarTaxePlati
     End Property
 
 
+	Protected WithEvents phCampuri As PlaceHolder
+
+	Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+		phCampuri.SetRenderMethodDelegate(AddressOf ScrieCampuri)
+	End Sub
+
+	' What the page runs where it stands: the security check, the action asked for (actiune), the
+	' fee whose payments are shown (id_parinte), the form and the list of fees or payments.
+	Private Sub ScrieCampuri(ByVal w As HtmlTextWriter, ByVal container As Control)
+		libSecurity_load() : libSecurity_check()
+		GetParamsAndInit() : IfActionCreate() : IfActionModify() : IfActionDelete() : IfParentExists()
+		Dim combo As New CCombo(Me), camp = Sub(titlu As String, name As String, value As Object) w.Write(titlu & " <input name=""" & name & """ value=""" & Inloc(value) & """ /> ")
+		w.Write("<form method=""post"" action=""dosar_taxe_edit.aspx""><input type=""hidden"" name=""actiune"" /><input type=""hidden"" name=""id_dosar"" value=""" & id_dosar & """ />" & _
+			"<input type=""hidden"" name=""id_sedinta_dosar_taxa"" value=""" & id_sedinta_dosar_taxa & """ /><input type=""hidden"" name=""id_parinte"" value=""" & id_parinte & """ />")
+		If id_parinte <> "0" Then
+			w.Write("<input type=""hidden"" name=""id_taxa"" value=""" & idTipTaxa & """ /><input type=""hidden"" name=""id_parte"" value=""" & idParte & """ /><input type=""hidden"" name=""id_sedinta"" value=""" & id_sedinta & """ />")
+		Else
+			w.Write("Tip taxă: ") : combo.FillCombo("id_taxa", "SELECT id, nume FROM v_N_TipTaxa WHERE activ = 1 ORDER BY nume", id_taxa)
+			w.Write(" Parte: ") : combo.FillCombo("id_parte", "SELECT id_parte, nume FROM v_Parte WHERE id_dosar = " & CLng(id_dosar) & " ORDER BY nume", id_parte)
+			w.Write(" Şedinţa: ") : combo.FillCombo("id_sedinta", "SELECT id_sedinta, CONVERT(varchar(10), data, 103) FROM v_Sedinta_Dosar WHERE id_dosar = " & CLng(id_dosar) & " ORDER BY data", id_sedinta)
+		End If
+		w.Write("<br />")
+		camp("Data (zi, lună, an)", "data_ziua", data_ziua) : camp("", "data_luna", data_luna) : camp("", "data_anul", data_anul)
+		camp("Valoare (lei)", "valoare", valoare) : camp("Plătitor", "nume", nume)
+		For Each a As String() In {New String() {"adauga", "Adaugă"}, New String() {"modifica", "Modifică"}, New String() {"sterge", "Şterge"}}
+			w.Write("<input type=""submit"" name=""btn_" & a(0) & """ value=""" & a(1) & """ onclick=""this.form.actiune.value='" & a(0) & "';"" /> ")
+		Next
+		If id_parinte = "0" And id_sedinta_dosar_taxa <> "0" Then w.Write("<a href=""dosar_taxe_edit.aspx?id_dosar=" & id_dosar & "&id_parinte=" & id_sedinta_dosar_taxa & """>Plăţi</a>")
+		w.Write("</form>")
+		AddTable("dosar_taxe", "id_dosar = " & CLng(id_dosar) & If(id_parinte = "0", " AND id_parinte IS NULL", " AND id_parinte = " & CLng(id_parinte)), 10, 300)
+	End Sub
+
 	'------------------------ Parametrii din cadrul paginii ----------------------------
 	Protected id_parte, id_taxa, valoare, id_sedinta_dosar_taxa, data_luna, id_parinte, data_ziua, data_anul, de_platit As Object
 	Protected idTipTaxa, idParte As Object

@@ -104,4 +104,48 @@ Public Class HearingsTests
             Db.Exec("DELETE FROM SolutionsFromOtherCourts WHERE source_institute_id = 9111 DELETE FROM Institutie WHERE id = 9111")
         End Try
     End Sub
+
+    <Fact>
+    Public Sub CourtFeesAndTheirPaymentsAreAddedModifiedAndDeleted()
+        ' A fee of the dossier, as the dossier's menu opens the page: added, loaded and changed;
+        ' a payment against it shows in the fee's summary; the fee goes with its payments.
+        Dim ids As Long() = NewHearing(1110, 0)
+        Dim d As String = ids(0).ToString()
+        Try
+            Dim b As Browser = LogIn("grefier")
+            b.Get("dosar_taxe_edit.aspx?id_dosar=" & d)
+            b.Post("btn_adauga", "actiune", "adauga", "id_taxa", "1", "id_sedinta", ids(1).ToString(), "data_ziua", "10", "data_luna", "3", "data_anul", "2025", "valoare", "150,50", "nume", "Popescu Ion")
+            Assert.Contains("Adăugarea a fost efectuată cu succes.", b.Html)
+            Dim fee As String = Db.Scalar("SELECT id_sedinta_dosar_taxa FROM Sedinta_Dosar_Taxa WHERE id_dosar = " & d).ToString()
+            Assert.Equal("150.50|10/03/2025|" & ids(1), Db.Scalar("SELECT CAST(valoare AS varchar) + '|' + CONVERT(varchar(10), data, 103) + '|' + CAST(id_sedinta AS varchar) FROM Sedinta_Dosar_Taxa WHERE id_sedinta_dosar_taxa = " & fee))
+            ' The list's link loads the fee into the form; it is modified.
+            b.Get("dosar_taxe_edit.aspx?id_dosar=" & d & "&id_sedinta_dosar_taxa=" & fee)
+            Assert.Contains("name=""nume"" value=""Popescu Ion""", b.Html)
+            b.Post("btn_modifica", "actiune", "modifica", "valoare", "200")
+            Assert.Contains("Modificarea a fost efectuată cu succes.", b.Html)
+            Assert.Equal(200D, CDec(Db.Scalar("SELECT valoare FROM Sedinta_Dosar_Taxa WHERE id_sedinta_dosar_taxa = " & fee)))
+            ' A payment of 50 against the fee.
+            b.Get("dosar_taxe_edit.aspx?id_dosar=" & d & "&id_sedinta_dosar_taxa=" & fee)
+            b.Get("dosar_taxe_edit.aspx?id_dosar=" & d & "&id_parinte=" & fee)
+            b.Post("btn_adauga", "actiune", "adauga", "data_ziua", "11", "data_luna", "3", "data_anul", "2025", "valoare", "50", "nume", "Popescu Ion")
+            Assert.Contains("Adăugarea a fost efectuată cu succes.", b.Html)
+            Assert.Contains("din care plătiţi <i>50", b.Html)
+            Assert.Contains("(rest de plată <i>150", b.Html)
+            ' A date that is no date is refused.
+            b.Post("btn_adauga", "actiune", "adauga", "data_ziua", "31", "data_luna", "2", "data_anul", "2025", "valoare", "5")
+            Assert.Contains("Eroare la adăugare!", b.Html)
+            ' The clerk may not delete (no S right); the administrator deletes.
+            b.Get("dosar_taxe_edit.aspx?id_dosar=" & d)
+            b.Post("btn_sterge", "actiune", "sterge", "id_sedinta_dosar_taxa", fee)
+            Assert.DoesNotContain("Ştergerea a fost efectuată cu succes.", b.Html)
+            b = LogIn("admin")
+            b.Get("dosar_taxe_edit.aspx?id_dosar=" & d)
+            b.Post("btn_sterge", "actiune", "sterge", "id_sedinta_dosar_taxa", fee)
+            Assert.Contains("Ştergerea a fost efectuată cu succes.", b.Html)
+            Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Sedinta_Dosar_Taxa WHERE id_dosar = " & d)))
+        Finally
+            Db.Exec("DELETE FROM Sedinta_Dosar_Taxa WHERE id_dosar IN (SELECT id_dosar FROM Dosar WHERE numar = 1110)")
+            DropDossiers(1110, 1110)
+        End Try
+    End Sub
 End Class
