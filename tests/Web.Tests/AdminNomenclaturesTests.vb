@@ -39,20 +39,22 @@ Public Class AdminNomenclaturesTests
         Dim b As Browser = LogIn()
         FromMenu(b, "Funcţii")
         Try
-            b.Post("btnAdd", "nume", "test12 functie", "in_complet", "on", "actiune", "adauga")
+            b.Post("btnAdd", "nume", "0test12 functie", "in_complet", "on", "actiune", "adauga")
             Assert.Contains("Adăugare efectuată.", b.Html)
-            Dim f As String = Id(b.Html, "functie.aspx\?id_functie=(\d+)"">test12 functie</a></td><td>DA</td>")
+            ' Sorted by name, it comes first in the list.
+            b.PostBack("grdFunctie", "Sort$nume")
+            Dim f As String = Id(b.Html, "functie.aspx\?id_functie=(\d+)"">0test12 functie</a></td><td>DA</td>")
             b.Get("admin/functie.aspx?id_functie=" & f)
-            Assert.Contains("value=""test12 functie""", b.Html)
-            b.Post("btnModify", "nume", "test12 functie b", "in_complet", Nothing, "actiune", "modifica")
+            Assert.Contains("value=""0test12 functie""", b.Html)
+            b.Post("btnModify", "nume", "0test12 functie b", "in_complet", Nothing, "actiune", "modifica")
             Assert.Contains("Modificare efectuată.", b.Html)
-            Assert.Contains(">test12 functie b</a></td><td>NU</td>", b.Html)
+            Assert.Contains(">0test12 functie b</a></td><td>NU</td>", b.PostBack("grdFunctie", "Sort$nume"))
             b.Get("admin/functie.aspx?id_functie=" & f)
             b.Post("btnDelete", "actiune", "sterge")
             Assert.Contains("Ştergere efectuată.", b.Html)
-            Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM L_Functie WHERE nume LIKE 'test12%'")))
+            Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM L_Functie WHERE nume LIKE '0test12%'")))
         Finally
-            Db.Exec("DELETE FROM L_Functie WHERE nume LIKE 'test12%'")
+            Db.Exec("DELETE FROM L_Functie WHERE nume LIKE '0test12%'")
         End Try
     End Sub
 
@@ -76,14 +78,15 @@ Public Class AdminNomenclaturesTests
         Dim b As Browser = LogIn()
         FromMenu(b, "Circuit intern")
         Try
-            b.Post("btnAdauga", "nume", "test12 birou", "actiune", "adauga")
+            b.Post("btnAdauga", "nume", "0test12 birou", "actiune", "adauga")
             Assert.Contains("Adăugarea a fost efectuată cu succes.", b.Html)
-            Dim c As String = Id(b.Html, "circuit_intern.aspx\?id_circuit=(\d+)"">test12 birou</a>")
+            b.PostBack("grdLocatieIntern", "Sort$nume")
+            Dim c As String = Id(b.Html, "circuit_intern.aspx\?id_circuit=(\d+)"">0test12 birou</a>")
             b.Get("admin/circuit_intern.aspx?id_circuit=" & c)
-            Assert.Contains("name=""nume"" maxlength=""100"" value=""test12 birou""", b.Html)
-            b.Post("btnModifica", "nume", "test12 birou b", "actiune", "modifica")
+            Assert.Contains("name=""nume"" maxlength=""100"" value=""0test12 birou""", b.Html)
+            b.Post("btnModifica", "nume", "0test12 birou b", "actiune", "modifica")
             Assert.Contains("Modificarea a fost efectuată cu succes.", b.Html)
-            Assert.Contains(">test12 birou b</a>", b.Html)
+            Assert.Contains(">0test12 birou b</a>", b.PostBack("grdLocatieIntern", "Sort$nume"))
             b.Get("admin/circuit_intern.aspx?id_circuit=" & c)
             b.Post("btnSterge", "actiune", "sterge")
             Assert.Contains("Ştergerea a fost efectuată cu succes.", b.Html)
@@ -94,7 +97,7 @@ Public Class AdminNomenclaturesTests
             Assert.Contains("Numele specificat este incorect", b.Html)
             Assert.Contains("Nu există această locaţie în nomenclator.", b.Get("admin/circuit_intern.aspx?id_circuit=99999"))
         Finally
-            Db.Exec("DELETE FROM Locatie_Intern WHERE nume LIKE 'test12%'")
+            Db.Exec("DELETE FROM Locatie_Intern WHERE nume LIKE '0test12%'")
         End Try
     End Sub
 
@@ -221,20 +224,21 @@ Public Class AdminNomenclaturesTests
         Dim b As Browser = LogIn()
         FromMenu(b, "Săli")
         Try
-            b.Post("btnAdauga", "txtNume", "test12 sala", "WcComboDepartment$DropDownList1", "2", "txtSalaNumber", "12", "chkActiv", "on")
-            Assert.Contains("<td>test12 sala</td><td>12</td><td>Secţia penală</td><td>1</td>", b.Html)
-            Dim row As Integer = Regex.Matches(b.Html.Substring(0, b.Html.IndexOf("<td>test12 sala</td>")), "__doPostBack\(&#39;CourtsGridView1&#39;,&#39;Alege\$").Count
-            b.PostBack("CourtsGridView1", "Alege$" & row)
-            Assert.Contains("value=""test12 sala""", b.Html)
+            b.Post("btnAdauga", "txtNume", "0test12 sala", "WcComboDepartment$DropDownList1", "2", "txtSalaNumber", "12", "chkActiv", "on")
+            ' Sorted by name, it is the first row.
+            b.PostBack("CourtsGridView1", "Sort$SalaNume")
+            Assert.Contains("<td>0test12 sala</td><td>12</td><td>Secţia penală</td><td>1</td><td><a href=""javascript:__doPostBack(&#39;CourtsGridView1&#39;,&#39;Alege$0&#39;)", b.Html)
+            b.PostBack("CourtsGridView1", "Alege$0")
+            Assert.Contains("value=""0test12 sala""", b.Html)
             Assert.Matches("<option selected=""selected"" value=""2"">", b.Html)
-            b.Post("btnModifica", "txtNume", "test12 sala b", "WcComboDepartment$DropDownList1", "0", "chkActiv", Nothing)
-            Assert.Contains("<td>test12 sala b</td><td>12</td><td></td><td>0</td>", b.Html)
-            b.PostBack("CourtsGridView1", "Alege$" & row)
+            b.Post("btnModifica", "txtNume", "0test12 sala b", "WcComboDepartment$DropDownList1", "0", "chkActiv", Nothing)
+            Assert.Contains("<td>0test12 sala b</td><td>12</td><td></td><td>0</td>", b.Html)
+            b.PostBack("CourtsGridView1", "Alege$0")
             b.Post("btnSterge")
             Assert.DoesNotContain("test12", b.Html)
-            Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM L_Sala WHERE nume LIKE 'test12%'")))
+            Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM L_Sala WHERE nume LIKE '0test12%'")))
         Finally
-            Db.Exec("DELETE FROM L_Sala WHERE nume LIKE 'test12%'")
+            Db.Exec("DELETE FROM L_Sala WHERE nume LIKE '0test12%'")
         End Try
     End Sub
 
@@ -296,10 +300,12 @@ Public Class AdminNomenclaturesTests
         Try
             Dim b As Browser = LogIn()
             FromMenu(b, "Perioade de redactare")
-            ' The search for the object lists it in every stage, without a period yet.
+            ' The object is listed in every stage, without a period yet; the search finds its first stage.
             b.Post("btnCauta", "ddlObiect$DropDownList1", "9012")
-            Assert.Equal(4, Regex.Matches(b.Html, "test12 obiect</td>").Count)
+            Assert.Equal(CInt(Db.Scalar("SELECT COUNT(*) FROM N_TipStadiuProcesual")), Regex.Matches(b.Html, "test12 obiect</td>").Count)
+            b.Post("btnCauta", "ddlObiect$DropDownList1", "9012", "ddlStadiuProcesual$DropDownList1", "1")
             Assert.Contains("<td>Penal</td><td>Fond</td><td>test12 obiect</td><td><span id=""CourtsGridView1_ctl02_lblNrZile_0""></span></td>", b.Html.Replace(vbCrLf, "").Replace(vbLf, ""))
+            Assert.Equal(1, Regex.Matches(b.Html, "test12 obiect</td>").Count)
             b.PostBack("CourtsGridView1", "SendButtonField$0")
             b.Post("btnModifica", "txtInterRedactare", "20")
             Assert.Equal(20, CInt(Db.Scalar("SELECT NoOfDays FROM PeriodOfTimeForEditing WHERE TipObiectDosarID = 9012 AND TipStadiuProcesualId = 1")))
@@ -342,7 +348,7 @@ Public Class AdminNomenclaturesTests
             ' The complete list drops the search.
             b.Post(p & "btnListaCompleta")
             Assert.EndsWith("/obiect.aspx", b.Url)
-            Assert.Contains(">furt</a>", b.Html)
+            Assert.Contains("Număr înregistrări: <b>" & CInt(Db.Scalar("SELECT COUNT(*) FROM N_TipObiectDosar")) & "</b>", b.Html)
         Finally
             Db.Exec("DELETE FROM N_TipObiectDosar WHERE id_tipobiectdosar = 9012 DELETE FROM L_TipTermen WHERE tiptermen LIKE 'test12%'")
         End Try
