@@ -70,4 +70,73 @@ Public Class DistributionTests
             Db.Exec("DELETE FROM ExcludedDistributionDays WHERE Reason LIKE 'T14%'")
         End Try
     End Sub
+
+    ' A panel of the first department, with the most complexity one hearing of it may take.
+    Private Shared Function Panel(ByVal name As String, ByVal maxComplexity As Integer) As Long
+        Db.Exec("INSERT INTO Complet (nume, id_departament, complexitate_cumulata) VALUES (N'" & name & "', 1, " & maxComplexity & ")")
+        Return CLng(Db.Scalar("SELECT MAX(id_complet) FROM Complet WHERE nume = N'" & name & "'"))
+    End Function
+
+    ' A hearing of the panel, days from today.
+    Private Shared Function Hearing(ByVal panelId As Long, ByVal days As Integer) As Long
+        Db.Exec("INSERT INTO Sedinta (data, id_complet, id_departament, ora) VALUES (CONVERT(datetime, CONVERT(varchar(10), DATEADD(day, " & days & ", GETDATE()), 120), 120), " & panelId & ", 1, '09:00')")
+        Return CLng(Db.Scalar("SELECT MAX(id_sedinta) FROM Sedinta WHERE id_complet = " & panelId))
+    End Function
+
+    ' A dossier of the first department waiting for the automatic distribution.
+    Private Shared Function Dossier(ByVal number As String, ByVal term As Integer, ByVal complexity As Integer) As Long
+        Db.Exec("INSERT INTO Dosar (numar_national, numar_chr, data, id_departament, id_tipcategoriecaz, id_tipstadiuprocesual, id_tipobiectdosar, automat, id_tiptermen, complexitate) " &
+                "VALUES ('" & number & "', '" & number & "', GETDATE(), 1, 1, 1, 1, 1, " & term & ", " & complexity & ")")
+        Return CLng(Db.Scalar("SELECT id_dosar FROM Dosar WHERE numar_national = '" & number & "'"))
+    End Function
+
+    ' Takes away the dossiers numbered like, their hearings and allocations, and the panels named like.
+    Private Shared Sub Clean(ByVal numbers As String, ByVal panels As String)
+        Dim d As String = "(SELECT id_dosar FROM Dosar WHERE numar_national LIKE '" & numbers & "')"
+        Db.Exec("DELETE FROM Sedinta_Dosar WHERE id_dosar IN " & d & " DELETE FROM DosareAlocateComplet WHERE DosarId IN " & d &
+                " DELETE FROM DosareAlocateCompletIstoric WHERE id_dosar IN " & d & " DELETE FROM Dosar_Repartizare_Sedinta WHERE id_dosar IN " & d &
+                " DELETE FROM Dosar_Repartizare_Sedinta_Istoric WHERE id_dosar IN " & d & " DELETE FROM Department_Movement WHERE id_dosar IN " & d &
+                " DELETE FROM Dosar WHERE numar_national LIKE '" & numbers & "'" &
+                " DELETE FROM Sedinta_Dosar WHERE id_sedinta IN (SELECT id_sedinta FROM Sedinta WHERE id_complet IN (SELECT id_complet FROM Complet WHERE nume LIKE N'" & panels & "'))" &
+                " DELETE FROM Sedinta WHERE id_complet IN (SELECT id_complet FROM Complet WHERE nume LIKE N'" & panels & "')" &
+                " DELETE FROM Complet WHERE nume LIKE N'" & panels & "'")
+    End Sub
+
+    <Fact>
+    Public Sub AutomaticDistributionAsksBeforeAPanelIsOverloaded()
+        ' Three urgent dossiers of complexity 6 and a hearing in three days of a panel that takes
+        ' 10: the first goes on it, the second is put on it when the user accepts the excess, the
+        ' third is postponed 7 days, past the urgent term's last hearing, so it is allocated to a
+        ' panel without a first hearing, as the ordinary dossier whose days have no hearing.
+        Dim b As Browser = LogIn("admin")
+        Try
+            Dim s As Long = Hearing(Panel("T14 A", 10), 3)
+            Dim d1 As Long = Dossier("14201/2/2099", 1, 6), d2 As Long = Dossier("14202/2/2099", 1, 6), d3 As Long = Dossier("14203/2/2099", 1, 6)
+            Dim d4 As Long = Dossier("14204/2/2099", 2, 6)
+            b.Get("repartizare_dosare.aspx")
+            Assert.Contains("Dosare de repartizat: <b>4</b>", b.Html)
+            Assert.Matches("Fond: 4\s*\[(Urgent: 3|Obişnuit: 1)\] \[(Urgent: 3|Obişnuit: 1)\]", b.Html)
+            b.Post("btnRepartizare")
+            Assert.Contains("Complexitatea maximă va fi depăşită cu 2. <font color='red'>URGENT</font>", b.Html)
+            Assert.DoesNotContain("name=""btnRepartizare""", b.Html)
+            b.Post("btnOverload")
+            Assert.Contains("Complexitatea maximă va fi depăşită cu 8.", b.Html)
+            Assert.Equal(2, CInt(Db.Scalar("SELECT COUNT(*) FROM Sedinta_Dosar WHERE id_sedinta = " & s)))
+            b.Post("btnPostPone")
+            Assert.Contains("S-au repartizat 2 dosare.", b.Html)
+            Assert.Contains("Dosare de repartizat: 0", b.Html)
+            Assert.Equal(7, CInt(Db.Scalar("SELECT zile_amanare_repartizare FROM Dosar WHERE id_dosar = " & d3)))
+            Assert.Equal(8, CInt(Db.Scalar("SELECT DATEDIFF(day, GETDATE(), RecommendedDate) FROM DosareAlocateComplet WHERE DosarId = " & d3)))
+            Assert.Equal(10, CInt(Db.Scalar("SELECT DATEDIFF(day, GETDATE(), RecommendedDate) FROM DosareAlocateComplet WHERE DosarId = " & d4)))
+            Assert.Matches("14202/2/2099</td><td>Fond</td><td>pretenţii</td><td>T14 A</td><td>\d\d/\d\d/\d{4}</td><td><span[^>]*><input[^>]*checked", b.Html)
+            Assert.Contains("Repartizat fără prim termen pe completul", b.Html)
+            b.Post("btnPrint")
+            Assert.DoesNotContain("name=""btnRepartizare""", b.Html)
+            Assert.Contains("14204/2/2099", b.Html)
+            b.Post("btnBack")
+            Assert.Contains("name=""btnRepartizare""", b.Html)
+        Finally
+            Clean("142__/2/2099", "T14 A")
+        End Try
+    End Sub
 End Class
