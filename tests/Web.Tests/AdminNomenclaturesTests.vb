@@ -237,6 +237,14 @@ Public Class AdminNomenclaturesTests
             b.Post("btnSterge")
             Assert.DoesNotContain("test12", b.Html)
             Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM L_Sala WHERE nume LIKE '0test12%'")))
+            ' A room deleted meanwhile is not modified: the procedure's error code is shown.
+            Db.Exec("INSERT INTO L_Sala (nume, activ) VALUES ('0test12 sala c', 1)")
+            b.Get("admin/sala.aspx")
+            b.PostBack("CourtsGridView1", "Sort$SalaNume")
+            b.PostBack("CourtsGridView1", "Alege$0")
+            Db.Exec("DELETE FROM L_Sala WHERE nume LIKE '0test12%'")
+            b.Post("btnModifica", "txtNume", "0test12 sala d")
+            Assert.Contains("Eroare la modificarea datelor:SP:Sala_AdaugaModificaSterge:1", b.Html)
         Finally
             Db.Exec("DELETE FROM L_Sala WHERE nume LIKE '0test12%'")
         End Try
