@@ -568,3 +568,855 @@ INSERT INTO N_TipExecutarePedeapsa (id, nume) VALUES
 (7, N'Executarea pedepsei în regim de detenţie'), (8, N'Executarea amenzii'),
 (9, N'Măsuri educative neprivative de libertate'), (10, N'Măsuri educative privative de libertate')
 GO
+CREATE PROCEDURE Executions_Penal_Modify
+    @id_execution bigint,
+    @RegistrationDate smalldatetime,
+    @Person_AgeCommittedTheOffence smallint,
+    @N_AttackPeriod_ID int,
+    @AttackPeriodStartType bit,
+    @CommunicationDate smalldatetime,
+    @DateOfConfirmationOfDesicionCommunication smalldatetime,
+    @DateOfResendingTheDecision smalldatetime,
+    @DateWhenDecisionBecameFinal smalldatetime,
+    @DateWhenDecisionBecameFinalOther smalldatetime,
+    @N_JudgmentBecameFinalType_ID int,
+    @Minutes nvarchar(max),
+    @Mention varchar(255),
+    @ClosingComments varchar(255),
+    @HasAmnesty bit,
+    @HasPardon bit,
+    @IsClosed bit,
+    @N_ResponsiblyJudicator_ID int,
+    @FinalPunishents_Days smallint,
+    @FinalPunishents_Months smallint,
+    @FinalPunishents_Years smallint,
+    @FinalPunishents_MoneyAmount money,
+    @FinalPunishents_MoneyCurrency int,
+    @FinalPunishents_DeductionDays smallint,
+    @FinalPunishents_DeductionMonths smallint,
+    @FinalPunishents_DeductionYears smallint,
+    @FinalPunishents_DeductionMoneyAmount money,
+    @FinalPunishents_DeductionMoneyCurrency int,
+    @FinalPunishents_DeductionStartDate datetime,
+    @FinalPunishents_DeductionEndDate datetime,
+    @FinalPunishents_DeductionInfo varchar(200),
+    @FinalPunishents_SporDays smallint,
+    @FinalPunishents_SporMonths smallint,
+    @FinalPunishents_SporYears smallint,
+    @FinalPunishents_SporMoneyAmount money,
+    @FinalPunishents_SporMoneyCurrency int,
+    @FinalPunishents_ThisStageDays smallint,
+    @FinalPunishents_ThisStageMonths smallint,
+    @FinalPunishents_ThisStageYears smallint,
+    @FinalPunishents_ThisStageMoneyAmount money,
+    @FinalPunishents_ThisStageMoneyCurrency int,
+    @FinalPunishents_OutputDays smallint,
+    @FinalPunishents_OutputMonths smallint,
+    @FinalPunishents_OutputYears smallint,
+    @FinalPunishents_OutputMoneyAmount money,
+    @FinalPunishents_OutputMoneyCurrency int,
+    @FinalPunishents_ToExecuteDays smallint,
+    @FinalPunishents_ToExecuteMonths smallint,
+    @FinalPunishents_ToExecuteYears smallint,
+    @FinalPunishents_ToExecuteMoneyAmount money,
+    @FinalPunishents_ToExecuteMoneyCurrency int,
+    @AmendsForTheState_Value money,
+    @AmendsForTheState_Currency_ID int,
+    @AmendsToPay_Value money,
+    @AmendsToPay_Currency_ID int,
+    @AmendsToReceive_Value money,
+    @AmendsToReceive_Currency_ID int,
+    @JudicialExpensies_Value money,
+    @JudicialExpensies_Currency_ID int,
+    @LowerFees_Value money,
+    @LowerFees_Currency_ID int,
+    @LowerFees_PayableBy bit,
+    @CancelationAct varchar(1000),
+    @AttempPeriod_Days smallint,
+    @AttempPeriod_Months smallint,
+    @AttempPeriod_Years smallint,
+    @DateWhenTheSupervisionBegins smalldatetime,
+    @DateWhenTheSupervisionEnds smalldatetime,
+    @N_MeasuresAboutTheStateOfTheArest_ID int,
+    @ObligationsIDs varchar(50),
+    @N_ProbationService_ID int,
+    @N_ReeducationCenter_ID int,
+    @N_RelatedMeasuresAndObligations_IDs varchar(50),
+    @N_supervisionAuthority_ID int,
+    @N_WayOfExecution_ID int,
+    @WorkPlace varchar(50),
+    @ComplimentaryPunishmentsIDs varchar(50),
+    @N_EducativeMeasures_ID int,
+    @ParallerPunishmentsIDs varchar(50),
+    @SafetyMeasuresIDs varchar(50),
+    @N_ActionForSafetyMeasures_ID int,
+    @DateOfStartOfExecution smalldatetime,
+    @ConfirmationOfBegining_Number varchar(50),
+    @ConfirmationOfBegining_Institution int,
+    @ConfirmationOfBegining_Date smalldatetime,
+    @SupervisionMeasureID int,
+    @ObligationDetails varchar(400),
+    @ObligationModifications varchar(200),
+    @ProbationCounsellorID int,
+    @StartDate smalldatetime,
+    @EndDate smalldatetime,
+    @CommunityServiceDays int,
+    @PenitentiaryID int,
+    @AddressNoConfirmation varchar(50),
+    @LeftToExecute_Days smallint,
+    @LeftToExecute_Months smallint,
+    @LeftToExecute_Years smallint,
+    @ExecutionModeID int,
+    @ExecutionModeDetails varchar(300),
+    @PunishmentMeasureTypeID int,
+    @PersonResponsable varchar(100),
+    @MeasureDetails varchar(500),
+    @EducationalCenterID int,
+    @ComplimentaryPunishmentsDetails varchar(400),
+    @ComplimentaryPunishments_Days smallint,
+    @ComplimentaryPunishments_Months smallint,
+    @ComplimentaryPunishments_Years smallint,
+    @ParallerPunishmentsDetails varchar(200),
+    @SafetyMeasuresDetails varchar(1000),
+    @SafetyMeasuresModifications varchar(800),
+    @SuppressedSafetyMeasuresAmount varchar(200),
+    @SuppressedSafetyMeasuresPossessions varchar(800),
+    @AmendsToPayDetails varchar(400),
+    @AmendsToRecieveDetails varchar(400),
+    @AmendsForTheStateDetails varchar(400),
+    @LawyerFeesDetails varchar(400),
+    @ReturningPossessions varchar(400),
+    @PassPossessionToStatePropertyID int,
+    @JudicialExpenciesDetails varchar(300),
+    @JudicialExpenciesSituationID int
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE Executions_Penal SET
+        RegistrationDate = @RegistrationDate,
+        Person_AgeCommittedTheOffence = @Person_AgeCommittedTheOffence,
+        N_AttackPeriod_ID = @N_AttackPeriod_ID,
+        AttackPeriodStartType = @AttackPeriodStartType,
+        CommunicationDate = @CommunicationDate,
+        DateOfConfirmationOfDesicionCommunication = @DateOfConfirmationOfDesicionCommunication,
+        DateOfResendingTheDecision = @DateOfResendingTheDecision,
+        DateWhenDecisionBecameFinal = @DateWhenDecisionBecameFinal,
+        DateWhenDecisionBecameFinalOther = @DateWhenDecisionBecameFinalOther,
+        N_JudgmentBecameFinalType_ID = @N_JudgmentBecameFinalType_ID,
+        Minutes = @Minutes,
+        Mention = @Mention,
+        ClosingComments = @ClosingComments,
+        HasAmnesty = @HasAmnesty,
+        HasPardon = @HasPardon,
+        IsClosed = @IsClosed,
+        N_ResponsiblyJudicator_ID = @N_ResponsiblyJudicator_ID,
+        FinalPunishents_Days = @FinalPunishents_Days,
+        FinalPunishents_Months = @FinalPunishents_Months,
+        FinalPunishents_Years = @FinalPunishents_Years,
+        FinalPunishents_MoneyAmount = @FinalPunishents_MoneyAmount,
+        FinalPunishents_MoneyCurrency = @FinalPunishents_MoneyCurrency,
+        FinalPunishents_DeductionDays = @FinalPunishents_DeductionDays,
+        FinalPunishents_DeductionMonths = @FinalPunishents_DeductionMonths,
+        FinalPunishents_DeductionYears = @FinalPunishents_DeductionYears,
+        FinalPunishents_DeductionMoneyAmount = @FinalPunishents_DeductionMoneyAmount,
+        FinalPunishents_DeductionMoneyCurrency = @FinalPunishents_DeductionMoneyCurrency,
+        FinalPunishents_DeductionStartDate = @FinalPunishents_DeductionStartDate,
+        FinalPunishents_DeductionEndDate = @FinalPunishents_DeductionEndDate,
+        FinalPunishents_DeductionInfo = @FinalPunishents_DeductionInfo,
+        FinalPunishents_SporDays = @FinalPunishents_SporDays,
+        FinalPunishents_SporMonths = @FinalPunishents_SporMonths,
+        FinalPunishents_SporYears = @FinalPunishents_SporYears,
+        FinalPunishents_SporMoneyAmount = @FinalPunishents_SporMoneyAmount,
+        FinalPunishents_SporMoneyCurrency = @FinalPunishents_SporMoneyCurrency,
+        FinalPunishents_ThisStageDays = @FinalPunishents_ThisStageDays,
+        FinalPunishents_ThisStageMonths = @FinalPunishents_ThisStageMonths,
+        FinalPunishents_ThisStageYears = @FinalPunishents_ThisStageYears,
+        FinalPunishents_ThisStageMoneyAmount = @FinalPunishents_ThisStageMoneyAmount,
+        FinalPunishents_ThisStageMoneyCurrency = @FinalPunishents_ThisStageMoneyCurrency,
+        FinalPunishents_OutputDays = @FinalPunishents_OutputDays,
+        FinalPunishents_OutputMonths = @FinalPunishents_OutputMonths,
+        FinalPunishents_OutputYears = @FinalPunishents_OutputYears,
+        FinalPunishents_OutputMoneyAmount = @FinalPunishents_OutputMoneyAmount,
+        FinalPunishents_OutputMoneyCurrency = @FinalPunishents_OutputMoneyCurrency,
+        FinalPunishents_ToExecuteDays = @FinalPunishents_ToExecuteDays,
+        FinalPunishents_ToExecuteMonths = @FinalPunishents_ToExecuteMonths,
+        FinalPunishents_ToExecuteYears = @FinalPunishents_ToExecuteYears,
+        FinalPunishents_ToExecuteMoneyAmount = @FinalPunishents_ToExecuteMoneyAmount,
+        FinalPunishents_ToExecuteMoneyCurrency = @FinalPunishents_ToExecuteMoneyCurrency,
+        AmendsForTheState_Value = @AmendsForTheState_Value,
+        AmendsForTheState_Currency_ID = @AmendsForTheState_Currency_ID,
+        AmendsToPay_Value = @AmendsToPay_Value,
+        AmendsToPay_Currency_ID = @AmendsToPay_Currency_ID,
+        AmendsToReceive_Value = @AmendsToReceive_Value,
+        AmendsToReceive_Currency_ID = @AmendsToReceive_Currency_ID,
+        JudicialExpensies_Value = @JudicialExpensies_Value,
+        JudicialExpensies_Currency_ID = @JudicialExpensies_Currency_ID,
+        LowerFees_Value = @LowerFees_Value,
+        LowerFees_Currency_ID = @LowerFees_Currency_ID,
+        LowerFees_PayableBy = @LowerFees_PayableBy,
+        CancelationAct = @CancelationAct,
+        AttempPeriod_Days = @AttempPeriod_Days,
+        AttempPeriod_Months = @AttempPeriod_Months,
+        AttempPeriod_Years = @AttempPeriod_Years,
+        DateWhenTheSupervisionBegins = @DateWhenTheSupervisionBegins,
+        DateWhenTheSupervisionEnds = @DateWhenTheSupervisionEnds,
+        N_MeasuresAboutTheStateOfTheArest_ID = @N_MeasuresAboutTheStateOfTheArest_ID,
+        ObligationsIDs = @ObligationsIDs,
+        N_ProbationService_ID = @N_ProbationService_ID,
+        N_ReeducationCenter_ID = @N_ReeducationCenter_ID,
+        N_RelatedMeasuresAndObligations_IDs = @N_RelatedMeasuresAndObligations_IDs,
+        N_supervisionAuthority_ID = @N_supervisionAuthority_ID,
+        N_WayOfExecution_ID = @N_WayOfExecution_ID,
+        WorkPlace = @WorkPlace,
+        ComplimentaryPunishmentsIDs = @ComplimentaryPunishmentsIDs,
+        N_EducativeMeasures_ID = @N_EducativeMeasures_ID,
+        ParallerPunishmentsIDs = @ParallerPunishmentsIDs,
+        SafetyMeasuresIDs = @SafetyMeasuresIDs,
+        N_ActionForSafetyMeasures_ID = @N_ActionForSafetyMeasures_ID,
+        DateOfStartOfExecution = @DateOfStartOfExecution,
+        ConfirmationOfBegining_Number = @ConfirmationOfBegining_Number,
+        ConfirmationOfBegining_Institution = @ConfirmationOfBegining_Institution,
+        ConfirmationOfBegining_Date = @ConfirmationOfBegining_Date,
+        SupervisionMeasureID = @SupervisionMeasureID,
+        ObligationDetails = @ObligationDetails,
+        ObligationModifications = @ObligationModifications,
+        ProbationCounsellorID = @ProbationCounsellorID,
+        StartDate = @StartDate,
+        EndDate = @EndDate,
+        CommunityServiceDays = @CommunityServiceDays,
+        PenitentiaryID = @PenitentiaryID,
+        AddressNoConfirmation = @AddressNoConfirmation,
+        LeftToExecute_Days = @LeftToExecute_Days,
+        LeftToExecute_Months = @LeftToExecute_Months,
+        LeftToExecute_Years = @LeftToExecute_Years,
+        ExecutionModeID = @ExecutionModeID,
+        ExecutionModeDetails = @ExecutionModeDetails,
+        PunishmentMeasureTypeID = @PunishmentMeasureTypeID,
+        PersonResponsable = @PersonResponsable,
+        MeasureDetails = @MeasureDetails,
+        EducationalCenterID = @EducationalCenterID,
+        ComplimentaryPunishmentsDetails = @ComplimentaryPunishmentsDetails,
+        ComplimentaryPunishments_Days = @ComplimentaryPunishments_Days,
+        ComplimentaryPunishments_Months = @ComplimentaryPunishments_Months,
+        ComplimentaryPunishments_Years = @ComplimentaryPunishments_Years,
+        ParallerPunishmentsDetails = @ParallerPunishmentsDetails,
+        SafetyMeasuresDetails = @SafetyMeasuresDetails,
+        SafetyMeasuresModifications = @SafetyMeasuresModifications,
+        SuppressedSafetyMeasuresAmount = @SuppressedSafetyMeasuresAmount,
+        SuppressedSafetyMeasuresPossessions = @SuppressedSafetyMeasuresPossessions,
+        AmendsToPayDetails = @AmendsToPayDetails,
+        AmendsToRecieveDetails = @AmendsToRecieveDetails,
+        AmendsForTheStateDetails = @AmendsForTheStateDetails,
+        LawyerFeesDetails = @LawyerFeesDetails,
+        ReturningPossessions = @ReturningPossessions,
+        PassPossessionToStatePropertyID = @PassPossessionToStatePropertyID,
+        JudicialExpenciesDetails = @JudicialExpenciesDetails,
+        JudicialExpenciesSituationID = @JudicialExpenciesSituationID
+    WHERE id_execution = @id_execution
+    IF @@ROWCOUNT = 0 RETURN 1
+    RETURN 0
+END
+GO
+-- Deletes an execution with its objects, their qualification and measures, its alerts and its
+-- supervision request (RETURN 1: no such execution).
+CREATE PROCEDURE Executions_Penal_Delete
+    @execution_id bigint
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF NOT EXISTS (SELECT 1 FROM Executions_Penal WHERE id_execution = @execution_id) RETURN 1
+    DELETE FROM Executions_Penal_ObjectMeasures WHERE ExecutionObjectID IN (SELECT id FROM Executions_Penal_Objects WHERE Execution_ID = @execution_id)
+    DELETE FROM Executions_Penal_ObjectDetails WHERE ExecutionObjectID IN (SELECT id FROM Executions_Penal_Objects WHERE Execution_ID = @execution_id)
+    DELETE FROM Executions_Penal_Objects WHERE Execution_ID = @execution_id
+    DELETE FROM Executions_Penal_Alerts WHERE ExecutionID = @execution_id
+    DELETE FROM Executions_Penal_SupervisionRequest WHERE ID = @execution_id
+    DELETE FROM Executions_Penal WHERE id_execution = @execution_id
+    RETURN 0
+END
+GO
+-- The measures (educational or of safety) of an execution's object, by detail type, with their
+-- length.
+CREATE TABLE Executions_Penal_ObjectMeasures (
+    id bigint IDENTITY(1,1) PRIMARY KEY,
+    ExecutionObjectID bigint NOT NULL,
+    MeasureDetailTypeID int NOT NULL,
+    MeasureDays smallint NULL,
+    MeasureWeeks smallint NULL,
+    MeasureMonths smallint NULL,
+    MeasureYears smallint NULL
+)
+GO
+-- Sets the length of one measure of an object (a second save replaces it).
+CREATE PROCEDURE Executions_Penal_ObjectMeasure_Create
+    @ExecutionObjectID bigint,
+    @MeasureDetailTypeID int,
+    @Days smallint,
+    @Months smallint,
+    @Years smallint,
+    @Weeks smallint
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM Executions_Penal_ObjectMeasures WHERE ExecutionObjectID = @ExecutionObjectID AND MeasureDetailTypeID = @MeasureDetailTypeID
+    INSERT INTO Executions_Penal_ObjectMeasures (ExecutionObjectID, MeasureDetailTypeID, MeasureDays, MeasureWeeks, MeasureMonths, MeasureYears)
+    VALUES (@ExecutionObjectID, @MeasureDetailTypeID, @Days, @Weeks, @Months, @Years)
+    RETURN 0
+END
+GO
+-- The solution given for one object of an execution (RETURN 1: no such object).
+CREATE PROCEDURE Executions_Penal_ObjectSolution_Modify
+    @object_id bigint,
+    @SolutionText varchar(255),
+    @N_TypeOfSolution_ID int,
+    @ImprisonmentDays smallint,
+    @ImprisonmentMonths smallint,
+    @ImprisonmentYears smallint,
+    @Fine money,
+    @FineCurrency_ID int,
+    @IsImprisonmentEnabled bit,
+    @IsFineEnabled bit,
+    @IsAdministrativeFineEnabled bit,
+    @AdministrativeFine money,
+    @AdministrativeFineCurrency_ID int,
+    @ChangeComments varchar(255),
+    @FineDays int = NULL,
+    @FineFactor decimal(18, 4) = NULL,
+    @EducationalMeasureTypeID int = NULL
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE Executions_Penal_Objects SET SolutionText = @SolutionText, N_TypeOfSolution_ID = @N_TypeOfSolution_ID,
+        ImprisonmentDays = @ImprisonmentDays, ImprisonmentMonths = @ImprisonmentMonths, ImprisonmentYears = @ImprisonmentYears,
+        Fine = @Fine, FineCurrency_ID = @FineCurrency_ID, IsImprisonmentEnabled = ISNULL(@IsImprisonmentEnabled, 0),
+        IsFineEnabled = ISNULL(@IsFineEnabled, 0), IsAdministrativeFineEnabled = ISNULL(@IsAdministrativeFineEnabled, 0),
+        AdministrativeFine = @AdministrativeFine, AdministrativeFineCurrency_ID = @AdministrativeFineCurrency_ID,
+        ChangeComments = @ChangeComments, FineDays = @FineDays, FineFactor = @FineFactor, EducationalMeasureTypeID = @EducationalMeasureTypeID
+    WHERE id = @object_id
+    IF @@ROWCOUNT = 0 RETURN 1
+    RETURN 0
+END
+GO
+CREATE PROCEDURE Executions_Penal_ObjectAttribute_Modify
+    @ID bigint,
+    @Articol varchar(20),
+    @ArticolIndex varchar(20),
+    @Alineat varchar(20),
+    @AlineatIndex varchar(20),
+    @Punct varchar(20),
+    @PunctIndex varchar(20),
+    @Teza varchar(20),
+    @TezaIndex varchar(20),
+    @Litera varchar(20),
+    @LiteraIndex varchar(20),
+    @N_ActNormativID int,
+    @N_TypeOfObjectAssociation_ID int,
+    @RecordIndex smallint,
+    @N_ObjectAttribute_ID int
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE Executions_Penal_ObjectDetails SET Articol = @Articol, ArticolIndex = @ArticolIndex, Alineat = @Alineat, AlineatIndex = @AlineatIndex,
+        Punct = @Punct, PunctIndex = @PunctIndex, Teza = @Teza, TezaIndex = @TezaIndex, Litera = @Litera, LiteraIndex = @LiteraIndex,
+        N_ActNormativID = @N_ActNormativID, N_TypeOfObjectAssociation_ID = @N_TypeOfObjectAssociation_ID, RecordIndex = @RecordIndex,
+        N_ObjectAttribute_ID = @N_ObjectAttribute_ID
+    WHERE id = @ID
+    IF @@ROWCOUNT = 0 RETURN 1
+    RETURN 0
+END
+GO
+CREATE PROCEDURE Executions_Penal_ObjectAttribute_Delete
+    @objectAttribute_id bigint
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM Executions_Penal_ObjectDetails WHERE id = @objectAttribute_id
+    RETURN 0
+END
+GO
+
+-- The institutions: active or not; id_tipentitatejudiciara 1 prosecutor's office, 2 court,
+-- 4 penitentiary, 5 probation service, 6 educational centre. ECRIS_appserver: the address its
+-- packages go to.
+ALTER TABLE Institutie ADD activ bit NOT NULL DEFAULT 1
+GO
+CREATE VIEW v_N_Institutie AS
+SELECT id, nume, localitate, judet, codECLI, ECRIS_appserver, id_tipentitatejudiciara, activ FROM Institutie
+GO
+CREATE VIEW v_N_Institutie_Probation AS
+SELECT id, nume, ECRIS_appserver FROM Institutie WHERE id_tipentitatejudiciara = 5 AND activ = 1
+GO
+CREATE VIEW v_N_Institutie_CentruReeducare AS
+SELECT id, nume, activ FROM Institutie WHERE id_tipentitatejudiciara = 6
+GO
+-- The counsellors of a probation service.
+CREATE TABLE N_ConsilieriInstitutie (id int NOT NULL PRIMARY KEY, nume nvarchar(100) NOT NULL, id_institutie int NOT NULL, activ bit NOT NULL DEFAULT 1)
+GO
+CREATE VIEW v_N_ConsilieriInstitutie AS SELECT id, nume, id_institutie, activ FROM N_ConsilieriInstitutie
+GO
+-- The judges (the staff of the judge's function) a closed execution is assigned to.
+CREATE VIEW v_Personel_Judecatores AS
+SELECT p.id_personal AS id, p.nume + ' ' + p.prenume AS name
+FROM Personal p INNER JOIN Master_Config m ON m.nume_parametru = 'id_functie_judecator' AND m.valoare_int = p.id_functie
+WHERE p.activ = 1
+GO
+
+-- The nomenclatures of the details of an execution (filtru1: the way of execution, or the
+-- measure type, an entry belongs to).
+CREATE TABLE N_Executions_JudgmentBecameFinalType (id int NOT NULL PRIMARY KEY, name nvarchar(200) NOT NULL, activ bit NOT NULL DEFAULT 1)
+GO
+CREATE VIEW v_N_Executions_JudgmentBecameFinalType AS SELECT id, name, activ FROM N_Executions_JudgmentBecameFinalType
+GO
+CREATE TABLE N_Executions_SupervisionAuthority (id int NOT NULL PRIMARY KEY, Name nvarchar(200) NOT NULL, activ bit NOT NULL DEFAULT 1)
+GO
+CREATE VIEW v_N_Executions_SupervisionAuthority AS SELECT id, Name, activ FROM N_Executions_SupervisionAuthority
+GO
+CREATE TABLE N_Executions_SupervisionMeasures (id int NOT NULL PRIMARY KEY, Name nvarchar(300) NOT NULL, activ bit NOT NULL DEFAULT 1, filtru1 int NULL)
+GO
+CREATE VIEW v_N_Executions_SupervisionMeasures AS SELECT id, Name, activ, filtru1 FROM N_Executions_SupervisionMeasures
+GO
+CREATE TABLE N_Executions_Obligations (id int NOT NULL PRIMARY KEY, Name nvarchar(300) NOT NULL, activ bit NOT NULL DEFAULT 1, filtru1 int NULL)
+GO
+CREATE VIEW v_N_Executions_Obligations AS SELECT id, Name, activ, filtru1 FROM N_Executions_Obligations
+GO
+CREATE TABLE N_Executions_ReeducationCenter (id int NOT NULL PRIMARY KEY, Name nvarchar(200) NOT NULL, activ bit NOT NULL DEFAULT 1)
+GO
+CREATE VIEW v_N_Executions_ReeducationCenter AS SELECT id, Name, activ FROM N_Executions_ReeducationCenter
+GO
+CREATE TABLE N_Executions_RelatedMeasuresAndObligations (id int NOT NULL PRIMARY KEY, Name nvarchar(300) NOT NULL, activ bit NOT NULL DEFAULT 1)
+GO
+CREATE VIEW v_N_Executions_RelatedMeasuresAndObligations AS SELECT id, Name, activ FROM N_Executions_RelatedMeasuresAndObligations
+GO
+CREATE TABLE N_Executions_MeasuresAboutTheStateOfTheArest (id int NOT NULL PRIMARY KEY, Name nvarchar(200) NOT NULL, activ bit NOT NULL DEFAULT 1)
+GO
+CREATE VIEW v_N_Executions_MeasuresAboutTheStateOfTheArest AS SELECT id, Name, activ FROM N_Executions_MeasuresAboutTheStateOfTheArest
+GO
+CREATE TABLE N_Executions_ActionsForSafetyMeasures (id int NOT NULL PRIMARY KEY, Name nvarchar(200) NOT NULL, activ bit NOT NULL DEFAULT 1)
+GO
+CREATE VIEW v_N_Executions_ActionsForSafetyMeasures AS SELECT id, Name, activ FROM N_Executions_ActionsForSafetyMeasures
+GO
+CREATE TABLE N_Executions_JudicialExpenciesSituation (id int NOT NULL PRIMARY KEY, Name nvarchar(200) NOT NULL, activ bit NOT NULL DEFAULT 1)
+GO
+CREATE TABLE N_Executions_PassPossessionToStateProperty (id int NOT NULL PRIMARY KEY, Name nvarchar(200) NOT NULL, activ bit NOT NULL DEFAULT 1)
+GO
+CREATE TABLE N_Executions_Mode (id int NOT NULL PRIMARY KEY, Name nvarchar(200) NOT NULL, activ bit NOT NULL DEFAULT 1)
+GO
+CREATE TABLE N_Executions_PunishmentMeasureType (id int NOT NULL PRIMARY KEY, Name nvarchar(200) NOT NULL, activ bit NOT NULL DEFAULT 1, filtru1 int NULL)
+GO
+CREATE TABLE N_Executions_MeasureDetailTypes (id int NOT NULL PRIMARY KEY, Name nvarchar(200) NOT NULL, activ bit NOT NULL DEFAULT 1, filtru1 int NULL)
+GO
+-- Complementary and accessory punishments (filtru1 1 complementary, 2 both), educational and
+-- safety measures.
+CREATE TABLE N_TipPedeapsaComplimentara (id int NOT NULL PRIMARY KEY, nume nvarchar(200) NOT NULL, activ bit NOT NULL DEFAULT 1, filtru1 int NULL)
+GO
+CREATE VIEW V_N_TipPedeapsaComplimentara AS SELECT id, nume, activ, filtru1 FROM N_TipPedeapsaComplimentara
+GO
+CREATE TABLE N_TipMasuriEducative (id int NOT NULL PRIMARY KEY, nume nvarchar(200) NOT NULL, activ bit NOT NULL DEFAULT 1)
+GO
+CREATE VIEW V_N_TipMasuriEducative AS SELECT id, nume, activ FROM N_TipMasuriEducative
+GO
+CREATE TABLE N_TipMasuraSiguranta (id int NOT NULL PRIMARY KEY, nume nvarchar(200) NOT NULL, activ bit NOT NULL DEFAULT 1)
+GO
+CREATE VIEW V_N_TipMasuraSiguranta AS SELECT id, nume, activ FROM N_TipMasuraSiguranta
+GO
+-- The normative acts and the ways an object's articles are joined.
+CREATE TABLE N_ObjectActNormativ (id int NOT NULL PRIMARY KEY, name nvarchar(200) NOT NULL)
+GO
+CREATE VIEW v_N_ObjectActNormativ AS SELECT id, name FROM N_ObjectActNormativ
+GO
+CREATE TABLE N_Executions_TypeOfObjectAssociation (id int NOT NULL PRIMARY KEY, name nvarchar(100) NOT NULL)
+GO
+CREATE VIEW v_N_Executions_TypeOfObjectAssociation AS SELECT id, name FROM N_Executions_TypeOfObjectAssociation
+GO
+-- The qualifications of the nomenclature with their full text (Art. 228 alin. 1 Cod penal) and
+-- their act's name; ParentID: the object type.
+ALTER VIEW v_N_ObjectAttributes AS
+SELECT a.id, a.N_TipObiectDosar_ID, a.N_TipObiectDosar_ID AS ParentID, a.Article, a.Article_Index, a.Alineat, a.Alineat_Index, a.Punct, a.Punct_Index,
+       a.Teza, a.Teza_Index, a.Litera, a.Litera_Index, a.ActNormativ_ID, n.name AS ActNormativ_Name,
+       'Art. ' + ISNULL(a.Article, '') + ISNULL(' alin. ' + a.Alineat, '') + ISNULL(' pct. ' + a.Punct, '') + ISNULL(' lit. ' + a.Litera, '') + ISNULL(' ' + n.name, '') AS FullName
+FROM N_ObjectAttributes a LEFT OUTER JOIN N_ObjectActNormativ n ON n.id = a.ActNormativ_ID
+GO
+-- The object details with the act's name and the qualification's full text, as the requests
+-- sent to probation describe them.
+ALTER VIEW v_Executions_Penal_ObjectDetails AS
+SELECT d.id, d.ExecutionObjectID, o.Execution_ID, d.Articol, d.ArticolIndex, d.Alineat, d.AlineatIndex, d.Punct, d.PunctIndex,
+       d.Teza, d.TezaIndex, d.Litera, d.LiteraIndex, d.N_ActNormativID, n.name AS N_ActNormativName, d.N_TypeOfObjectAssociation_ID,
+       d.RecordIndex, d.N_ObjectAttribute_ID, o.TipObject_ID AS N_TipObiectDosar_ID,
+       'Art. ' + ISNULL(d.Articol, '') + ISNULL(' alin. ' + d.Alineat, '') + ISNULL(' lit. ' + d.Litera, '') + ISNULL(' ' + n.name, '') AS FullName
+FROM Executions_Penal_ObjectDetails d
+INNER JOIN Executions_Penal_Objects o ON o.id = d.ExecutionObjectID
+LEFT OUTER JOIN N_ObjectActNormativ n ON n.id = d.N_ActNormativID
+GO
+
+-- Seed of the details' nomenclatures.
+INSERT INTO N_Executions_JudgmentBecameFinalType (id, name) VALUES (1, N'prin neapelare'), (2, N'prin retragerea apelului'), (3, N'prin respingerea apelului'), (4, N'la pronunţare')
+GO
+INSERT INTO N_Executions_SupervisionAuthority (id, Name) VALUES (1, N'Serviciul de probaţiune'), (2, N'Poliţia')
+GO
+INSERT INTO N_Executions_SupervisionMeasures (id, Name, filtru1) VALUES
+(1, N'să se prezinte la serviciul de probaţiune', 5), (2, N'să primească vizitele consilierului de probaţiune', 5),
+(3, N'să se prezinte la serviciul de probaţiune', 6), (4, N'să anunţe schimbarea locuinţei', 6)
+GO
+INSERT INTO N_Executions_Obligations (id, Name, filtru1) VALUES
+(1, N'să urmeze un curs de pregătire şcolară', 5), (2, N'să nu părăsească teritoriul României', 5),
+(3, N'să presteze o muncă neremunerată în folosul comunităţii', 6), (4, N'să nu se apropie de persoana vătămată', 6),
+(5, N'să frecventeze un program de reintegrare socială', 9), (6, N'să desfăşoare o activitate', NULL)
+GO
+INSERT INTO N_Executions_ReeducationCenter (id, Name) VALUES (1, N'Centrul de reeducare Exemplu')
+GO
+INSERT INTO N_Executions_RelatedMeasuresAndObligations (id, Name) VALUES (1, N'interzicerea unor drepturi'), (2, N'obligaţia de a nu conduce vehicule')
+GO
+INSERT INTO N_Executions_MeasuresAboutTheStateOfTheArest (id, Name) VALUES (1, N'menţinerea arestării'), (2, N'punerea în libertate'), (3, N'arestul la domiciliu')
+GO
+INSERT INTO N_Executions_ActionsForSafetyMeasures (id, Name) VALUES (1, N'confiscare'), (2, N'restituire')
+GO
+INSERT INTO N_Executions_JudicialExpenciesSituation (id, Name) VALUES (1, N'achitate'), (2, N'neachitate')
+GO
+INSERT INTO N_Executions_PassPossessionToStateProperty (id, Name) VALUES (1, N'bunuri confiscate'), (2, N'corpuri delicte')
+GO
+INSERT INTO N_Executions_Mode (id, Name) VALUES (1, N'plata integrală'), (2, N'plata în rate'), (3, N'muncă neremunerată')
+GO
+INSERT INTO N_Executions_PunishmentMeasureType (id, Name, filtru1) VALUES (1, N'stagiu de formare civică', 9), (2, N'supraveghere', 9), (3, N'internare într-un centru educativ', 10)
+GO
+INSERT INTO N_Executions_MeasureDetailTypes (id, Name, filtru1) VALUES
+(1, N'stagiu de formare civică', 1), (2, N'supravegherea', 1), (3, N'internarea într-un centru educativ', 2), (4, N'internarea într-un centru de detenţie', 2)
+GO
+INSERT INTO N_TipPedeapsaComplimentara (id, nume, filtru1) VALUES
+(1, N'interzicerea exercitării unor drepturi', 1), (2, N'degradarea militară', 1), (3, N'publicarea hotărârii', 1), (4, N'interzicerea dreptului de a fi ales', 2)
+GO
+INSERT INTO N_TipMasuriEducative (id, nume) VALUES (1, N'stagiu de formare civică'), (2, N'supravegherea'), (3, N'consemnarea la sfârşit de săptămână'), (4, N'asistarea zilnică')
+GO
+INSERT INTO N_TipMasuraSiguranta (id, nume) VALUES
+(1, N'obligarea la tratament medical'), (2, N'internarea medicală'), (3, N'interzicerea ocupării unei funcţii'),
+(6, N'confiscarea specială'), (8, N'interzicerea de a se afla în anumite localităţi'), (9, N'confiscarea extinsă')
+GO
+INSERT INTO N_ObjectActNormativ (id, name) VALUES (1, N'Cod penal'), (2, N'Cod de procedură penală'), (3, N'Legea 143/2000')
+GO
+INSERT INTO N_Executions_TypeOfObjectAssociation (id, name) VALUES (1, N'cu aplicarea'), (2, N'raportat la'), (3, N'şi')
+GO
+INSERT INTO N_ObjectAttributes (N_TipObiectDosar_ID, Article, Alineat, ActNormativ_ID) VALUES (2, '228', '1', 1), (2, '229', '1', 1)
+GO
+INSERT INTO Institutie (id, nume, localitate, judet, ECRIS_appserver, id_tipentitatejudiciara, curenta) VALUES
+(1601, N'Curtea de Apel Exemplu', N'Bucureşti', N'Bucureşti', '127.0.0.1', 2, 0),
+(1602, N'Penitenciarul Exemplu', N'Bucureşti', N'Bucureşti', '127.0.0.1', 4, 0),
+(1603, N'Serviciul de probaţiune de pe lângă Tribunalul Exemplu', N'Bucureşti', N'Bucureşti', '127.0.0.1', 5, 0),
+(1604, N'Centrul educativ Exemplu', N'Bucureşti', N'Bucureşti', NULL, 6, 0)
+GO
+INSERT INTO N_ConsilieriInstitutie (id, nume, id_institutie) VALUES (1, N'Georgescu Ana', 1603), (2, N'Marin Ioan', 1603)
+GO
+
+-- The external circuit of a dossier: its coming from (institutie_sursa) or going to another
+-- institution (institutie_destinatie), with the parts of the dossier the transfer carries.
+CREATE TABLE Dosar_Circuit_Extern (
+    id_dosar_circuit_extern bigint IDENTITY(1,1) PRIMARY KEY,
+    id_dosar bigint NOT NULL,
+    id_institutie_sursa int NULL,
+    id_institutie_destinatie int NULL,
+    data_iesire datetime NULL,
+    data_intrare datetime NULL,
+    id_cale_atac int NULL,
+    motiv nvarchar(500) NULL,
+    chkPartes bit NOT NULL DEFAULT 1,
+    chkParticipants bit NOT NULL DEFAULT 1,
+    chkComponents bit NOT NULL DEFAULT 1,
+    chkStatisticalInfo bit NOT NULL DEFAULT 1,
+    chkDocumentsFinal bit NOT NULL DEFAULT 1
+)
+GO
+CREATE VIEW v_Dosar_Circuit_Extern AS
+SELECT id_dosar_circuit_extern, id_dosar, id_institutie_sursa, id_institutie_destinatie, data_iesire, data_intrare, id_cale_atac, motiv,
+       chkPartes, chkParticipants, chkComponents, chkStatisticalInfo, chkDocumentsFinal
+FROM Dosar_Circuit_Extern
+GO
+CREATE VIEW v_Dosar_Circuit_Extern_Informatii_Complete AS
+SELECT c.id_dosar_circuit_extern, c.id_dosar, c.id_institutie_sursa, s.nume AS institutie_sursa, c.id_institutie_destinatie,
+       d.nume AS institutie_destinatie, c.data_iesire, c.data_intrare, c.id_cale_atac, c.motiv
+FROM Dosar_Circuit_Extern c
+LEFT OUTER JOIN Institutie s ON s.id = c.id_institutie_sursa
+LEFT OUTER JOIN Institutie d ON d.id = c.id_institutie_destinatie
+GO
+
+-- The solution types as the solution list of an execution's object reads them: its level in the
+-- tree (lungime, 1 for the top) and the instances it is kept for (filtru_rezervat: INS for the
+-- courts, NULL for all).
+ALTER TABLE N_TipDecizie ADD filtru_rezervat varchar(20) NULL
+GO
+ALTER VIEW v_N_TipDecizie AS
+SELECT id, id_parinte, nume, calea_completa, urma, activ, filtru_rezervat, LEN(urma) - LEN(REPLACE(urma, '|', '')) - 2 AS lungime FROM N_TipDecizie
+GO
+
+-- The sending of an execution to other courts: one row per destination and dossier
+-- (s_NotificationStatus: NotificationStatus of 001).
+CREATE TABLE Executions_Penal_Transfers (
+    id bigint IDENTITY(1,1) PRIMARY KEY,
+    id_execution bigint NOT NULL,
+    dest_institution_id int NOT NULL,
+    dest_dossier_national_number varchar(25) NULL,
+    s_DateSend datetime NULL,
+    s_CourtsUserID int NULL,
+    s_NotificationStatus smallint NOT NULL DEFAULT 0
+)
+GO
+CREATE VIEW v_Executions_Penal_Transfers AS
+SELECT t.id, t.id_execution, t.dest_institution_id, i.nume AS dest_institution_name, t.dest_dossier_national_number, t.s_DateSend,
+       t.s_CourtsUserID, t.s_NotificationStatus
+FROM Executions_Penal_Transfers t LEFT OUTER JOIN Institutie i ON i.id = t.dest_institution_id
+GO
+CREATE PROCEDURE Executions_Penal_Transfer_Create
+    @id_execution bigint,
+    @dest_institution_id int,
+    @s_CourtsUserID int,
+    @s_NotificationStatus smallint,
+    @s_DateSend smalldatetime,
+    @dest_dossier_national_number varchar(25),
+    @new_id bigint OUTPUT
+AS
+BEGIN
+    SET NOCOUNT ON
+    INSERT INTO Executions_Penal_Transfers (id_execution, dest_institution_id, dest_dossier_national_number, s_DateSend, s_CourtsUserID, s_NotificationStatus)
+    VALUES (@id_execution, @dest_institution_id, @dest_dossier_national_number, @s_DateSend, @s_CourtsUserID, @s_NotificationStatus)
+    SET @new_id = SCOPE_IDENTITY()
+    RETURN 0
+END
+GO
+CREATE PROCEDURE Executions_Penal_Transfer_UpdateNotificationStatus
+    @ID bigint,
+    @NewStatus int
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE Executions_Penal_Transfers SET s_NotificationStatus = @NewStatus WHERE id = @ID
+    IF @@ROWCOUNT = 0 RETURN 1
+    RETURN 0
+END
+GO
+
+-- The warrant of an execution sent to a penitentiary (one per execution: ID is the execution's
+-- id), with the answers the penitentiary sends back (v_*).
+CREATE TABLE Executions_Penal_Evdet_Transfer (
+    ID bigint NOT NULL PRIMARY KEY,
+    s_Initiated_from_evdet bit NOT NULL DEFAULT 0,
+    s_Initiated_date datetime NOT NULL DEFAULT GETDATE(),
+    s_Initiated_from_evdet_Date_Reply datetime NULL,
+    s_PedingAnswer bit NOT NULL DEFAULT 0,
+    s_dest_institution_id int NULL,
+    v_evdet_Record_ID int NULL,
+    v_ConfirmingTheReception_Received bit NOT NULL DEFAULT 0,
+    v_ConfirmingTheReception_Received_Date datetime NULL,
+    v_WarrantIsEnforced_Received bit NOT NULL DEFAULT 0,
+    v_WarrantIsEnforced_Received_Date datetime NULL,
+    v_PersonReleased_Received bit NOT NULL DEFAULT 0,
+    v_PersonReleased_Received_Date datetime NULL,
+    v_document_id bigint NULL,
+    s_NotificationStatus int NOT NULL DEFAULT 0,
+    s_CourtsUserID int NULL,
+    s_Action_was_send bit NOT NULL DEFAULT 0
+)
+GO
+CREATE VIEW v_Executions_Penal_Evdet_Transfer AS
+SELECT ID, ID AS ExecutionID, s_Initiated_from_evdet, s_Initiated_date, s_Initiated_from_evdet_Date_Reply, s_PedingAnswer, s_dest_institution_id,
+       v_evdet_Record_ID, v_ConfirmingTheReception_Received, v_ConfirmingTheReception_Received_Date, v_WarrantIsEnforced_Received,
+       v_WarrantIsEnforced_Received_Date, v_PersonReleased_Received, v_PersonReleased_Received_Date, v_document_id, s_NotificationStatus,
+       s_CourtsUserID, s_Action_was_send
+FROM Executions_Penal_Evdet_Transfer
+GO
+CREATE PROCEDURE Executions_Penal_Evdet_Transfer_Create
+    @ID bigint,
+    @s_CourtsUserID bigint,
+    @s_dest_institution_id int,
+    @s_NotificationStatus int,
+    @v_document_id bigint
+AS
+BEGIN
+    SET NOCOUNT ON
+    INSERT INTO Executions_Penal_Evdet_Transfer (ID, s_CourtsUserID, s_dest_institution_id, s_NotificationStatus, v_document_id, s_Initiated_date)
+    VALUES (@ID, @s_CourtsUserID, @s_dest_institution_id, @s_NotificationStatus, @v_document_id, GETDATE())
+    RETURN 0
+END
+GO
+CREATE PROCEDURE Executions_Penal_Evdet_Transfer_Delete
+    @ID bigint
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM Executions_Penal_Evdet_Transfer WHERE ID = @ID
+    RETURN 0
+END
+GO
+CREATE PROCEDURE Executions_Penal_Evdet_Transfer_UpdateNotificationStatus
+    @RecordID bigint,
+    @NewStatus int
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE Executions_Penal_Evdet_Transfer SET s_NotificationStatus = @NewStatus WHERE ID = @RecordID
+    IF @@ROWCOUNT = 0 RETURN 1
+    RETURN 0
+END
+GO
+CREATE PROCEDURE Executions_Penal_Evdet_Transfer_UpdateStatus
+    @RecordID bigint,
+    @v_evdet_Record_ID int,
+    @NewStatus int
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE Executions_Penal_Evdet_Transfer SET s_NotificationStatus = @NewStatus, v_evdet_Record_ID = @v_evdet_Record_ID WHERE ID = @RecordID
+    IF @@ROWCOUNT = 0 RETURN 1
+    RETURN 0
+END
+GO
+CREATE PROCEDURE Executions_Penal_Evdet_Transfer_UpdateHardCopyConfirmation
+    @RecordID bigint,
+    @v_ConfirmingTheReception_Received bit,
+    @v_ConfirmingTheReception_Received_Date smalldatetime,
+    @Evdet_Record_ID int,
+    @NotificationStatus int
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE Executions_Penal_Evdet_Transfer SET v_ConfirmingTheReception_Received = @v_ConfirmingTheReception_Received,
+        v_ConfirmingTheReception_Received_Date = @v_ConfirmingTheReception_Received_Date, v_evdet_Record_ID = @Evdet_Record_ID,
+        s_NotificationStatus = @NotificationStatus
+    WHERE ID = @RecordID
+    IF @@ROWCOUNT = 0 RETURN 1
+    RETURN 0
+END
+GO
+CREATE PROCEDURE Executions_Penal_Evdet_Transfer_WarrantIsEnforced
+    @RecordID bigint,
+    @v_WarrantIsEnforced_Received bit,
+    @v_WarrantIsEnforced_Received_Date smalldatetime
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE Executions_Penal_Evdet_Transfer SET v_WarrantIsEnforced_Received = @v_WarrantIsEnforced_Received,
+        v_WarrantIsEnforced_Received_Date = @v_WarrantIsEnforced_Received_Date
+    WHERE ID = @RecordID
+    IF @@ROWCOUNT = 0 RETURN 1
+    RETURN 0
+END
+GO
+-- The penitentiary confirmed it received the warrant's hard copy: the execution's confirmation
+-- of its start.
+CREATE PROCEDURE Executions_Penal_Update_WarrantHardCopyReveived
+    @execution_id bigint,
+    @ConfirmationOfBegining_Institution int,
+    @ConfirmationOfBegining_Date smalldatetime,
+    @ConfirmationOfBegining_Number varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE Executions_Penal SET ConfirmationOfBegining_Institution = @ConfirmationOfBegining_Institution,
+        ConfirmationOfBegining_Date = @ConfirmationOfBegining_Date, ConfirmationOfBegining_Number = @ConfirmationOfBegining_Number
+    WHERE id_execution = @execution_id
+    IF @@ROWCOUNT = 0 RETURN 1
+    RETURN 0
+END
+GO
+CREATE PROCEDURE Executions_Penal_Update_WarrantStart
+    @execution_id bigint,
+    @DateOfStartOfExecution smalldatetime
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE Executions_Penal SET DateOfStartOfExecution = @DateOfStartOfExecution WHERE id_execution = @execution_id
+    IF @@ROWCOUNT = 0 RETURN 1
+    RETURN 0
+END
+GO
+
+-- The supervision request's record: created when first sent, reset when sent again, updated by
+-- the answers of the probation service.
+CREATE PROCEDURE Executions_Penal_SupervisionRequest_Create
+    @execution_id bigint,
+    @ProbationOfficeID int,
+    @s_CourtsUserID bigint,
+    @s_NotificationStatus smallint,
+    @s_DateSended smalldatetime
+AS
+BEGIN
+    SET NOCOUNT ON
+    INSERT INTO Executions_Penal_SupervisionRequest (ID, ProbationOfficeID, s_CourtsUserID, s_NotificationStatus, s_DateSended)
+    VALUES (@execution_id, @ProbationOfficeID, @s_CourtsUserID, @s_NotificationStatus, @s_DateSended)
+    RETURN 0
+END
+GO
+CREATE PROCEDURE Executions_Penal_SupervisionRequest_Modify
+    @ID bigint,
+    @ProbationOfficeID int,
+    @v_ProbationRecordID int,
+    @v_PersonAttended bit,
+    @v_DatePersonAttended smalldatetime,
+    @v_PersonDoesNotObserveObligations bit,
+    @v_DatePersonDoesNotObserveObligations smalldatetime,
+    @v_SupervisionPeriodHasEnded bit,
+    @v_DateSupervisionPeriodHasEnded smalldatetime,
+    @s_CourtsUserID bigint,
+    @s_DateSended smalldatetime,
+    @s_NotificationStatus smallint
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE Executions_Penal_SupervisionRequest SET ProbationOfficeID = @ProbationOfficeID, v_ProbationRecordID = @v_ProbationRecordID,
+        v_PersonAttended = @v_PersonAttended, v_DatePersonAttended = @v_DatePersonAttended,
+        v_PersonDoesNotObserveObligations = ISNULL(@v_PersonDoesNotObserveObligations, 0), v_DatePersonDoesNotObserveObligations = @v_DatePersonDoesNotObserveObligations,
+        v_SupervisionPeriodHasEnded = ISNULL(@v_SupervisionPeriodHasEnded, 0), v_DateSupervisionPeriodHasEnded = @v_DateSupervisionPeriodHasEnded,
+        s_CourtsUserID = @s_CourtsUserID, s_DateSended = @s_DateSended, s_NotificationStatus = ISNULL(@s_NotificationStatus, 0)
+    WHERE ID = @ID
+    IF @@ROWCOUNT = 0 RETURN 1
+    RETURN 0
+END
+GO
+CREATE PROCEDURE Executions_Penal_SupervisionRequest_UpdateNotificationStatus
+    @ID bigint,
+    @NewStatus int
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE Executions_Penal_SupervisionRequest SET s_NotificationStatus = @NewStatus WHERE ID = @ID
+    IF @@ROWCOUNT = 0 RETURN 1
+    RETURN 0
+END
+GO
+CREATE PROCEDURE Executions_Penal_SupervisionRequest_ReceiveConfirmation
+    @ID bigint,
+    @ProbationOfficeID int,
+    @v_ProbationRecordID int,
+    @s_NotificationStatus smallint
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE Executions_Penal_SupervisionRequest SET ProbationOfficeID = @ProbationOfficeID, v_ProbationRecordID = @v_ProbationRecordID,
+        s_NotificationStatus = @s_NotificationStatus
+    WHERE ID = @ID
+    IF @@ROWCOUNT = 0 RETURN 1
+    RETURN 0
+END
+GO
+
+-- The content of a document (the scanned or drafted file) and the documents of an execution
+-- (its warrants, the sentence a supervision request carries).
+ALTER TABLE Document ADD DocumentContent varbinary(max) NULL
+GO
+ALTER VIEW v_Document AS
+SELECT id_document, id_dosar, id_departament, id_tipdocument, numar, numar_int, numar_full, data, descriere,
+       id_personal_redactare, data_redactare, inchis, genereaza_dosar, SedintaID, DocumentContent
+FROM Document
+GO
+CREATE TABLE Document_Executions_Penal (
+    id bigint IDENTITY(1,1) PRIMARY KEY,
+    id_execution bigint NOT NULL,
+    id_document bigint NOT NULL
+)
+GO
+CREATE VIEW v_Document_Executions_Penal AS
+SELECT id, id_execution, id_document FROM Document_Executions_Penal
+GO
+-- The documents of an execution a supervision request carries, with the execution's person as
+-- the party (|id|) they concern.
+CREATE VIEW v_Executions_Penal_SupervisionRequest_Documents AS
+SELECT de.id_execution, de.id_document, '|' + CAST(e.Person_ID AS varchar(20)) + '|' AS id_parte, d.DocumentContent
+FROM Document_Executions_Penal de
+INNER JOIN Executions_Penal e ON e.id_execution = de.id_execution
+INNER JOIN Document d ON d.id_document = de.id_document
+GO

@@ -551,7 +551,8 @@ sealed class TdsConnection
                 byte next = r.ReadByte();
                 if (next is 0xFF or 0x80 or 0xFE) break;
                 r.BaseStream.Position = pos;
-                var p = new RpcParam { Name = TypeInfo.BVarChar(r) };
+                // A parameter name matches with its trailing blanks left out, as SQL Server compares names.
+                var p = new RpcParam { Name = TypeInfo.BVarChar(r).TrimEnd(' ') };
                 byte flags = r.ReadByte();
                 p.Output = (flags & 1) != 0;
                 p.Type = TypeInfo.Read(r);

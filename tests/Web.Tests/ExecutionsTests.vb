@@ -134,3 +134,113 @@ Public Class ExecutionsCreateSearchTests
         Assert.Contains(">1605/2/2024</a>", b.Html)
     End Sub
 End Class
+
+' Page 104 (Executions_Details_ncpp.aspx): an execution's details shown, saved with the rules of
+' its form, its objects' qualification and solution, its deletion and the pages it leads to.
+Public Class ExecutionDetailsNcppTests
+    Implements IDisposable
+
+    Public Sub New()
+        Clean()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Clean()
+    End Sub
+
+    Private Shared Function Open(ByVal id As Long) As Browser
+        Dim b As Browser = LogIn()
+        b.Get("Executions_Details_ncpp.aspx?id_execution=" & id)
+        Return b
+    End Function
+
+    <Fact>
+    Public Sub ExecutionIsShownAndSavedWithItsAttackPeriodAlert()
+        Dim id As Long = Execution(Dossier(1611), 5)
+        Dim b As Browser = Open(id)
+        Assert.Contains(">5/2024<", b.Html)
+        Assert.Contains(">1611/2/2024</a>", b.Html)
+        Assert.Contains(">Popescu Ion</a>", b.Html)
+        b.Post(P & "uxButtonModify", "actiune", "modifica", P & "uxGeneralInfoStartDateTypeDateOfCommunication", "on",
+               P & "uxGeneralInfoDateOfCommunicationDateValue$date_z", "10", P & "uxGeneralInfoDateOfCommunicationDateValue$date_l", "3",
+               P & "uxGeneralInfoDateOfCommunicationDateValue$date_a", "2024", P & "uxGeneralInfoAttackPeriodList", "1",
+               P & "uxClosingInfoMentionValue", "mentiune 1611")
+        Assert.Contains("Executarea a fost salvată.", b.Html)
+        Dim row As DataRow = Db.Table("SELECT CONVERT(varchar(10), CommunicationDate, 103) AS d, N_AttackPeriod_ID, Mention FROM Executions_Penal WHERE id_execution = " & id).Rows(0)
+        Assert.Equal("10/03/2024|1|mentiune 1611", String.Join("|", row("d"), row("N_AttackPeriod_ID"), row("Mention")))
+        ' The attack period (10 days) runs from the communication.
+        Assert.Equal("20/03/2024", Db.Scalar("SELECT CONVERT(varchar(10), AlertStartDate, 103) FROM Executions_Penal_Alerts WHERE AlertType = 1 AND ExecutionID = " & id))
+    End Sub
+
+    <Fact>
+    Public Sub AFinalPunishmentNeedsItsWayOfExecution()
+        Dim id As Long = Execution(Dossier(1612), 1)
+        Dim b As Browser = Open(id)
+        b.PostBack(P & "butLeft1", "")
+        b.Post(P & "uxButtonModify", "actiune", "modifica", P & "uxJFPunishmentResultFinalValueYears", "2")
+        Assert.Contains("Deoarece aţi introdus perioada detenţiei la pedeapsa finală", b.Html)
+        Assert.True(IsDBNull(Db.Scalar("SELECT FinalPunishents_Years FROM Executions_Penal WHERE id_execution = " & id)))
+        ' Detention (7) takes the period; a fine without the fine's way (8) is refused.
+        b.PostBack(P & "uxConvictionMainPunish_WayOfExecutionList", "", P & "uxConvictionMainPunish_WayOfExecutionList", "7")
+        b.Post(P & "uxButtonModify", "actiune", "modifica", P & "uxJFPunishmentResultFinalValueYears", "2", P & "uxJFPunishmentResultFinalFineValue", "100")
+        Assert.Contains("Deoarece aţi introdus amenda penală la pedeapsa finală", b.Html)
+        b.Post(P & "uxButtonModify", "actiune", "modifica", P & "uxJFPunishmentResultFinalValueYears", "2", P & "uxJFPunishmentResultFinalFineValue", "",
+               P & "ddlPenitentiary", "1602")
+        Assert.Contains("Executarea a fost salvată.", b.Html)
+        Assert.Equal("7|2|1602", String.Join("|", Db.Table("SELECT N_WayOfExecution_ID, FinalPunishents_Years, PenitentiaryID FROM Executions_Penal WHERE id_execution = " & id).Rows(0).ItemArray))
+    End Sub
+
+    <Fact>
+    Public Sub TheWayOfExecutionShowsItsSectionsAndTheServiceItsCounsellors()
+        Dim b As Browser = Open(Execution(Dossier(1613), 1))
+        b.PostBack(P & "butLeft1", "")
+        Assert.DoesNotContain(P & "ddlSupervisionMeasure", b.Html)
+        b.PostBack(P & "uxConvictionMainPunish_WayOfExecutionList", "", P & "uxConvictionMainPunish_WayOfExecutionList", "6")
+        Assert.Contains(">să anunţe schimbarea locuinţei</option>", b.Html)
+        Assert.Contains(">să presteze o muncă neremunerată în folosul comunităţii</label>", b.Html)
+        Assert.DoesNotContain(">Georgescu Ana</option>", b.Html)
+        b.PostBack(P & "uxConvictionMainPunish_ProbationService", "", P & "uxConvictionMainPunish_ProbationService", "1603")
+        Assert.Contains(">Georgescu Ana</option>", b.Html)
+        Assert.DoesNotContain(P & "ddlPenitentiary", b.Html)
+    End Sub
+
+    <Fact>
+    Public Sub AnObjectGetsItsQualificationAndSolution()
+        Dim id As Long = Execution(Dossier(1614), 1)
+        Dim b As Browser = Open(id)
+        b.PostBack(P & "butLeft1", "")
+        b.PostBack(Regex.Match(b.Html, "__doPostBack\(&#39;([^&]*uxJFDossierObjectsGridLinkButton)&#39;").Groups(1).Value, "")
+        Dim row As String = P & "uxJFObjectFrameworkDetails$RepeaterAttributeRows$ctl00$row$"
+        b.Post(P & "uxJFSaveObjectDetailsButton", row & "uxArticleTextBox", "229", row & "uxAlineatTextBox", "2", row & "uxActNormativList", "1",
+               P & "uxJFObjectPunishmentPrisonYears", "3", P & "uxJFObjectSolutionTypeFreeTxt_Value", "condamnare")
+        Assert.Contains("Detaliile obiectului au fost salvate.", b.Html)
+        Dim objectId As String = Db.Scalar("SELECT id FROM Executions_Penal_Objects WHERE Execution_ID = " & id).ToString()
+        Assert.Equal("condamnare|3", String.Join("|", Db.Table("SELECT SolutionText, ImprisonmentYears FROM Executions_Penal_Objects WHERE id = " & objectId).Rows(0).ItemArray))
+        Assert.Equal("229|2|1", String.Join("|", Db.Table("SELECT Articol, Alineat, N_ActNormativID FROM Executions_Penal_ObjectDetails WHERE ExecutionObjectID = " & objectId).Rows(0).ItemArray))
+    End Sub
+
+    <Fact>
+    Public Sub TheButtonsLeadToTheActionsAndPreviousConvictions()
+        Dim id As Long = Execution(Dossier(1615), 1)
+        Dim b As Browser = Open(id)
+        b.PostBack(P & "butLeft1", "")
+        b.Post(P & "uxJFMergingButton")
+        Assert.Contains("/Executions_PreviousObjects.aspx?id_execution=" & id, b.Url)
+        b = Open(id)
+        b.Post(P & "uxButtonActionsOutgoing")
+        Assert.Contains("/Executions_Actions.aspx?id_execution=" & id, b.Url)
+    End Sub
+
+    <Fact>
+    Public Sub ExecutionIsDeletedOnlyInItsDepartment()
+        Dim id As Long = Execution(Dossier(1616), 1)
+        Db.Exec("UPDATE Executions_Penal SET Department_ID = 2 WHERE id_execution = " & id)
+        Assert.Contains("Execution does not exist!", Open(id).Html)
+        Db.Exec("UPDATE Executions_Penal SET Department_ID = 1 WHERE id_execution = " & id)
+        Dim b As Browser = Open(id)
+        b.Post(P & "uxButtonDelete", "actiune", "sterge")
+        Assert.EndsWith("/Executions_CreateSearch.aspx", b.Url)
+        Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Executions_Penal WHERE id_execution = " & id)))
+        Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Executions_Penal_Objects WHERE Execution_ID = " & id)))
+    End Sub
+End Class
