@@ -4,17 +4,18 @@ USE ecris_cdms_2007
 GO
 
 -- The result of a dossier's hearing (dosar_sedinta_rezultat): the decision (pronounced on
--- data_pronuntare), its summary and the minutes; and the prosecutor of the dossier in the
--- hearing (dosar_sedinta).
+-- data_pronuntare), its summary and the minutes; the prosecutor of the dossier in the hearing
+-- (dosar_sedinta); what the dossier is heard for (obiect_sedinta, as the summons print it).
 ALTER TABLE Sedinta_Dosar ADD
     id_procuror bigint NULL,
     id_tipdecizie int NULL,
     solutie_sumar varchar(max) NULL,
-    minutes varchar(max) NULL
+    minutes varchar(max) NULL,
+    obiect_sedinta nvarchar(200) NULL
 GO
 ALTER VIEW v_Sedinta_Dosar AS
 SELECT sd.id_sedinta_dosar, sd.id_sedinta, sd.id_dosar, s.data, s.id_complet, s.id_departament, sd.data_inregistrare,
-       sd.id_procuror, sd.id_tipdecizie, sd.data_pronuntare, sd.solutie_sumar, sd.minutes
+       sd.id_procuror, sd.id_tipdecizie, sd.data_pronuntare, sd.solutie_sumar, sd.minutes, sd.obiect_sedinta
 FROM Sedinta_Dosar sd INNER JOIN Sedinta s ON s.id_sedinta = sd.id_sedinta
 GO
 
@@ -183,4 +184,68 @@ GO
 INSERT INTO N_TipTaxa (id, nume) VALUES (1, N'Taxă judiciară de timbru'), (2, N'Timbru judiciar'), (3, N'Amendă judiciară')
 GO
 INSERT INTO N_TaxaTemeiLegal (id, nume) VALUES (1, N'OUG 80/2013 art. 3'), (2, N'OUG 80/2013 art. 4')
+GO
+
+-- The summons print (dosar_citativ_tiparire2). A department prints the panel on its summons
+-- lists (cu_nr_complet); a panel may be private (shown with [p]); the panel of a dossier's
+-- hearing lists its president first (ordine).
+ALTER TABLE Departament ADD cu_nr_complet bit NOT NULL DEFAULT 0
+GO
+ALTER VIEW v_Departament AS
+SELECT id_departament, nume, este_registratura, adresa, localitate, cod_postal, CodeOfDataOperator, cu_nr_complet FROM Departament
+GO
+ALTER TABLE Complet ADD private bit NOT NULL DEFAULT 0
+GO
+CREATE VIEW v_Sedinta_Informatii_Complete AS
+SELECT s.id_sedinta, s.data, s.ora, s.id_complet, c.nume AS complet, c.private, s.id_departament
+FROM Sedinta s INNER JOIN Complet c ON c.id_complet = s.id_complet
+GO
+ALTER TABLE Sedinta_Dosar_Componenta ADD presedinte bit NOT NULL DEFAULT 0, ordine int NULL
+GO
+ALTER VIEW v_Sedinta_Dosar_Componenta AS SELECT id_sedinta, id_dosar, id_personal, presedinte, ordine FROM Sedinta_Dosar_Componenta
+GO
+CREATE VIEW v_Sedinta_Dosar_Componenta_Informatii_Complete AS
+SELECT c.id_sedinta, c.id_dosar, c.id_personal, c.presedinte, c.ordine, p.nume, p.prenume, p.id_functie, f.nume AS functie
+FROM Sedinta_Dosar_Componenta c
+INNER JOIN Personal p ON p.id_personal = c.id_personal
+LEFT OUTER JOIN L_Functie f ON f.id_functie = p.id_functie
+GO
+-- A summons list (citativ) of a dossier for a hearing, dated, with the blank rows to leave, and
+-- whether it prints the panel (cu_complet) and the matter (IncludeMatter not NULL); its summons
+-- (citatie), one per party or participant summoned at an address.
+CREATE TABLE Citativ (
+    id_citativ bigint IDENTITY(1,1) PRIMARY KEY,
+    id_dosar bigint NOT NULL,
+    id_sedinta bigint NOT NULL,
+    data datetime NULL,
+    nr_randuri_goale int NULL,
+    cu_complet bit NOT NULL DEFAULT 0,
+    IncludeMatter bit NULL,
+    SalaID int NULL
+)
+GO
+CREATE VIEW v_Citativ AS
+SELECT id_citativ, id_dosar, id_sedinta, data, nr_randuri_goale, cu_complet, IncludeMatter, SalaID FROM Citativ
+GO
+CREATE TABLE Citatie (
+    id_citatie bigint IDENTITY(1,1) PRIMARY KEY,
+    id_citativ bigint NOT NULL,
+    id_parte bigint NULL,
+    id_participant bigint NULL,
+    id_adresa bigint NULL,
+    tip_citatie int NOT NULL DEFAULT 0,
+    numar int NULL,
+    id_cale_fisier int NULL,
+    a_fost_editat_textul bit NOT NULL DEFAULT 0
+)
+GO
+CREATE VIEW v_Citatie AS
+SELECT id_citatie, id_citativ, id_parte, id_participant, id_adresa, tip_citatie, numar, id_cale_fisier, a_fost_editat_textul FROM Citatie
+GO
+INSERT INTO L_Functie (id_functie, nume, in_complet) VALUES (4, N'Magistrat asistent', 1)
+GO
+INSERT INTO Master_Config (nume_parametru, tip_valoare, valoare_int, valoare_str, descriere) VALUES
+('id_functie_grefier', 'int', 3, '3', N'Funcţia grefierului (L_Functie)'),
+('id_functie_magistrat_as', 'int', 4, '4', N'Funcţia magistratului asistent (L_Functie)'),
+('id_judet_Bucuresti', 'int', NULL, NULL, N'Judeţul Bucureşti (N_Judet)')
 GO

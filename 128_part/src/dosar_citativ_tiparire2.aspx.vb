@@ -77,7 +77,7 @@ Partial Public Class dosar_citativ_tiparire2
     Protected ReadOnly Property NumarChr() As String
         Get
             If (_numar_chr.Length > 0) Then
-                Return String.Format("(Num�r �n format vechi {0})", _numar_chr)
+                Return String.Format("(Număr în format vechi {0})", _numar_chr)
             Else
                 Return String.Empty
             End If
@@ -141,6 +141,17 @@ Partial Public Class dosar_citativ_tiparire2
         ReadQueryString()
 
         Initialize()
+        phAntet.SetRenderMethodDelegate(AddressOf ScrieAntet)
+        phCitativData.SetRenderMethodDelegate(Sub(w, c) w.Write("Data: " & CitativData))
+    End Sub
+
+    Protected WithEvents phAntet As PlaceHolder
+
+    ' The head of the list: the dossier, its matter and object, the panel and the hearing.
+    Private Sub ScrieAntet(ByVal w As HtmlTextWriter, ByVal container As Control)
+        w.Write("<h3>CITATIV</h3><p>Dosarul nr. " & HttpUtility.HtmlEncode(NumarNational) & " " & HttpUtility.HtmlEncode(NumarChr) & "<br />" & _
+                HttpUtility.HtmlEncode(StadiuProcesual) & " " & HttpUtility.HtmlEncode(Matter) & "<br />Obiect: " & HttpUtility.HtmlEncode(Obiect) & "<br />" & _
+                "Complet: " & HttpUtility.HtmlEncode(NumeCompletJud) & "<br />Şedinţa din " & DataSedinta & " ora " & HttpUtility.HtmlEncode(OraSedinta) & "</p>")
     End Sub
 
 #End Region
@@ -438,8 +449,8 @@ Partial Public Class dosar_citativ_tiparire2
         _query.Append("SELECT tip_relatie_cu_partea ")
         _query.Append("FROM v_Dosar_Participant NOLOCK ")
         _query.AppendFormat("WHERE id_dosar = {0} ", _id_dosar)
-        _query.Append("A"c, CInt(drow.Item("id_participant").ToString()))
-        _query.Append("A"c, CInt(drow.Item("id_citatie").ToString()))
+        _query.AppendFormat("AND id_participant = {0} ", CInt(drow.Item("id_participant").ToString()))
+        _query.AppendFormat("AND id_citatie = {0} ", CInt(drow.Item("id_citatie").ToString()))
 
         Dim _resp As Object = SqlHelper.ExecuteScalar(ConnectionString, CommandType.Text, _query.ToString())
         If Not _resp Is Nothing Then

@@ -148,4 +148,29 @@ Public Class HearingsTests
             DropDossiers(1110, 1110)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub SummonsListPrintsTheDossierTheHearingAndThePanel()
+        ' A summons list with the panel and the matter, in a department that prints the panel: the
+        ' president is left out of the members listed.
+        Dim ids As Long() = NewHearing(1120, 0)
+        Dim d As String = ids(0).ToString(), s As String = ids(1).ToString()
+        Db.Exec("UPDATE Dosar SET numar_chr = '55/2001', obiectdosar = N'contract' WHERE id_dosar = " & d &
+                " UPDATE Sedinta SET ora = '10:30' WHERE id_sedinta = " & s & " UPDATE Sedinta_Dosar SET obiect_sedinta = N'fond' WHERE id_sedinta = " & s &
+                " INSERT INTO Citativ (id_dosar, id_sedinta, data, cu_complet, IncludeMatter) VALUES (" & d & ", " & s & ", '20260301', 1, 1)" &
+                " INSERT INTO Sedinta_Dosar_Componenta (id_sedinta, id_dosar, id_personal, presedinte, ordine) SELECT " & s & ", " & d & ", id_personal, CASE utilizator WHEN 'admin' THEN 1 ELSE 0 END, id_personal FROM Personal WHERE utilizator IN ('admin', 'grefier')" &
+                " UPDATE Departament SET cu_nr_complet = 1 WHERE id_departament = 1")
+        Try
+            Dim c As String = Db.Scalar("SELECT id_citativ FROM Citativ WHERE id_dosar = " & d).ToString()
+            Dim html As String = LogIn("admin").Get("dosar_citativ_tiparire2.aspx?id_dosar=" & d & "&id_sedinta=" & s & "&id_citativ=" & c)
+            Assert.Matches("Dosarul nr\. 1120/2/\d+ \(Număr (î|&#238;)n format vechi 55/2001\)<br />FOND Civil<br />Obiect: pretenţii - contract<br />Complet: C1<br />", html)
+            Assert.Contains(" ora 10:30", html)
+            Assert.Contains("Data: ", html)
+            Assert.Contains("<td>Grefier</td><td>Ionescu Maria</td>", html)
+            Assert.DoesNotContain("Administrator Sistem", html)
+        Finally
+            Db.Exec("UPDATE Departament SET cu_nr_complet = 0 WHERE id_departament = 1 DELETE FROM Sedinta_Dosar_Componenta WHERE id_dosar = " & d & " DELETE FROM Citativ WHERE id_dosar = " & d)
+            DropDossiers(1120, 1120)
+        End Try
+    End Sub
 End Class
