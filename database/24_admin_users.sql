@@ -1,7 +1,7 @@
 -- Objects of the administration's logs and settings (issue pages-admin-users): the log of deleted
 -- secondary objects of dossiers (logofsecondaryobjectdeletions.aspx), the archive of the operation
--- log (log.aspx, log_users.aspx), the info kiosk's competences (InfoKiosk/Competences.aspx) and the
--- configuration of the backup (Backup.aspx).
+-- log (log.aspx, log_users.aspx), the info kiosk's competences (InfoKiosk/Competences.aspx), the
+-- configuration of the backup (Backup.aspx) and the permission groups' editor (grup_permisiuni.aspx).
 USE ecris_cdms_2007
 GO
 
@@ -112,4 +112,74 @@ BEGIN
     SET NOCOUNT ON
     DELETE FROM dbo.Competenta WHERE id_competenta = @id
 END
+GO
+
+-- The permission groups' editor (grup_permisiuni.aspx). Grup_Salveaza adds a group (a NULL
+-- @id_grup, given back) or renames and describes one: RETURN 1 when another group has the name.
+USE ecris_cdms_2007
+GO
+CREATE PROCEDURE Grup_Salveaza
+    @id_grup int OUTPUT,
+    @nume_grup nvarchar(100),
+    @descriere nvarchar(1000)
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF EXISTS (SELECT 1 FROM local_groups WHERE nume_grup = @nume_grup AND id <> ISNULL(@id_grup, 0))
+        RETURN 1
+    IF @id_grup IS NULL
+    BEGIN
+        INSERT INTO local_groups (nume_grup, descriere) VALUES (@nume_grup, @descriere)
+        SET @id_grup = SCOPE_IDENTITY()
+        RETURN 0
+    END
+    UPDATE local_groups SET nume_grup = @nume_grup, descriere = @descriere WHERE id = @id_grup
+    IF @@ROWCOUNT = 0 RETURN 2
+    RETURN 0
+END
+GO
+-- The rights (letters of CAMST) of a group on an interface; none take the interface from the group.
+CREATE PROCEDURE Grup_Interfata_Salveaza
+    @id_grup int,
+    @id_interface int,
+    @permisiuni varchar(10)
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM local_groups_interfaces WHERE id_grup = @id_grup AND id_interface = @id_interface
+    IF ISNULL(@permisiuni, '') <> '' AND EXISTS (SELECT 1 FROM local_interfaces WHERE id = @id_interface)
+        INSERT INTO local_groups_interfaces (id_grup, id_interface, permisiuni) VALUES (@id_grup, @id_interface, @permisiuni)
+    RETURN 0
+END
+GO
+-- Gives a person the group in a department (his own for 0); his configuration there, by groups
+-- (model 0), is made when missing. RETURN 1 without a department.
+CREATE PROCEDURE Grup_Utilizator_Adauga
+    @id_grup int,
+    @id_personal int,
+    @id_departament int
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @id_cfg int
+    IF ISNULL(@id_departament, 0) = 0
+        SELECT @id_departament = id_departament FROM Personal WHERE id_personal = @id_personal
+    IF NOT EXISTS (SELECT 1 FROM Departament WHERE id_departament = @id_departament)
+        RETURN 1
+    SELECT @id_cfg = id FROM local_personal_cfg WHERE id_personal = @id_personal AND id_departament = @id_departament
+    IF @id_cfg IS NULL
+    BEGIN
+        INSERT INTO local_personal_cfg (id_personal, id_departament, model) VALUES (@id_personal, @id_departament, 0)
+        SET @id_cfg = SCOPE_IDENTITY()
+    END
+    IF NOT EXISTS (SELECT 1 FROM local_personal_groups WHERE id_personal_cfg = @id_cfg AND id_grup = @id_grup)
+        INSERT INTO local_personal_groups (id_personal_cfg, id_grup) VALUES (@id_cfg, @id_grup)
+    RETURN 0
+END
+GO
+-- The interfaces of each group with their rights (the list of groups counts them).
+CREATE VIEW v_Local_Groups_Interfaces_Local_Interfaces AS
+SELECT gi.id_grup, gi.id_interface, gi.permisiuni, li.nume, li.fisiere_asoc, li.admin
+FROM local_groups_interfaces gi
+INNER JOIN local_interfaces li ON li.id = gi.id_interface
 GO

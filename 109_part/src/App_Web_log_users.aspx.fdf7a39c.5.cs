@@ -486,10 +486,6 @@ public class AdminUsersEventLog : global::EcrisWseConnector.PageBase, System.Web
             sb.Append("AND L.id_utilizator=@id_utilizator ");
             parameters.Add(new SqlParameter("@id_utilizator", ddlUtilizator.SelectedValue));
         }
-        if (ddlPersonal.SelectedValue != string.Empty) {
-            sb.Append("AND L.id_utilizator=@id_personal ");
-            parameters.Add(new SqlParameter("@id_personal", ddlPersonal.SelectedValue));
-        }
         if (ddlAction.SelectedValue != string.Empty) {
             sb.Append("AND L.actiune=@actiune ");
             parameters.Add(new SqlParameter("@actiune", ddlAction.SelectedValue));
@@ -555,8 +551,7 @@ public class AdminUsersEventLog : global::EcrisWseConnector.PageBase, System.Web
                 dsLog.AcceptChanges();
             } else if (ddlPersonal.SelectedValue != string.Empty) {
                 // This compares the affected person parsed from the form data against the selected
-                // person. The SQL filter on ddlPersonal matches L.id_utilizator instead, so a row
-                // must pass both checks to stay.
+                // person.
                 if (Convert.ToString(row["PersonalID"]) != ddlPersonal.SelectedValue) {
                     dsLog.Tables[0].Rows[index].Delete();
                     dsLog.AcceptChanges();

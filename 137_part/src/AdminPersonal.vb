@@ -43,6 +43,10 @@ Public Class AdminPersonal
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim sql As New CSQL_sql(Page)
+        ' The administration's check and log of the request, with the form the users' log reads.
+        str_date = GetDataAsStringForLogInfo()
+        LoadAdminSecurity()
+        CheckAdminSecurity()
         actiune = GetParamValue("actiune")
         If GetParamValue("id_persoana_crt") = "" Then id_persoana_crt = 0 Else id_persoana_crt = Convert.ToInt32(GetParamValue("id_persoana_crt"))
         If GetParamValue("rc") = "" Then rc = 10 Else rc = CLng(GetParamValue("rc"))

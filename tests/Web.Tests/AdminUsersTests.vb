@@ -11,7 +11,7 @@ Public Class AdminUsersTests
         Dim b As New Browser()
         b.Get("admin/index.aspx")
         b.Post("btnLogin", "utilizator", "admin", "parola", "admin")
-        b.Get(Regex.Match(b.Html, "<a href=""([^""]*)"">" & Regex.Escape(title) & "</a>").Groups(1).Value)
+        b.Get(Regex.Match(b.Html, "<a href=[""']([^""']*)[""']>" & Regex.Escape(title) & "</a>").Groups(1).Value)
         Return b
     End Function
 
@@ -109,6 +109,155 @@ Public Class AdminUsersTests
         Finally
             Db.Exec("DELETE FROM ecris_log.dbo.LogCdms WHERE ip = '10.0.13.3' DELETE FROM local_interfaces WHERE nume = N'Executare civilă test 13'")
             DeleteDossier()
+        End Try
+    End Sub
+
+    ' The date boxes of a wcDateInput (name prefix) filled with a date.
+    Private Shared Function DateBoxes(ByVal prefix As String, ByVal d As Date) As String()
+        Return {prefix & "$date_z", d.Day.ToString(), prefix & "$date_l", d.Month.ToString(), prefix & "$date_a", d.Year.ToString()}
+    End Function
+
+    ' Operations in the log of the administrator (department 1) on a page (files as local_interfaces
+    ' holds them), dated by the SQL expression data, from the test's address ip.
+    Private Shared Sub LogOperations(ByVal count As Integer, ByVal files As String, ByVal data As String, ByVal actiune As String, ByVal ip As String, Optional ByVal form As String = "")
+        Db.Exec("INSERT INTO ecris_log.dbo.LogCdms (data, id_department, id_utilizator, id_local_interfaces, ip, metoda, actiune, date, autorizare) " &
+                "SELECT " & data & ", 1, p.id_personal, i.id, '" & ip & "', 'POST', '" & actiune & "', '" & form & "', 1 FROM Personal p, local_interfaces i, " &
+                "(SELECT TOP " & count & " ROW_NUMBER() OVER (ORDER BY id) AS n FROM local_interfaces) x WHERE p.utilizator = 'admin' AND i.fisiere_asoc = '" & files & "'")
+    End Sub
+
+    <Fact>
+    Public Sub OperationLogOfTheLastYearIsFilteredAndPaged()
+        ' Twelve changes on the staff page today, a reading of the errors page and a change three
+        ' days ago, all from one address.
+        LogOperations(12, "|personal.aspx|", "DATEADD(minute, -n, GETDATE())", "M", "10.0.13.4")
+        LogOperations(1, "|errors.aspx|", "GETDATE()", "C", "10.0.13.4")
+        LogOperations(1, "|personal.aspx|", "DATEADD(day, -3, GETDATE())", "M", "10.0.13.4")
+        Try
+            Dim b As Browser = Open("Operaţii")
+            Dim today() As String = DateBoxes("dpDateFrom", Date.Today).Concat({"txbIP", "10.0.13.4"}).ToArray()
+            b.Post("btnFilter", today)
+            Assert.Contains("Număr înregistrări: <b>13</b>", b.Html)
+            b.Post("btnFilter", today.Concat({"ddlInterfaces", CStr(Db.Scalar("SELECT id FROM local_interfaces WHERE fisiere_asoc = '|personal.aspx|'"))}).ToArray())
+            Assert.Contains("Număr înregistrări: <b>12</b>", b.Html)
+            Assert.Matches("^[^|]*\|Administrator Sistem\|Secţia I civilă\|Administrare - personal\|Modifică\|10.0.13.4\|", Rows(b.Html, "gvLog")(0))
+            b.PostBack("gvLog", "Page$2")
+            Assert.Equal(2, Rows(b.Html, "gvLog").Count)
+            b.Post("btnFilter", today.Concat({"ddlInterfaces", "", "ddlUtilizator", CStr(Db.Scalar("SELECT id_personal FROM Personal WHERE utilizator = 'grefier'"))}).ToArray())
+            Assert.Contains("Nu există informaţii despre operaţiile efectuate în perioada specificată.", b.Html)
+            b.Post("btnFilter", DateBoxes("dpDateFrom", Date.Today.AddYears(-2)))
+            Assert.Contains("Nu există o data valida.", b.Html)
+        Finally
+            Db.Exec("DELETE FROM ecris_log.dbo.LogCdms WHERE ip = '10.0.13.4'")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub OperationLogOfAnArchivedMonthIsReadFromItsTable()
+        ' SyncronizeLog moves the operations of March 2001 into their month's table.
+        LogOperations(2, "|personal.aspx|", "DATEADD(hour, n, CONVERT(datetime, '2001-03-05', 120))", "M", "10.0.13.5")
+        Db.Exec("EXEC ecris_log.dbo.SyncronizeLog")
+        Try
+            Dim b As Browser = Open("Operaţii")
+            Assert.Contains("Data ultimei sincronizări: <b>", b.Html)
+            b.Post("btnFilter", "dpOldDateFrom$date_l", "03", "dpOldDateFrom$date_a", "2001", "txbIP", "10.0.13.5")
+            Assert.Contains("Număr înregistrări: <b>2</b>", b.Html)
+            b.Post("btnFilter", "dpOldDateFrom$date_l", "5", "dpOldDateFrom$date_a", "2001")
+            Assert.Contains("Nu există tabela 'ecris_log.dbo.LogCdms200105' in baza de date.", b.Html)
+        Finally
+            Db.Exec("DROP TABLE ecris_log.dbo.LogCdms200103 DELETE FROM ecris_log.dbo.ArchiveInfo")
+        End Try
+    End Sub
+
+    Private Shared Function LogInAs(ByVal user As String, ByVal password As String) As Browser
+        Dim b As New Browser()
+        b.Get("index.aspx")
+        b.Post("btnLogin", "utilizator", user, "parola", password)
+        Return b
+    End Function
+
+    Private Shared Sub DeleteUser(ByVal user As String)
+        Db.Exec("DELETE FROM local_personal_groups WHERE id_personal_cfg IN (SELECT c.id FROM local_personal_cfg c INNER JOIN Personal p ON p.id_personal = c.id_personal WHERE p.utilizator = '" & user & "') " &
+                "DELETE FROM local_personal_cfg WHERE id_personal IN (SELECT id_personal FROM Personal WHERE utilizator = '" & user & "') " &
+                "DELETE FROM Sesiune WHERE id_personal IN (SELECT id_personal FROM Personal WHERE utilizator = '" & user & "') DELETE FROM Personal WHERE utilizator = '" & user & "'")
+    End Sub
+
+    ' The group page's form of an opened group, given to a person (in his own department).
+    Private Shared Sub GiveGroup(ByVal b As Browser, ByVal group As String, ByVal user As String)
+        b.Get(Regex.Match(b.Html, "<a href=""([^""]*)"">Grupuri de permisiuni</a>").Groups(1).Value)
+        b.Get("admin/" & Regex.Match(b.Html, "href=""(grup_permisiuni.aspx\?id_grup=\d+)"">" & group & "</a>").Groups(1).Value)
+        b.Post("btnSalveaza", "actiune", "modifica", "id_personal", CStr(Db.Scalar("SELECT id_personal FROM Personal WHERE utilizator = '" & user & "'")))
+    End Sub
+
+    <Fact>
+    Public Sub UserAddedAndGivenAGroupReachesItsPages()
+        ' A clerk added at the staff page (137) has no rights until the group page (085) gives him
+        ' the clerks' group; his next log-in shows the dossier search.
+        Try
+            Dim b As Browser = Open("Start")
+            b.Post("btnAdd", "nume", "Test", "prenume", "Treisprezece", "id_departament", "1", "utilizator", "test13", "parola", "p13", "cf_parola", "p13", "id_functie", "3", "activ", "on", "actiune", "adauga")
+            Assert.Contains("Persoana a fost adăugată.", b.Html)
+            Assert.DoesNotContain(">Căutare dosare</a>", LogInAs("test13", "p13").Get("Default.aspx"))
+            GiveGroup(b, "Grefieri", "test13")
+            Assert.Contains("Grupul a fost salvat.", b.Html)
+            Assert.Contains("Test Treisprezece (Secţia I civilă)<br />", b.Html)
+            Assert.Contains(">Căutare dosare</a>", LogInAs("test13", "p13").Get("Default.aspx"))
+        Finally
+            DeleteUser("test13")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub GroupIsAddedWithTheRightsTickedAndAWholeColumn()
+        Dim search As String = CStr(Db.Scalar("SELECT id FROM local_interfaces WHERE fisiere_asoc = '|Dosar_cautare.aspx|'"))
+        Try
+            Dim b As Browser = Open("Grupuri de permisiuni")
+            b.Post("btnAdauga", "actiune", "adauga", "nume", "Grefieri")
+            Assert.Contains("Există deja un grup cu numele Grefieri.", b.Html)
+            b.Post("btnAdauga", "actiune", "adauga", "nume", " ")
+            Assert.Contains("Numele grupului nu conţine nici un caracter.", b.Html)
+            b.Post("btnAdauga", "actiune", "adauga", "nume", "Grup 13", "descriere", "Citire 13", "p" & search & "C", "on", "p" & search & "A", "on", "verticala_5", "on")
+            Assert.Contains("Grupul a fost salvat.", b.Html)
+            Dim count As Object = Db.Scalar("SELECT COUNT(*) FROM local_interfaces WHERE admin = 0")
+            Assert.Matches(">Grup 13</a></td><td>Citire 13</td><td>" & count & "</td>", b.Html)
+            Dim rights As Data.DataTable = Db.Table("SELECT gi.id_interface, gi.permisiuni FROM local_groups_interfaces gi INNER JOIN local_groups g ON g.id = gi.id_grup WHERE g.nume_grup = N'Grup 13'")
+            Assert.Equal("CAT", rights.Select("id_interface = " & search)(0)("permisiuni"))
+            Assert.All(rights.Select("id_interface <> " & search), Sub(r) Assert.Equal("T", r("permisiuni")))
+            ' Opened again, the ticks come back; an interface without ticks leaves the group.
+            b.Get("admin/" & Regex.Match(b.Html, "href=""(grup_permisiuni.aspx\?id_grup=\d+)"">Grup 13</a>").Groups(1).Value)
+            Assert.Contains("name=""p" & search & "A"" checked", b.Html)
+            b.Post("btnSalveaza", "actiune", "modifica", "p" & search & "C", Nothing, "p" & search & "A", Nothing, "p" & search & "T", Nothing)
+            Assert.Matches(">Grup 13</a></td><td>Citire 13</td><td>" & (count - 1) & "</td>", b.Html)
+        Finally
+            Db.Exec("DELETE FROM local_groups_interfaces WHERE id_grup IN (SELECT id FROM local_groups WHERE nume_grup = N'Grup 13') DELETE FROM local_groups WHERE nume_grup = N'Grup 13'")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub UsersLogShowsChangesOfUsersAndOfTheirRights()
+        ' A user changed at the staff page and given a group: both are in the users' log with the
+        ' person, his department and whether his rights changed; a reading is not.
+        Db.Exec("INSERT INTO Personal (nume, prenume, id_departament, utilizator, parola, id_functie, activ) VALUES (N'Test', N'Paisprezece', 2, 'test13b', 'x', 3, 1)")
+        Dim since As Object = Db.Scalar("SELECT ISNULL(MAX(id), 0) FROM ecris_log.dbo.LogCdms")
+        Try
+            Dim b As Browser = Open("Start")
+            Dim id As String = CStr(Db.Scalar("SELECT id_personal FROM Personal WHERE utilizator = 'test13b'"))
+            b.Get("admin/personal.aspx?id_persoana_crt=" & id)
+            b.Post("btnModify", "telefon", "13", "actiune", "modifica", "id_persoana_crt", id)
+            Assert.Contains("Informaţiile despre persoană au fost modificate.", b.Html)
+            GiveGroup(b, "Grefieri", "test13b")
+            b.Get(Regex.Match(b.Html, "<a href=""([^""]*)"">Utilizatori</a>").Groups(1).Value)
+            b.Post("btnFilter", DateBoxes("dpDateFrom", Date.Today).Concat({"ddlPersonal", id}).ToArray())
+            Dim found As List(Of String) = Rows(b.Html, "gvUserLog")
+            Assert.Equal(2, found.Count)
+            Assert.Contains(found, Function(r) Regex.IsMatch(r, "\|Administrator Sistem\|Secţia I civilă\|Administrare - personal\|M\|Test Paisprezece\|Secţia penală\|on\|NU\|"))
+            Assert.Contains(found, Function(r) Regex.IsMatch(r, "\|Administrare - grupuri de permisiuni\|M\|Test Paisprezece\|&nbsp;\|&nbsp;\|DA\|"))
+            b.Post("btnFilter", DateBoxes("dpDateFrom", Date.Today).Concat({"ddlPersonal", id, "ddlAction", "S"}).ToArray())
+            Assert.Contains("Nu există informaţii despre operaţiile efectuate în perioada specificată.", b.Html)
+            b.Post("btnFilter", "dpOldDateFrom$date_l", "5", "dpOldDateFrom$date_a", "2001")
+            Assert.Contains("Nu există tabela 'ecris_log.dbo.LogCdms200105' in baza de date.", b.Html)
+        Finally
+            DeleteUser("test13b")
+            Db.Exec("DELETE FROM ecris_log.dbo.LogCdms WHERE id > " & since)
         End Try
     End Sub
 
