@@ -249,3 +249,23 @@ INSERT INTO Master_Config (nume_parametru, tip_valoare, valoare_int, valoare_str
 ('id_functie_magistrat_as', 'int', 4, '4', N'Funcţia magistratului asistent (L_Functie)'),
 ('id_judet_Bucuresti', 'int', NULL, NULL, N'Judeţul Bucureşti (N_Judet)')
 GO
+
+-- The forgotten dossiers report (RaportDosareUitate): the dossiers with their matter, stage,
+-- object and allocation; the staff with their function; the dossiers' prior-communication
+-- versions (under the name the report reads).
+CREATE VIEW v_Dosar_Informatii_Complete AS
+SELECT d.id_dosar, d.numar, d.numar_chr, d.numar_national, d.data, d.data_inregistrarii, d.id_departament, d.id_tipcategoriecaz,
+       c.nume AS tipcategoriecaz, d.id_tipstadiuprocesual, s.nume AS tipstadiuprocesual, d.id_tipobiectdosar, o.denumire AS obiectdosar,
+       d.obiect, d.automat, d.data_repartizare, d.complet_responsabil, d.judecator_responsabil, d.data_recomandata, d.DossierIsVisible, d.creator
+FROM Dosar d
+LEFT OUTER JOIN N_TipCategorieCaz c ON c.id = d.id_tipcategoriecaz
+LEFT OUTER JOIN N_TipStadiuProcesual s ON s.id = d.id_tipstadiuprocesual
+LEFT OUTER JOIN N_TipObiectDosar o ON o.id_tipobiectdosar = d.id_tipobiectdosar
+GO
+CREATE VIEW v_Personal_Informatii_Complete AS
+SELECT p.id_personal, p.nume, p.prenume, p.id_departament, p.utilizator, p.id_functie, f.nume AS functie, f.in_complet, p.activ
+FROM Personal p LEFT OUTER JOIN L_Functie f ON f.id_functie = p.id_functie
+GO
+CREATE VIEW ComunicariPrealabileVersiune AS
+SELECT DISTINCT id_versiune AS id_comunicare_prealabila_versiune, id_dosar FROM ComunicarePrealabila WHERE id_versiune IS NOT NULL
+GO

@@ -84,7 +84,7 @@ Partial Class RaportDosareUitate
         If (dpRepartizareDateFrom.isValid And Not dpRepartizareDateFrom.isEmpty) Then
             ' Dates are dd/mm/yyyy strings, parsed by CONVERT style 103. Appending midnight makes
             ' the lower bound include the whole first day.
-            sql += "AND da.RecommendedDate  >= CONVERT(DATETIME, @DateFrom + ' 00:00:00.000', 103) "
+            sql += " AND da.RecommendedDate  >= CONVERT(DATETIME, @DateFrom + ' 00:00:00.000', 103) "
             parameters.Add(New SqlParameter("@DateFrom", dpRepartizareDateFrom.sDate))
         Else
             ' An invalid or empty start date is cleared on screen and no lower bound is applied.
@@ -94,7 +94,7 @@ Partial Class RaportDosareUitate
         If dpRepartizareDateTo.isValid And Not dpRepartizareDateTo.isEmpty Then
             ' 23:59:59.997 is the last time a SQL Server datetime can hold in a day, so the whole
             ' end day is included. Writing .999 would round up to the next midnight.
-            sql += "AND da.RecommendedDate   <= CONVERT(DATETIME, @DateTo + ' 23:59:59.997', 103) "
+            sql += " AND da.RecommendedDate   <= CONVERT(DATETIME, @DateTo + ' 23:59:59.997', 103) "
             parameters.Add(New SqlParameter("@DateTo", dpRepartizareDateTo.sDate))
         Else
             ' An invalid or empty end date is cleared on screen and no upper bound is applied.

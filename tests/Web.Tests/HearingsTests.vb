@@ -173,4 +173,44 @@ Public Class HearingsTests
             DropDossiers(1120, 1120)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub ForgottenDossiersAreFilteredAndPrinted()
+        ' Allocated to panel C1 with a recommended first-hearing date: 10 days ago (no hearing), in
+        ' five days (not yet forgotten), 20 days ago (heard since).
+        Db.Exec("INSERT INTO Personal (nume, prenume, id_departament, utilizator, parola, id_functie) VALUES (N'Judecător', N'T1130', 1, 'j1130', 'x', 2)")
+        Dim d1 As Long = NewHearing(1130, 0)(0), d2 As Long = NewHearing(1131, 0)(0), d3 As Long = NewHearing(1132, 30)(0)
+        Db.Exec("DELETE FROM Sedinta_Dosar WHERE id_dosar IN (" & d1 & ", " & d2 & ")")
+        Dim judge As String = Db.Scalar("SELECT id_personal FROM Personal WHERE utilizator = 'j1130'").ToString()
+        For Each a As Object() In {New Object() {d1, -10}, New Object() {d2, 5}, New Object() {d3, -20}}
+            Db.Exec("UPDATE Dosar SET data_recomandata = DATEADD(d, " & a(1) & ", GETDATE()) WHERE id_dosar = " & a(0) &
+                    " INSERT INTO DosareAlocateComplet (DosarId, CompletId, JudgeId, RecommendedDate) VALUES (" & a(0) & ", 1, " & judge & ", DATEADD(d, " & a(1) & ", CONVERT(datetime, CONVERT(varchar(10), GETDATE(), 120), 120)))")
+        Next
+        Try
+            Dim b As Browser = LogIn("admin")
+            b.Get("RaportDosareUitate.aspx")
+            Assert.Contains(">1130/2/", b.Html)
+            Assert.Contains(">1132/2/", b.Html)
+            Assert.DoesNotContain(">1131/2/", b.Html)
+            ' No hearing yet: the heard dossier goes.
+            b.Post("btnSearch", "chkLipsaTermen", "on")
+            Assert.Contains(">1130/2/", b.Html)
+            Assert.DoesNotContain(">1132/2/", b.Html)
+            ' A recommended date from 12 to 8 days ago, after the department's condition.
+            Dim from As Date = Date.Today.AddDays(-12), [to] As Date = Date.Today.AddDays(-8)
+            b.Post("btnSearch", "chkLipsaTermen", Nothing, "dpRepartizareDateFrom$date_z", from.Day.ToString(), "dpRepartizareDateFrom$date_l", from.Month.ToString(), "dpRepartizareDateFrom$date_a", from.Year.ToString(),
+                   "dpRepartizareDateTo$date_z", [to].Day.ToString(), "dpRepartizareDateTo$date_l", [to].Month.ToString(), "dpRepartizareDateTo$date_a", [to].Year.ToString())
+            Assert.Contains(">1130/2/", b.Html)
+            Assert.DoesNotContain(">1132/2/", b.Html)
+            ' The judge's dossiers only, and the print view of the last search.
+            b.Post("btnSearch", "id_presedinte", judge, "dpRepartizareDateFrom$date_z", "", "dpRepartizareDateFrom$date_l", "", "dpRepartizareDateFrom$date_a", "", "dpRepartizareDateTo$date_z", "", "dpRepartizareDateTo$date_l", "", "dpRepartizareDateTo$date_a", "")
+            Assert.Contains(">1132/2/", b.Html)
+            b.Post("btnPrint")
+            Assert.Matches("<td>1130/2/\d+</td><td>Secţia I civilă</td><td>C1</td><td>Judecător Judecător T1130</td>", b.Html)
+            Assert.DoesNotContain("name=""btnSearch""", b.Html)
+        Finally
+            Db.Exec("DELETE FROM DosareAlocateComplet WHERE DosarId IN (" & d1 & ", " & d2 & ", " & d3 & ") DELETE FROM Personal WHERE utilizator = 'j1130'")
+            DropDossiers(1130, 1132)
+        End Try
+    End Sub
 End Class
