@@ -817,8 +817,8 @@ BEGIN
     RETURN 0
 END
 GO
--- Deletes an execution with its objects, their qualification and measures, its alerts and its
--- supervision request (RETURN 1: no such execution).
+-- Deletes an execution with its objects, their qualification and measures, its alerts, its
+-- supervision request, transfers and documents' links (RETURN 1: no such execution).
 CREATE PROCEDURE Executions_Penal_Delete
     @execution_id bigint
 AS
@@ -830,6 +830,9 @@ BEGIN
     DELETE FROM Executions_Penal_Objects WHERE Execution_ID = @execution_id
     DELETE FROM Executions_Penal_Alerts WHERE ExecutionID = @execution_id
     DELETE FROM Executions_Penal_SupervisionRequest WHERE ID = @execution_id
+    DELETE FROM Executions_Penal_Transfers WHERE id_execution = @execution_id
+    DELETE FROM Executions_Penal_Evdet_Transfer WHERE ID = @execution_id
+    DELETE FROM Document_Executions_Penal WHERE id_execution = @execution_id
     DELETE FROM Executions_Penal WHERE id_execution = @execution_id
     RETURN 0
 END
@@ -1419,4 +1422,91 @@ SELECT de.id_execution, de.id_document, '|' + CAST(e.Person_ID AS varchar(20)) +
 FROM Document_Executions_Penal de
 INNER JOIN Executions_Penal e ON e.id_execution = de.id_execution
 INNER JOIN Document d ON d.id_document = de.id_document
+GO
+
+-- The parties' personal details (a natural person's names, birth, identity papers, the
+-- warrant issued for him, the prisoner he is in the penitentiaries' system) and the parties with
+-- their addresses, as the packages sent to probation and to the penitentiaries describe them.
+CREATE TABLE Parte_Detalii (
+    id_parte bigint NOT NULL PRIMARY KEY,
+    pf_nume nvarchar(100) NULL,
+    pf_prenume nvarchar(100) NULL,
+    pf_initiala nvarchar(10) NULL,
+    nume_tata nvarchar(100) NULL,
+    nume_mama nvarchar(100) NULL,
+    data_nastere datetime NULL,
+    loc_nastere nvarchar(100) NULL,
+    minor bit NOT NULL DEFAULT 0,
+    DataEmiteriiMandatulu datetime NULL,
+    DataExpirariiMandatulu datetime NULL,
+    EvdetPrisonerId int NULL
+)
+GO
+CREATE VIEW v_Parte_Parte_Detalii AS
+SELECT p.id_parte, p.id_dosar, p.nume, p.id_tipnumaridentificare, p.numar_identificare, p.ModeOfParticipation, p.ModeOfInfractions,
+       d.pf_nume, d.pf_prenume, d.pf_initiala, d.nume_tata, d.nume_mama, d.data_nastere, d.loc_nastere, d.minor,
+       d.DataEmiteriiMandatulu, d.DataExpirariiMandatulu, d.EvdetPrisonerId
+FROM Parte p LEFT OUTER JOIN Parte_Detalii d ON d.id_parte = p.id_parte
+GO
+CREATE VIEW v_Parte_Adresa_Informatii_Complete AS
+SELECT p.id_parte, p.id_dosar, p.nume, p.id_tipnumaridentificare, p.numar_identificare, d.pf_nume, d.pf_prenume, d.pf_initiala,
+       d.data_nastere, d.loc_nastere, d.minor, a.id_adresa, a.adresa, a.id_judet, ISNULL(ad.tip_adresa, 0) AS tip_adresa, ad.id_institutie_penitenciar
+FROM Parte p
+LEFT OUTER JOIN Parte_Detalii d ON d.id_parte = p.id_parte
+LEFT OUTER JOIN Adresa a ON a.id_parte = p.id_parte
+LEFT OUTER JOIN Adresa_Detalii ad ON ad.id_adresa = a.id_adresa
+GO
+
+-- The transfer log of the packages sent to (Output) and received from (Input) other
+-- institutions (016's DataTransporter): the package's data (DataImage, encrypted with the key
+-- WebCrypto_GetKey gives), its addresses and its state (Status 0 waiting, 1 transferred).
+CREATE TABLE WebCrypto_Key ([key] varchar(8) NOT NULL)
+GO
+INSERT INTO WebCrypto_Key ([key]) VALUES ('ecr1s16k')
+GO
+CREATE PROCEDURE WebCrypto_GetKey
+    @key varchar(8) OUTPUT
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT TOP 1 @key = [key] FROM WebCrypto_Key
+    RETURN 0
+END
+GO
+CREATE TABLE WebTransactionLog (
+    id bigint IDENTITY(1,1) PRIMARY KEY,
+    LogType varchar(6) NOT NULL,
+    LogUniqueStamp uniqueidentifier NOT NULL,
+    LogTimeStamp datetime NOT NULL,
+    SourceIP varchar(15) NULL,
+    TargetIP varchar(15) NULL,
+    DataIdentity varchar(50) NULL,
+    DataImage varbinary(max) NULL,
+    DataXMLSerialized nvarchar(max) NULL,
+    Status int NOT NULL DEFAULT 0,
+    ConfirmCount int NOT NULL DEFAULT 0,
+    FailedCount int NOT NULL DEFAULT 0
+)
+GO
+CREATE PROCEDURE WebTransaction_PutPackageIntoLog
+    @LogType varchar(6),
+    @LogUniqueStamp uniqueidentifier,
+    @LogTimeStamp datetime,
+    @SourceIP varchar(15),
+    @TargetIP varchar(15),
+    @DataIdentity varchar(50),
+    @DataImage varbinary(max),
+    @DataXMLSerialized nvarchar(max)
+AS
+BEGIN
+    SET NOCOUNT ON
+    INSERT INTO WebTransactionLog (LogType, LogUniqueStamp, LogTimeStamp, SourceIP, TargetIP, DataIdentity, DataImage, DataXMLSerialized)
+    VALUES (@LogType, @LogUniqueStamp, @LogTimeStamp, @SourceIP, @TargetIP, @DataIdentity, @DataImage, @DataXMLSerialized)
+    RETURN 0
+END
+GO
+-- The institution this installation is (its packages' source).
+IF NOT EXISTS (SELECT 1 FROM Master_Config WHERE nume_parametru = 'id_institutie_curenta')
+    INSERT INTO Master_Config (nume_parametru, tip_valoare, valoare_int, valoare_str, descriere)
+    SELECT 'id_institutie_curenta', 'int', id, CAST(id AS varchar(10)), 'Institutia curenta (Institutie)' FROM Institutie WHERE curenta = 1
 GO

@@ -43,10 +43,22 @@ Public Module ExecutionsData
             "SELECT @id"))
     End Function
 
+    ' The packages put into the transfer log after the one numbered since.
+    Public Function Packages(ByVal since As Long) As DataTable
+        Return Db.Table("SELECT DataIdentity, SourceIP, TargetIP FROM WebTransactionLog WHERE LogType = 'Output' AND id > " & since & " ORDER BY id")
+    End Function
+
+    Public Function LastPackage() As Long
+        Return CLng(Db.Scalar("SELECT ISNULL(MAX(id), 0) FROM WebTransactionLog"))
+    End Function
+
     Public Sub Clean()
         Const dossiers As String = "(SELECT id_dosar FROM Dosar WHERE numar BETWEEN 1600 AND 1699)"
         Const executions As String = "(SELECT id_execution FROM Executions_Penal WHERE Dossier_ID IN " & dossiers & ")"
         Db.Exec("DELETE FROM Executions_Penal_Alerts WHERE ExecutionID IN " & executions & " " &
+                "DELETE FROM Executions_Penal_Transfers WHERE id_execution IN " & executions & " " &
+                "DELETE FROM Executions_Penal_Evdet_Transfer WHERE ID IN " & executions & " " &
+                "DELETE FROM Dosar_Circuit_Extern WHERE id_dosar IN " & dossiers & " " &
                 "DELETE FROM Executions_Penal_SupervisionRequest WHERE ID IN " & executions & " " &
                 "DELETE FROM Executions_Penal_ObjectDetails WHERE ExecutionObjectID IN (SELECT id FROM Executions_Penal_Objects WHERE Execution_ID IN " & executions & ") " &
                 "DELETE FROM Executions_Penal_Objects WHERE Execution_ID IN " & executions & " " &
@@ -242,5 +254,64 @@ Public Class ExecutionDetailsNcppTests
         Assert.EndsWith("/Executions_CreateSearch.aspx", b.Url)
         Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Executions_Penal WHERE id_execution = " & id)))
         Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Executions_Penal_Objects WHERE Execution_ID = " & id)))
+    End Sub
+End Class
+
+' The transfers of page 104: the supervision request to the probation service, the execution
+' sent to the courts the dossier came from and the warrant to a penitentiary, up to the package
+' put into the transfer log.
+Public Class ExecutionTransfersTests
+    Implements IDisposable
+
+    Private ReadOnly since As Long = LastPackage()
+
+    Public Sub New()
+        Clean()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Clean()
+        Db.Exec("DELETE FROM WebTransactionLog WHERE id > " & since)
+    End Sub
+
+    <Fact>
+    Public Sub SupervisionRequestGoesToTheExecutionsProbationService()
+        Dim id As Long = Execution(Dossier(1621), 1)
+        Db.Exec("UPDATE Executions_Penal SET N_WayOfExecution_ID = 6 WHERE id_execution = " & id)
+        Dim b As Browser = LogIn()
+        b.Get("Executions_Details_ncpp.aspx?id_execution=" & id)
+        b.PostBack(P & "butLeft1", "")
+        b.Post(P & "TransferStatusControl1$uxSendBTN")
+        Assert.Contains("Specificaţi destinaţia şi salvaţi executarea.", b.Html)
+        Assert.Equal(0, Packages(since).Rows.Count)
+        Db.Exec("UPDATE Executions_Penal SET N_ProbationService_ID = 1603 WHERE id_execution = " & id)
+        b.Post(P & "TransferStatusControl1$uxSendBTN")
+        Assert.Contains("Transfer în curs către instituţia destinaţie.", b.Html)
+        Assert.Equal("1603|1", String.Join("|", Db.Table("SELECT ProbationOfficeID, s_NotificationStatus FROM Executions_Penal_SupervisionRequest WHERE ID = " & id).Rows(0).ItemArray))
+        Assert.Equal("Court->Probation:SupervisionRequest:|127.0.0.1|127.0.0.1", String.Join("|", Packages(since).Rows(0).ItemArray))
+    End Sub
+
+    <Fact>
+    Public Sub ExecutionIsSentToTheCourtTheDossierCameFrom()
+        Dim id_dosar As Long = Dossier(1622)
+        Dim id As Long = Execution(id_dosar, 1)
+        Db.Exec("INSERT INTO Dosar_Circuit_Extern (id_dosar, id_institutie_sursa, data_intrare) VALUES (" & id_dosar & ", 1601, GETDATE())")
+        Dim b As Browser = LogIn()
+        b.Get("Executions_Details_ncpp.aspx?id_execution=" & id)
+        Assert.Contains(">Curtea de Apel Exemplu - 1622/2/2024</label>", b.Html)
+        b.Post(P & "TransferStatusExecutionSend$uxSendBTN", P & "uxSendExecution_InstitutionCheckedList$0", "1")
+        Assert.Contains("INST.: Curtea de Apel Exemplu", b.Html)
+        Assert.Equal("1601|1622/2/2024|1", String.Join("|", Db.Table("SELECT dest_institution_id, dest_dossier_national_number, s_NotificationStatus FROM Executions_Penal_Transfers WHERE id_execution = " & id).Rows(0).ItemArray))
+        Assert.Equal("Court->Court:ExecutionTransfer:|127.0.0.1|127.0.0.1", String.Join("|", Packages(since).Rows(0).ItemArray))
+    End Sub
+
+    <Fact>
+    Public Sub WarrantNeedsAPenitentiary()
+        Dim id As Long = Execution(Dossier(1623), 1)
+        Dim b As Browser = LogIn()
+        b.Get("Executions_Details_ncpp.aspx?id_execution=" & id)
+        b.Post(P & "TransferStatusWarrant$uxSendBTN")
+        Assert.Contains("Selectaţi penitenciarul.", b.Html)
+        Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Executions_Penal_Evdet_Transfer WHERE ID = " & id)))
     End Sub
 End Class
