@@ -269,3 +269,106 @@ GO
 CREATE VIEW ComunicariPrealabileVersiune AS
 SELECT DISTINCT id_versiune AS id_comunicare_prealabila_versiune, id_dosar FROM ComunicarePrealabila WHERE id_versiune IS NOT NULL
 GO
+
+-- A hearing's summary (dosar_sedinta). The roles of the people of a dossier: its parties' and
+-- its participants' (participant = 1: prosecutors, lawyers, witnesses); se_citeaza: they are
+-- summoned.
+CREATE TABLE N_TipParteInDosar (
+    id int NOT NULL PRIMARY KEY,
+    nume nvarchar(100) NOT NULL,
+    participant bit NOT NULL DEFAULT 0,
+    se_citeaza bit NOT NULL DEFAULT 1,
+    activ bit NOT NULL DEFAULT 1
+)
+GO
+CREATE VIEW v_N_TipParteInDosar AS SELECT id, nume, participant, se_citeaza, activ FROM N_TipParteInDosar
+GO
+INSERT INTO N_TipParteInDosar (id, nume, participant) VALUES
+(1, N'Reclamant', 0), (2, N'Pârât', 0), (3, N'Debitor', 0), (4, N'Creditor', 0), (5, N'Inculpat', 0),
+(6, N'Procuror', 1), (7, N'Avocat', 1), (8, N'Martor', 1)
+GO
+-- The e-mail address a party takes mails of its dossier's documents at (SendMail).
+ALTER TABLE Parte ADD email_address varchar(200) NULL
+GO
+ALTER VIEW v_Parte AS
+SELECT id_parte, id_dosar, nume, id_tipcalitateparte, completare_tipcalitateparte, id_tipclass_fond, numar_identificare,
+       id_tipnumaridentificare, ordine, ModeOfParticipation, ModeOfInfractions, email_address
+FROM Parte
+GO
+-- The participants of a dossier: its prosecutor, the parties' lawyers (id_parte: whom they
+-- represent), witnesses; their role is id_tipparticipant.
+CREATE TABLE Participant (
+    id_participant bigint IDENTITY(1,1) PRIMARY KEY,
+    id_dosar bigint NOT NULL,
+    id_parte bigint NULL,
+    nume nvarchar(300) NOT NULL,
+    id_tipparticipant int NULL,
+    id_institutie_src int NULL,
+    nume_institutie_src nvarchar(200) NULL,
+    email_address varchar(200) NULL
+)
+GO
+CREATE VIEW v_Participant AS
+SELECT id_participant, id_dosar, id_parte, nume, id_tipparticipant, id_institutie_src, nume_institutie_src, email_address FROM Participant
+GO
+CREATE VIEW v_ParticipantCuTip AS
+SELECT p.id_participant, p.id_dosar, p.id_parte, p.nume, p.id_tipparticipant, t.nume AS tipparticipant
+FROM Participant p LEFT OUTER JOIN N_TipParteInDosar t ON t.id = p.id_tipparticipant
+GO
+-- Who of a dossier's parties and participants came to a hearing (fizic_prezent).
+CREATE TABLE Prezenta (
+    id_prezenta bigint IDENTITY(1,1) PRIMARY KEY,
+    id_sedinta bigint NOT NULL,
+    id_dosar bigint NOT NULL,
+    id_parte bigint NULL,
+    id_participant bigint NULL,
+    fizic_prezent bit NOT NULL DEFAULT 0
+)
+GO
+CREATE VIEW v_Prezenta AS SELECT id_prezenta, id_sedinta, id_dosar, id_parte, id_participant, fizic_prezent FROM Prezenta
+GO
+-- A dossier's hearing with its decision's name and path.
+CREATE VIEW v_Sedinta_Dosar_Informatii_Complete AS
+SELECT sd.id_sedinta_dosar, sd.id_sedinta, sd.id_dosar, s.data, s.id_complet, s.id_departament, sd.id_procuror, sd.id_tipdecizie,
+       t.nume AS tipdecizie, t.calea_completa AS tipdecizie_calea_completa, sd.data_pronuntare, sd.solutie_sumar, sd.minutes
+FROM Sedinta_Dosar sd
+INNER JOIN Sedinta s ON s.id_sedinta = sd.id_sedinta
+LEFT OUTER JOIN N_TipDecizie t ON t.id = sd.id_tipdecizie
+GO
+-- A document sent on to another court (the transfer queue) is no longer among the hearing's.
+ALTER TABLE Document ADD IsDocumentTransferred bit NOT NULL DEFAULT 0
+GO
+ALTER VIEW v_Document AS
+SELECT id_document, id_dosar, id_departament, id_tipdocument, numar, numar_int, numar_full, data, descriere,
+       id_personal_redactare, data_redactare, inchis, genereaza_dosar, SedintaID, DocumentContent, IsDocumentTransferred
+FROM Document
+GO
+-- The documents given in a dossier's hearing, with their type (filtru4 '|INCHEIERE|': a solution
+-- document), who drafts them and whether their file is stored (HasDocument).
+CREATE VIEW v_Sedinta_Dosar_Document_Informatii_Complete AS
+SELECT sdd.id_sedinta_dosar_document, sdd.id_sedinta, sdd.id_dosar, sdd.id_document, d.id_tipdocument, t.nume AS tipdocument,
+       t.se_editeaza, t.filtru4, d.numar, d.numar_full, d.data, d.inchis, d.data_redactare, d.id_personal_redactare,
+       p.nume AS nume_personal_redactare, p.prenume AS prenume_personal_redactare, d.IsDocumentTransferred,
+       CASE WHEN d.DocumentContent IS NULL THEN 0 ELSE 1 END AS HasDocument, sd.data_pronuntare
+FROM Sedinta_Dosar_Document sdd
+INNER JOIN Document d ON d.id_document = sdd.id_document
+INNER JOIN N_TipDocument t ON t.id = d.id_tipdocument
+LEFT OUTER JOIN Personal p ON p.id_personal = d.id_personal_redactare
+LEFT OUTER JOIN Sedinta_Dosar sd ON sd.id_sedinta = sdd.id_sedinta AND sd.id_dosar = sdd.id_dosar
+GO
+UPDATE N_TipDocument SET filtru4 = '|INCHEIERE|' WHERE id IN (1, 2)
+GO
+-- The prosecutor of the dossier in the hearing (NULL: none). RETURN 1 when the dossier is not on
+-- the hearing.
+CREATE PROCEDURE Sedinta_Dosar_Procuror_Modifica
+    @id_sedinta bigint,
+    @id_dosar bigint,
+    @id_procuror bigint
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE Sedinta_Dosar SET id_procuror = @id_procuror WHERE id_sedinta = @id_sedinta AND id_dosar = @id_dosar
+    IF @@ROWCOUNT = 0 RETURN 1
+    RETURN 0
+END
+GO

@@ -213,4 +213,46 @@ Public Class HearingsTests
             DropDossiers(1130, 1132)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub HearingSummaryShowsThePanelAttendanceAndSolutionAndChangesTheProsecutor()
+        ' Two parties (one came), a prosecutor and a lawyer (who came), the administrator presiding
+        ' with the clerk, the decision and a solution document; a document sent on is left out.
+        Dim ids As Long() = NewHearing(1140, 3)
+        Dim d As String = ids(0).ToString(), s As String = ids(1).ToString()
+        Db.Exec("INSERT INTO Parte (id_dosar, nume, id_tipcalitateparte) VALUES (" & d & ", N'Reclamant1140', 1), (" & d & ", N'Pârât1140', 2) " &
+                "INSERT INTO Participant (id_dosar, nume, id_tipparticipant) VALUES (" & d & ", N'Procuror1140', 6), (" & d & ", N'Avocat1140', 7) " &
+                "INSERT INTO Prezenta (id_sedinta, id_dosar, id_parte, fizic_prezent) SELECT " & s & ", " & d & ", id_parte, 1 FROM Parte WHERE nume = N'Reclamant1140' " &
+                "INSERT INTO Prezenta (id_sedinta, id_dosar, id_participant, fizic_prezent) SELECT " & s & ", " & d & ", id_participant, 1 FROM Participant WHERE nume = N'Avocat1140' " &
+                "INSERT INTO Sedinta_Dosar_Componenta (id_sedinta, id_dosar, id_personal, presedinte, ordine) SELECT " & s & ", " & d & ", id_personal, CASE utilizator WHEN 'admin' THEN 1 ELSE 0 END, id_personal FROM Personal WHERE utilizator IN ('admin', 'grefier') " &
+                "UPDATE Sedinta_Dosar SET id_tipdecizie = 2, solutie_sumar = N'Admite acţiunea', data_pronuntare = '20260105' WHERE id_sedinta = " & s & " " &
+                "INSERT INTO Document (id_dosar, id_tipdocument, numar_full, data, id_personal_redactare, IsDocumentTransferred) SELECT " & d & ", 1, 'H-1140', '20260106', id_personal, 0 FROM Personal WHERE utilizator = 'grefier' " &
+                "INSERT INTO Document (id_dosar, id_tipdocument, numar_full, IsDocumentTransferred) VALUES (" & d & ", 1, 'H-1141', 1) " &
+                "INSERT INTO Sedinta_Dosar_Document (id_sedinta, id_dosar, id_document) SELECT " & s & ", " & d & ", id_document FROM Document WHERE id_dosar = " & d)
+        Try
+            Dim b As Browser = LogIn("grefier")
+            b.Get("dosar_sedinta.aspx?id_dosar=" & d & "&id_sedinta=" & s)
+            Assert.Matches("<tr><td>Preşedinte</td><td>Administrator Sistem</td><td>Administrator</td></tr><tr><td></td><td>Ionescu Maria</td><td>Grefier</td></tr>", b.Html)
+            Assert.Matches("tdCountPartiInDosar"">2</td>\s*<td>prezente</td><td id=""[^""]*tdCountCarePrezente"">1</td>", b.Html)
+            Assert.Matches("tdCountParticipantiInDosar"">2</td>\s*<td>prezenţi</td><td id=""[^""]*tdCountCarePrezenti"">1</td>", b.Html)
+            Assert.Contains("tdSolutiaField"">Admite</td>", b.Html)
+            Assert.Contains("tdSolutiaPeScurt"">Admite acţiunea</td>", b.Html)
+            Assert.Contains("tdSolutieDataPronuntarii"">05/01/2026</td>", b.Html)
+            Assert.Contains("<td>Hotărâre</td><td>H-1140</td><td>06/01/2026</td><td>Ionescu Maria</td>", b.Html)
+            Assert.DoesNotContain("H-1141", b.Html)
+            ' A solution document is given: the panel can no longer be changed.
+            Assert.DoesNotContain("btnModificaComponentaCompletuluiDJ", b.Html)
+            ' The prosecutor of the dossier is chosen for the hearing.
+            Dim prosecutor As String = Db.Scalar("SELECT id_participant FROM Participant WHERE nume = N'Procuror1140'").ToString()
+            Assert.DoesNotContain(">Avocat1140<", b.Html)
+            b.Post(FieldName(b.Html, "btnModificaProcuror"), FieldName(b.Html, "cmbProcuror"), prosecutor)
+            Assert.Contains("Alocarea procurorului efectuată cu succes.", b.Html)
+            Assert.Equal(prosecutor, Db.Scalar("SELECT id_procuror FROM Sedinta_Dosar WHERE id_sedinta = " & s).ToString())
+            Assert.Contains("<option selected=""selected"" value=""" & prosecutor & """>", b.Get("dosar_sedinta.aspx?id_dosar=" & d & "&id_sedinta=" & s))
+        Finally
+            Db.Exec("DELETE FROM Sedinta_Dosar_Document WHERE id_dosar = " & d & " DELETE FROM Prezenta WHERE id_dosar = " & d & " DELETE FROM Participant WHERE id_dosar = " & d &
+                    " DELETE FROM Parte WHERE id_dosar = " & d & " DELETE FROM Sedinta_Dosar_Componenta WHERE id_dosar = " & d)
+            DropDossiers(1140, 1140)
+        End Try
+    End Sub
 End Class
