@@ -108,6 +108,7 @@ Partial Class DosarCautare
     End Sub
 
     Protected Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        phCampuri.SetRenderMethodDelegate(AddressOf ScrieCampuri)
         Try
             LoadParams()
 
@@ -741,5 +742,51 @@ Partial Class DosarCautare
         cbPenalCode.DataBind()
     End Sub
 #End Region
+
+    Protected WithEvents phCampuri As Global.System.Web.UI.WebControls.PlaceHolder
+
+    ' The search criteria, written at phCampuri as the lost markup wrote them inline (the lists write
+    ' into the response).
+    Private Sub ScrieCampuri(ByVal w As HtmlTextWriter, ByVal container As Control)
+        Dim camp = Function(name As String, value As Object) "<input type=""text"" name=""" & name & """ value=""" & Inloc(value) & """ />"
+        Dim bifa = Function(name As String, value As Object, text As String) "<input type=""checkbox"" name=""" & name & """ value=""on""" & IIf(CStr(value) = "on", " checked", "") & " />" & text
+        Dim data = Function(name As String, z As Object, l As Object, a As Object) camp(name & "_ziua", z) & "/" & camp(name & "_luna", l) & "/" & camp(name & "_anul", a)
+        Dim rand = Sub(titlu As String, html As String) w.Write("<tr><td>" & titlu & "</td><td>" & html & "</td></tr>" & vbLf)
+        Dim lista = Sub(titlu As String, name As String, sql As String, sel As Object)
+                        w.Write("<tr><td>" & titlu & "</td><td>") : combo.FillCombo(name, sql, sel) : w.Write("</td></tr>" & vbLf)
+                    End Sub
+        Const institutii As String = "SELECT id, nume FROM v_N_Institutie_InstantaParchetOrganCercetare ORDER BY nume"
+        w.Write("<input type=""hidden"" name=""cautare_avansata_"" value=""1"" /><table>")
+        rand("Număr dosar", camp("numar_contine", numar_contine))
+        rand("Număr unic", camp("numar_unic_contine", numar_unic_contine))
+        rand("Număr dosar inclus", camp("numar_dosar_inclus", numar_dosar_inclus))
+        rand("Data dosarului", data("data_dosar", data_dosar_ziua, data_dosar_luna, data_dosar_anul))
+        lista("Secţia (toate: nealeasă)", "id_departament_filter", "SELECT id_departament, nume FROM v_Departament ORDER BY nume", id_departament_filter)
+        lista("Stadiu procesual", "id_stadiu_procesual", "SELECT id, nume FROM v_N_TipStadiuProcesual ORDER BY nume", id_stadiu_procesual)
+        lista("Materie", "id_categorie_caz", "SELECT id, nume FROM v_N_TipCategorieCaz ORDER BY nume", id_categorie_caz)
+        lista("Obiect principal", "id_tipobiect", "SELECT id_tipobiectdosar, denumire FROM v_N_TipObiectDosar ORDER BY denumire", id_tipobiect)
+        rand("Obiect (text)", camp("obiect", obiect) & bifa("nume_oc", nume_oc, "exact"))
+        lista("Obiect secundar", "id_tipobiectsec", "SELECT id_tipobiectdosar, denumire FROM v_N_TipObiectDosar ORDER BY denumire", id_tipobiectsec)
+        rand("Obiect secundar (text)", camp("obiectsec", obiectsec) & bifa("nume_ocSec", nume_ocSec, "exact"))
+        w.Write("<tr><td>Dosar</td><td>")
+        For Each m In {New String() {"1", "cu minori"}, New String() {"2", "cu arestaţi"}, New String() {"3", "de urmărire penală"}, New String() {"4", "camera preliminară"}}
+            w.Write("<input type=""checkbox"" name=""minori_arestati"" value=""" & m(0) & """" & IIf(InStr(minori_arestati, m(0)) > 0, " checked", "") & " />" & m(1))
+        Next
+        w.Write("</td></tr>")
+        lista("Instituţia dosarului inclus", "dosar_src_id", institutii, dosar_src_id)
+        lista("Tipul documentului iniţial", "id_tip_doc_generator", "SELECT id, nume FROM v_N_TipDocument ORDER BY nume", id_tip_doc_generator)
+        lista("Instituţia sursă", "document_src_id", institutii, document_src_id)
+        rand("Sursa (text)", camp("document_src_text", document_src_text) & bifa("nume_src", nume_src, "exact"))
+        w.Write("<tr><td>Soluţie</td><td>")
+        cmbt = New Combo_Tree_Dinamic(Me)
+        cmbt.nume = "id_tip_solutie" : cmbt.tabela = "v_N_TipDecizie" : cmbt.valoare_cheie_selectata = CInt(SqlNumber(id_tip_solutie))
+        cmbt.Create()
+        w.Write("</td></tr>")
+        rand("Data soluţiei", data("data_sol", data_sol_ziua, data_sol_luna, data_sol_anul))
+        rand("Număr document", camp("numar_document", numar_document))
+        lista("Tip document", "id_tip_document", "SELECT id, nume FROM v_N_TipDocument ORDER BY nume", id_tip_document)
+        lista("Redactor", "redactor_id", "SELECT id_personal, nume + ' ' + prenume FROM v_Personal ORDER BY nume", redactor_id)
+        w.Write("</table>")
+    End Sub
 
 End Class

@@ -196,6 +196,8 @@ Partial Class DosarCreare
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
 
         InitFormCode()
+        phMesaje.SetRenderMethodDelegate(AddressOf ScrieMesaje)
+        phCampuri.SetRenderMethodDelegate(AddressOf ScrieCampuri)
 
         _prosecutorInstitutionsID = CInt(_masterConfigController.GetParameters("id_institutie_parchet").Valoare_int)
         id_materie_penala = CInt(_masterConfigController.GetParameters("id_materie_penala").Valoare_int)
@@ -443,7 +445,7 @@ Partial Class DosarCreare
                     family_violenceParameter.Value = DBNull.Value
 
                     Dim parameters As SqlClient.SqlParameter() = New SqlClient.SqlParameter() _
-                    {idDosarParameter, _
+                    {retValParameter, idDosarParameter, _
                     idTipobiectdosarParameter, _
                     obiectdosarParameter, _
                     obiectdosararticolulParameter, _
@@ -452,8 +454,8 @@ Partial Class DosarCreare
                     ipParameter, _
                     New SqlParameter("numar_national_sursa", SqlDbType.VarChar, 20), _
                     New SqlParameter("addStatistics", SqlDbType.Int, 1)}
-                    parameters(7).Value = DBNull.Value
-                    parameters(8).Value = 0 'Repartizare_Adauga will add by default statistics, no other info is available now for collaboration
+                    parameters(8).Value = DBNull.Value
+                    parameters(9).Value = 0 'Repartizare_Adauga will add by default statistics, no other info is available now for collaboration
 
                     SqlHelper.ExecuteNonQuery(transaction, CommandType.StoredProcedure, StoredProc_Add_Dossier_Object, parameters)
 
@@ -1691,7 +1693,7 @@ Partial Class DosarCreare
             sql = New CSQL_sql(Page)
 
             sql.Open("SELECT TOP 1 d.data, d.data_initiala, numar_chr, d.id_tipobiectdosar, d.confidential, id_tipcategoriecaz, d.obiectdosarart13cp, d.family_violence, d.id_tipstadiuprocesual, d.id_tipstadiuprocesual2, doc.id_tipdocument, dfe.id_institutie as id_institutie_src," &
-                     " dfe. denumire as text_src, dfe.numar_adresa as numar_document, dfe.data_adresa as data_document, doc.data as data_primire, doc.numar as numar_in_registru, d.numar_national, d.obiectdosar, d.minori_arestati, d.NumberOfParties, d.NumberOfComponents, d.texte_lege, d.continut_sesizare, d.cuvinte_cheie, d.id_departamente" &
+                     " dfe. denumire as text_src, dfe.numar_adresa as numar_document, dfe.data_adresa as data_document, doc.data as data_primire, doc.numar as numar_in_registru, d.numar_national, d.obiectdosar, d.minori_arestati, d.rejudecare_ncpp, d.NumberOfParties, d.NumberOfComponents, d.texte_lege, d.continut_sesizare, d.cuvinte_cheie, d.id_departamente" &
                      " FROM v_Dosar d" &
                      " LEFT OUTER JOIN v_Document doc ON d.id_dosar = doc.id_dosar AND doc.genereaza_dosar = 1" &
                      " LEFT OUTER JOIN v_Document_Flux_Extern dfe ON doc.id_document = dfe.id_document" &
@@ -1950,4 +1952,56 @@ Partial Class DosarCreare
             DisableFamilyViolenceFields()
         End If
     End Sub
+    Protected WithEvents phMesaje As Global.System.Web.UI.WebControls.PlaceHolder
+    Protected WithEvents phCampuri As Global.System.Web.UI.WebControls.PlaceHolder
+
+    ' What the lost markup ran inline at the top of the form: the check and the save of a posted
+    ' dossier (actiune = adauga) and the message after the redirect that follows a save.
+    Private Sub ScrieMesaje(ByVal w As HtmlTextWriter, ByVal container As Control)
+        ValidateMainFrom()
+        IfAdaugaAndNoErrorCheck()
+        AfterSaved()
+    End Sub
+
+    ' The form's raw fields, written at phCampuri as the lost markup wrote them inline (the titles,
+    ' dates and lists write into the response).
+    Private Sub ScrieCampuri(ByVal w As HtmlTextWriter, ByVal container As Control)
+        Dim camp = Function(name As String, value As Object, size As Integer) "<input type=""text"" name=""" & name & """ value=""" & Inloc(value) & """ size=""" & size & """ />"
+        Dim radio = Function(name As String, value As String, checked As Boolean, text As String) "<input type=""radio"" name=""" & name & """ value=""" & value & """" & IIf(checked, " checked", "") & " />" & text
+        Dim rand = Sub(c As CTitlu_Camp_Form, html As String)
+                       w.Write("<tr><td>") : c.Scrie() : w.Write("</td><td>" & html & "</td></tr>" & vbLf)
+                   End Sub
+        w.Write("<input type=""hidden"" name=""actiune"" /><table>")
+        rand(c_data, camp("data_dosar_ziua", data_dosar_ziua, 2) & "/" & camp("data_dosar_luna", data_dosar_luna, 2) & "/" & camp("data_dosar_anul", data_dosar_anul, 4) & " " &
+             camp("data_dosar_ora", If(data_dosar_ora, GetParamValue("data_dosar_ora")), 2) & ":" & camp("data_dosar_minute", If(data_dosar_minute, GetParamValue("data_dosar_minute")), 2) & ":" & camp("data_dosar_secunde", If(data_dosar_secunde, GetParamValue("data_dosar_secunde")), 2))
+        rand(c_data_initiala, camp("data_initiala_dosar_ziua", data_initiala_dosar_ziua, 2) & "/" & camp("data_initiala_dosar_luna", data_initiala_dosar_luna, 2) & "/" & camp("data_initiala_dosar_anul", data_initiala_dosar_anul, 4))
+        rand(c_numar_unic_caz, radio("genereaza_numar_unic", "1", genereaza_numar_unic <> "2", "Generează") & radio("genereaza_numar_unic", "2", genereaza_numar_unic = "2", "Număr existent: ") & camp("numar_unic_caz", numar_unic_caz, 20))
+        rand(c_numar_chr, camp("numar_chr", numar_chr, 20))
+        w.Write("<tr><td>") : c_stadiuprocesual.Scrie() : w.Write("</td><td>")
+        cbactiv.FillCombo("id_stadiuprocesual", "SELECT id, nume, activ FROM v_N_TipStadiuProcesual ORDER BY activ DESC, nume ASC", id_stadiuprocesual)
+        If Utilities.CompareValues(Utilities.GetMasterConfigParameterINT("stadii_procesuale_combinate"), 2) Then
+            cbactiv.FillCombo("id_stadiuprocesual2", "SELECT id, nume, activ FROM v_N_TipStadiuProcesual ORDER BY activ DESC, nume ASC", id_stadiuprocesual2)
+        End If
+        w.Write("</td></tr><tr><td>") : c_tipdocument.Scrie() : w.Write("</td><td>")
+        cb.FillCombo("id_tipdocument", "SELECT id, nume FROM v_N_TipDocument WHERE incoming = 1 AND activ = 1 ORDER BY nume", id_tipdocument)
+        w.Write("</td></tr><tr><td>") : c_sursa_document.Scrie()
+        w.Write("</td><td>" & radio("tip_sursa", "0", checked_institutie = "checked", "Instituţie") & radio("tip_sursa", "1", checked_persoana = "checked", "Persoană") & radio("tip_sursa", "2", checked_nosource = "checked", "Nespecificată"))
+        w.Write("<div style=""display:" & style_institutie & """>")
+        If CStr(id_tipcategoriecaz_cnt.SelectedValue) = CStr(id_materie_penala) Then
+            cbactiv.FillComboTwoQueries("id_institutie_src", String.Format(Query_InstitutionsProsFirst1, _prosecutorInstitutionsID), String.Format(Query_InstitutionsProsFirst2, _prosecutorInstitutionsID), id_institutie_src)
+        Else
+            cbactiv.FillCombo("id_institutie_src", Query_InstitutionsDefault, id_institutie_src)
+        End If
+        w.Write("<br/>") : c_nr_dosar_src.Scrie() : w.Write(" " & camp("nr_dosar_src", nr_dosar_src, 20) & " Număr adresă " & camp("nr_document", nr_document, 20) & " ") : c_data_document.Scrie()
+        w.Write(" " & camp("data_document_ziua", data_document_ziua, 2) & "/" & camp("data_document_luna", data_document_luna, 2) & "/" & camp("data_document_anul", data_document_anul, 4))
+        w.Write("<div style=""display:" & style_DC & """>") : DosareComp() : w.Write("</div></div>")
+        w.Write("<div style=""display:" & style_persoana & """>" & camp("text_src", text_src, 50) & "</div></td></tr>")
+        rand(c_data_primire_document, camp("data_primire_document_ziua", data_primire_document_ziua, 2) & "/" & camp("data_primire_document_luna", data_primire_document_luna, 2) & "/" & camp("data_primire_document_anul", data_primire_document_anul, 4) & " Număr în registru " & camp("numar_in_registru", numar_in_registru, 20))
+        w.Write("<tr><td>Completare obiect</td><td>" & camp("completare_obiect", completare_obiect, 50) & "</td></tr><tr><td>Dosar</td><td>")
+        For Each m In {New String() {"1", "cu minori"}, New String() {"2", "cu arestaţi"}, New String() {"3", "de urmărire penală"}, New String() {"4", "camera preliminară"}}
+            w.Write("<input type=""checkbox"" name=""minori_arestati"" value=""" & m(0) & """" & IIf(InStr(minori_arestati, m(0)) > 0, " checked", "") & " />" & m(1))
+        Next
+        w.Write("</td></tr></table>")
+    End Sub
+
 End Class

@@ -1,0 +1,354 @@
+-- Objects of the dossier's creation (dosar_creare.aspx) and search (Dosar_cautare.aspx): the rest of
+-- the dossier's columns (read by 019/020's SqlClientDossier through v_Dosar), its objects (the main
+-- one and the secondary ones), the dossier it came from at another court (Dosar_Inclus), the
+-- document that started it and its outside flow, the associated dossiers,
+-- the lists the creation form offers and the procedures that register a dossier.
+USE ecris_cdms_2007
+GO
+
+-- The user message the pages show as it is (SqlError number 50001).
+EXEC sp_addmessage @msgnum = 50001, @severity = 16, @msgtext = N'%s', @replace = 'replace'
+GO
+
+-- The rest of a dossier: final decision and its date, distribution reason,
+-- incompatible panels, the minors/arrested flags as |1|2| (1 minors, 2 arrested, 3 criminal
+-- investigation, 4 preliminary chamber; |0| none), counts of parties and volumes, the second
+-- procedural stage, crime objects, archiving, the preliminary-referral fields (texte_lege,
+-- continut_sesizare, cuvinte_cheie, id_departamente: ids joined by commas), the persons to alert
+-- as |id|id| and, for a number taken from another court, the count of its dossiers there.
+ALTER TABLE Dosar ADD
+    id_tipdecizie_finala int NULL,
+    data_solutionare datetime NULL,
+    motiv_repartizare nvarchar(500) NULL,
+    lista_complete_incompatibile varchar(500) NULL,
+    minori_arestati varchar(20) NULL,
+    obiectdosarart13cp bit NULL,
+    NumberOfComponents smallint NULL,
+    NumberOfParties smallint NULL,
+    id_tipstadiuprocesual2 int NULL,
+    CrimeObjects bit NOT NULL DEFAULT 0,
+    CrimeObjectsText nvarchar(1000) NULL,
+    ArchivingDate datetime NULL,
+    StatisticalComplete bit NOT NULL DEFAULT 0,
+    family_violence bit NULL,
+    texte_lege nvarchar(500) NULL,
+    continut_sesizare nvarchar(1000) NULL,
+    cuvinte_cheie nvarchar(500) NULL,
+    id_departamente varchar(50) NULL,
+    rejudecare_ncpp bit NULL,
+    alte_persoane_alertabile varchar(1000) NULL,
+    CreatedDossiersNumber int NULL
+GO
+ALTER VIEW v_Dosar AS
+SELECT id_dosar, numar, numar_chr, numar_national, data, data_initiala, data_inregistrarii, id_departament,
+       id_tipcategoriecaz, id_tipstadiuprocesual, id_tipobiectdosar, obiect, obiectdosar, confidential, automat,
+       data_repartizare, DossierIsVisible, creator, judecator_responsabil, id_tiptermen, complexitate,
+       id_tipdecizie_finala, data_solutionare, motiv_repartizare, lista_complete_incompatibile, minori_arestati,
+       obiectdosarart13cp, NumberOfComponents, NumberOfParties, id_tipstadiuprocesual2, CrimeObjects, CrimeObjectsText,
+       ArchivingDate, StatisticalComplete, family_violence, acte_prealabile_finalizate, texte_lege, continut_sesizare,
+       cuvinte_cheie, id_departamente, procedura_filtru_finalizate, camera_preliminara_finalizate, rejudecare_ncpp,
+       alte_persoane_alertabile, CreatedDossiersNumber
+FROM Dosar
+GO
+
+-- Object types: whether they are family violence, and filtru1 (penal: 1 or NULL under the old
+-- code CPP, 2 and up under NCPP).
+ALTER TABLE N_TipObiectDosar ADD
+    family_violence bit NOT NULL DEFAULT 0,
+    filtru1 int NULL
+GO
+ALTER VIEW v_N_TipObiectDosar AS
+SELECT id_tipobiectdosar, denumire, id_tipcategoriecaz, activ, id_tiptermen, complexitate, perioda_archivare,
+       family_violence, filtru1
+FROM N_TipObiectDosar
+GO
+
+-- The objects of a dossier: one main (principal = 1, the one Dosar.id_tipobiectdosar names) and
+-- the secondary ones. Closed is set when the object is closed statistically.
+CREATE TABLE Dosar_Obiect (
+    id_dosar_obiect bigint IDENTITY(1,1) PRIMARY KEY,
+    id_dosar bigint NOT NULL,
+    id_tipobiectdosar int NOT NULL,
+    obiectdosar nvarchar(500) NULL,
+    principal bit NOT NULL DEFAULT 0,
+    obiectdosarart13cp bit NULL,
+    family_violence bit NULL,
+    Closed bit NOT NULL DEFAULT 0
+)
+GO
+CREATE VIEW v_Dosar_Obiect AS
+SELECT o.id_dosar_obiect, o.id_dosar, o.id_tipobiectdosar, o.obiectdosar, o.principal, o.obiectdosarart13cp,
+       o.family_violence, o.Closed, t.denumire
+FROM Dosar_Obiect o
+INNER JOIN N_TipObiectDosar t ON t.id_tipobiectdosar = o.id_tipobiectdosar
+GO
+-- With the matter's name and the object type's complexity; HasAttributes is 0 (no legal
+-- qualification rows are kept for a dossier's objects).
+CREATE VIEW v_Dosar_Obiect_Informatii_Complete AS
+SELECT o.id_dosar_obiect, o.id_dosar, o.id_tipobiectdosar, o.obiectdosar, o.principal, o.obiectdosarart13cp,
+       o.family_violence, o.Closed, t.denumire, c.nume AS tipcategoriecaz, t.complexitate, 0 AS HasAttributes
+FROM Dosar_Obiect o
+INNER JOIN N_TipObiectDosar t ON t.id_tipobiectdosar = o.id_tipobiectdosar
+LEFT OUTER JOIN N_TipCategorieCaz c ON c.id = t.id_tipcategoriecaz
+GO
+
+-- The dossiers a dossier comes from or holds (the dossier at the court it came from, joined ones).
+CREATE TABLE Dosar_Inclus (
+    id_dosar_inclus bigint IDENTITY(1,1) PRIMARY KEY,
+    id_dosar bigint NOT NULL,
+    numar varchar(50) NULL,
+    data datetime NULL,
+    id_institutie int NULL,
+    sectia nvarchar(50) NULL,
+    id_tipstadiuprocesual int NULL,
+    id_tip_decizie int NULL,
+    numar_decizie varchar(15) NULL,
+    data_decizie datetime NULL,
+    nr_volume int NULL,
+    numar_ordonata varchar(20) NULL,
+    data_ordonata datetime NULL
+)
+GO
+CREATE VIEW v_Dosar_Inclus AS
+SELECT id_dosar_inclus, id_dosar, numar, data, id_institutie, sectia, id_tipstadiuprocesual, id_tip_decizie,
+       numar_decizie, data_decizie, nr_volume, numar_ordonata, data_ordonata
+FROM Dosar_Inclus
+GO
+
+-- A document's outside flow: the institution or person (denumire) it came from or goes to, the
+-- number and date of their address.
+CREATE TABLE Document_Flux_Extern (
+    id_document_flux_extern bigint IDENTITY(1,1) PRIMARY KEY,
+    id_document bigint NOT NULL,
+    id_institutie int NULL,
+    denumire nvarchar(200) NULL,
+    data datetime NULL,
+    data_adresa datetime NULL,
+    numar_adresa varchar(50) NULL,
+    data_confirmare datetime NULL,
+    destination_date datetime NULL
+)
+GO
+CREATE VIEW v_Document_Flux_Extern AS
+SELECT id_document_flux_extern, id_document, id_institutie, denumire, data, data_adresa, numar_adresa, data_confirmare,
+       destination_date
+FROM Document_Flux_Extern
+GO
+CREATE VIEW v_Document_Document_Flux_Extern AS
+SELECT d.id_document, d.id_dosar, d.id_tipdocument, d.numar, d.data, d.genereaza_dosar, f.id_document_flux_extern,
+       f.id_institutie, f.denumire, f.numar_adresa, f.data_adresa
+FROM Document d
+INNER JOIN Document_Flux_Extern f ON f.id_document = d.id_document
+GO
+
+-- Associated dossiers: numar_national is associated with (taken over from, or identical to) the
+-- dossier ParentNumarNational; Identical marks the identical ones.
+CREATE TABLE Dosar_Associated (
+    id bigint IDENTITY(1,1) PRIMARY KEY,
+    numar_national varchar(25) NOT NULL,
+    ParentNumarNational varchar(25) NOT NULL,
+    Identical bit NOT NULL DEFAULT 0,
+    data datetime NOT NULL DEFAULT GETDATE()
+)
+GO
+CREATE VIEW v_Dosar_Associated AS
+SELECT id, numar_national, ParentNumarNational, Identical, data FROM Dosar_Associated
+GO
+
+-- Institutions a dossier comes from: courts (id_tipentitatejudiciara 2), prosecutors' offices
+-- (1) and investigation bodies (3).
+CREATE VIEW v_N_Institutie_InstantaParchetOrganCercetare AS
+SELECT id, nume, activ, id_tipentitatejudiciara FROM Institutie WHERE id_tipentitatejudiciara IN (1, 2, 3)
+GO
+
+-- The dossiers as the creation and search lists show them.
+CREATE VIEW v_Dosar_Creare AS
+SELECT d.id_dosar, d.numar, d.numar_chr, d.numar_national, d.data, d.id_departament, dep.nume AS DepartamentNume,
+       d.id_tipcategoriecaz, d.id_tipstadiuprocesual, s.nume AS tipstadiuprocesual, s.nume AS tipstadiuprocesualobiectdosar,
+       d.id_tipobiectdosar, o.denumire AS tipobiectdosar, d.obiect, d.obiectdosar, d.minori_arestati, d.texte_lege,
+       d.continut_sesizare, d.cuvinte_cheie, d.id_tipdecizie_finala, d.data_solutionare, d.automat, d.confidential,
+       d.creator, d.DossierIsVisible
+FROM Dosar d
+INNER JOIN Departament dep ON dep.id_departament = d.id_departament
+LEFT OUTER JOIN N_TipStadiuProcesual s ON s.id = d.id_tipstadiuprocesual
+LEFT OUTER JOIN N_TipObiectDosar o ON o.id_tipobiectdosar = d.id_tipobiectdosar
+GO
+
+-- Registers a dossier (the creation page, and the transfer from a prosecutor's office with fewer
+-- parameters). Dates come as dd/mm/yyyy [hh:mi:ss] text. Without @numar_unic_caz the register
+-- gives the next national number of the dossier's year (number/court/year); a given number must
+-- be new. The main object goes to Dosar_Obiect, the starting document (@id_tipdocument) with its
+-- outside flow to Document and Document_Flux_Extern, the dossier at the source court
+-- (@nr_dosar_src) to Dosar_Inclus. RETURN 0; errors the user must read are raised as 50001.
+CREATE PROCEDURE Dosar_Adauga
+    @id_departament int OUTPUT,
+    @data_dosar varchar(20),
+    @data_initiala_dosar varchar(20) = NULL,
+    @numar_int bigint = NULL,
+    @numar_chr varchar(20) = NULL,
+    @id_tipcategoriecaz int,
+    @Id_StadiuProcesual int,
+    @Id_StadiuProcesual2 int = NULL,
+    @id_tipdocument int = NULL,
+    @text_src nvarchar(100) = NULL,
+    @id_institutie_src int = NULL,
+    @texte_lege nvarchar(500) = NULL,
+    @continut_sesizare nvarchar(1000) = NULL,
+    @cuvinte_cheie nvarchar(500) = NULL,
+    @id_departamente varchar(50) = NULL,
+    @nr_dosar_src varchar(50) = NULL,
+    @nr_document varchar(50) = NULL,
+    @data_document varchar(20) = NULL,
+    @numar_in_registru varchar(20) = NULL,
+    @data_primire_document varchar(20) = NULL,
+    @numar_unic_caz varchar(25) = NULL,
+    @id_dosar bigint OUTPUT,
+    @dt_DC varchar(20) = NULL,
+    @id_tipstadiuprocesual_DC bigint = NULL,
+    @id_tip_decizie_DC bigint = NULL,
+    @numar_decizie_DC varchar(15) = NULL,
+    @dt_dec_DC varchar(10) = NULL,
+    @id_tipobiect bigint = NULL,
+    @obiectdosar nvarchar(500) = NULL,
+    @minori_arestati varchar(20) = NULL,
+    @id_tiptermen bigint = NULL,
+    @id_user int,
+    @numar_unic_caz_out varchar(25) OUTPUT,
+    @sectia_DC nvarchar(50) = NULL,
+    @obiectdosarart13cp bit = NULL,
+    @number_of_parties smallint = NULL,
+    @number_of_components smallint = NULL,
+    @DBArchiveName varchar(200) = NULL,
+    @numar_national_sursa varchar(25) = NULL,
+    @addStatistics bit = 0,
+    @numar_national_versionare varchar(25) = NULL,
+    @isVersionedNeedNewId bit = 0,
+    @IdenticalDossiers varchar(4000) = NULL,
+    @confidential bit = 0,
+    @rejudecare_ncpp bit = 0,
+    @numar_ordonata varchar(20) = NULL,
+    @data_ordonata smalldatetime = NULL,
+    @family_violence bit = NULL,
+    @DepartmentDistribute bit = 0
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @data datetime, @an int, @nr int, @id_instanta int, @mesaj nvarchar(400), @id_document bigint
+    SET @data = CONVERT(datetime, @data_dosar, 103)
+    SET @an = YEAR(@data)
+    SELECT @id_instanta = id FROM Institutie WHERE curenta = 1
+
+    IF @numar_unic_caz IS NULL
+    BEGIN
+        SELECT @nr = ISNULL(MAX(numar_national), 0) + 1 FROM Dosar_Registru_Unic WHERE an = @an
+        SET @numar_unic_caz_out = CAST(@nr AS varchar(10)) + '/' + CAST(@id_instanta AS varchar(10)) + '/' + CAST(@an AS varchar(4))
+    END
+    ELSE
+    BEGIN
+        IF EXISTS (SELECT 1 FROM Dosar WHERE numar_national = @numar_unic_caz)
+        BEGIN
+            SET @mesaj = N'Dosarul cu numărul ' + @numar_unic_caz + N' există deja.'
+            RAISERROR (50001, 16, 1, @mesaj)
+            RETURN 1
+        END
+        SET @nr = CAST(LEFT(@numar_unic_caz, CHARINDEX('/', @numar_unic_caz) - 1) AS int)
+        SET @numar_unic_caz_out = @numar_unic_caz
+    END
+
+    INSERT INTO Dosar (numar, numar_chr, numar_national, data, data_initiala, id_departament, id_tipcategoriecaz,
+        id_tipstadiuprocesual, id_tipstadiuprocesual2, id_tipobiectdosar, obiectdosar, obiectdosarart13cp, family_violence,
+        minori_arestati, id_tiptermen, confidential, rejudecare_ncpp, creator, NumberOfParties, NumberOfComponents,
+        texte_lege, continut_sesizare, cuvinte_cheie, id_departamente)
+    VALUES (ISNULL(@numar_int, @nr), @numar_chr, @numar_unic_caz_out, @data, ISNULL(CONVERT(datetime, @data_initiala_dosar, 103), @data),
+        @id_departament, @id_tipcategoriecaz, @Id_StadiuProcesual, NULLIF(@Id_StadiuProcesual2, 0), @id_tipobiect, @obiectdosar,
+        @obiectdosarart13cp, @family_violence, ISNULL(@minori_arestati, '|0|'), @id_tiptermen, ISNULL(@confidential, 0),
+        ISNULL(@rejudecare_ncpp, 0), @id_user, @number_of_parties, @number_of_components, @texte_lege, @continut_sesizare,
+        @cuvinte_cheie, @id_departamente)
+    SET @id_dosar = SCOPE_IDENTITY()
+
+    INSERT INTO Dosar_Registru_Unic (numar_national, an, id_dosar) VALUES (@nr, @an, @id_dosar)
+
+    IF @id_tipobiect IS NOT NULL
+        INSERT INTO Dosar_Obiect (id_dosar, id_tipobiectdosar, obiectdosar, principal, obiectdosarart13cp, family_violence)
+        VALUES (@id_dosar, @id_tipobiect, @obiectdosar, 1, @obiectdosarart13cp, @family_violence)
+
+    IF ISNULL(@id_tipdocument, 0) <> 0
+    BEGIN
+        INSERT INTO Document (id_dosar, id_departament, id_tipdocument, numar, data, genereaza_dosar)
+        VALUES (@id_dosar, @id_departament, @id_tipdocument, @numar_in_registru,
+                ISNULL(CONVERT(datetime, @data_primire_document, 103), @data), 1)
+        SET @id_document = SCOPE_IDENTITY()
+        IF @id_institutie_src IS NOT NULL OR @text_src IS NOT NULL
+            INSERT INTO Document_Flux_Extern (id_document, id_institutie, denumire, data, data_adresa, numar_adresa)
+            VALUES (@id_document, @id_institutie_src, @text_src, ISNULL(CONVERT(datetime, @data_primire_document, 103), @data),
+                    CONVERT(datetime, @data_document, 103), @nr_document)
+    END
+
+    IF @nr_dosar_src IS NOT NULL
+        INSERT INTO Dosar_Inclus (id_dosar, numar, data, id_institutie, sectia, id_tipstadiuprocesual, id_tip_decizie,
+            numar_decizie, data_decizie, numar_ordonata, data_ordonata)
+        VALUES (@id_dosar, @nr_dosar_src, CONVERT(datetime, @dt_DC, 103), @id_institutie_src, @sectia_DC,
+            NULLIF(@id_tipstadiuprocesual_DC, 0), NULLIF(@id_tip_decizie_DC, 0), @numar_decizie_DC,
+            CONVERT(datetime, @dt_dec_DC, 103), @numar_ordonata, @data_ordonata)
+
+    IF @IdenticalDossiers IS NOT NULL
+        INSERT INTO Dosar_Associated (numar_national, ParentNumarNational, Identical)
+        SELECT @numar_unic_caz_out, numar_national, 1 FROM Dosar
+        WHERE CHARINDEX(',' + numar_national + ',', ',' + @IdenticalDossiers + ',') > 0
+    IF @numar_national_versionare IS NOT NULL
+        INSERT INTO Dosar_Associated (numar_national, ParentNumarNational) VALUES (@numar_unic_caz_out, @numar_national_versionare)
+    RETURN 0
+END
+GO
+
+-- Adds an object to a dossier (a secondary one: the main one is added with the dossier).
+-- RETURN 0; 1 when the dossier does not exist, 2 when the object type does not, 3 when the dossier
+-- already has an object of that type.
+CREATE PROCEDURE Dosar_Obiect_Adauga
+    @id_dosar bigint,
+    @id_tipobiectdosar int,
+    @obiectdosar nvarchar(500) = NULL,
+    @obiectdosarart13cp bit = NULL,
+    @family_violence bit = NULL,
+    @userID int = NULL,
+    @ip varchar(50) = NULL,
+    @numar_national_sursa varchar(25) = NULL,
+    @addStatistics bigint = 0
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF NOT EXISTS (SELECT 1 FROM Dosar WHERE id_dosar = @id_dosar) RETURN 1
+    IF NOT EXISTS (SELECT 1 FROM N_TipObiectDosar WHERE id_tipobiectdosar = @id_tipobiectdosar) RETURN 2
+    IF EXISTS (SELECT 1 FROM Dosar_Obiect WHERE id_dosar = @id_dosar AND id_tipobiectdosar = @id_tipobiectdosar) RETURN 3
+    INSERT INTO Dosar_Obiect (id_dosar, id_tipobiectdosar, obiectdosar, principal, obiectdosarart13cp, family_violence)
+    VALUES (@id_dosar, @id_tipobiectdosar, @obiectdosar, 0, @obiectdosarart13cp, @family_violence)
+    RETURN 0
+END
+GO
+
+-- Seed: the court is a court (judiciary entity 2), a prosecutor's office and another court as
+-- sources, object types with a family-violence one and the NCPP filter, the decisions' tree, and
+-- the master-config values the creation and search read (the preliminary-referral ones serve the
+-- supreme court only: 0 elsewhere).
+UPDATE Institutie SET id_tipentitatejudiciara = 2 WHERE id = 2
+GO
+INSERT INTO Institutie (id, nume, localitate, judet, id_tipentitatejudiciara, curenta) VALUES
+(3, N'Parchetul de pe lângă Tribunalul Exemplu', N'Bucureşti', N'Bucureşti', 1, 0),
+(4, N'Judecătoria Exemplu', N'Bucureşti', N'Bucureşti', 2, 0)
+GO
+UPDATE N_TipObiectDosar SET filtru1 = 2 WHERE id_tipobiectdosar = 2
+GO
+INSERT INTO N_TipObiectDosar (id_tipobiectdosar, denumire, id_tipcategoriecaz, family_violence, filtru1) VALUES
+(3, N'contestaţie la executare', 1, 0, NULL),
+(4, N'ordin de protecţie', 1, 1, NULL),
+(5, N'divorţ', 1, 0, NULL),
+(6, N'furt calificat', 2, 0, 1)
+GO
+INSERT INTO Master_Config (nume_parametru, tip_valoare, valoare_int, valoare_str, descriere) VALUES
+('id_institutie_parchet', 'int', 1, '1', N'Tipul de entitate judiciară al parchetelor (sursele listate primele la penal)'),
+('id_dep_sesizare_prealabila', 'int', 0, '0', N'Secţia sesizărilor prealabile (doar la instanţa supremă)'),
+('id_stadiu_sesizare_prealabila', 'int', 0, '0', N'Stadiul procesual al sesizărilor prealabile (doar la instanţa supremă)'),
+('id_dep_ril', 'int', 0, '0', N'Secţia recursurilor în interesul legii (doar la instanţa supremă)'),
+('id_stadiu_ril', 'int', 0, '0', N'Stadiul procesual al recursurilor în interesul legii (doar la instanţa supremă)'),
+('departamente_sesizare_prealabila', 'varchar', NULL, '', N'Secţiile care pot fi sesizate (id-uri despărţite prin virgulă)')
+GO

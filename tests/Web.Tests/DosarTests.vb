@@ -1,0 +1,132 @@
+Imports System.Data
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+' The dossier's pages (issue 9), as a user runs them over HTTP: the creation (054), the search (005).
+' Every dossier a test makes has the completion of object "T9 ..." and is removed after.
+Public Class DosarTests
+
+    Private Shared Function LogIn(ByVal user As String) As Browser
+        Dim b As New Browser()
+        b.Get("index.aspx")
+        b.Post("btnLogin", "utilizator", user, "parola", user)
+        Return b
+    End Function
+
+    ' Registers a dossier as the procedure the creation page calls; returns its id.
+    Friend Shared Function Dosar(ByVal obiect As String, Optional ByVal departament As Integer = 1, Optional ByVal data As String = Nothing,
+                                 Optional ByVal tipobiect As Integer = 1, Optional ByVal numar As String = Nothing) As Long
+        Return CLng(Db.Scalar("DECLARE @id bigint, @nr varchar(25), @dep int SET @dep = " & departament & " " &
+            "EXEC Dosar_Adauga @id_departament = @dep OUTPUT, @data_dosar = '" & If(data, Date.Today.ToString("dd/MM/yyyy")) & "', " &
+            "@id_tipcategoriecaz = 1, @Id_StadiuProcesual = 1, @id_tipobiect = " & tipobiect & ", @obiectdosar = N'" & obiect & "', " &
+            "@id_user = 1, @id_dosar = @id OUTPUT, @numar_unic_caz_out = @nr OUTPUT, @numar_unic_caz = " & If(numar Is Nothing, "NULL", "'" & numar & "'") & " SELECT @id"))
+    End Function
+
+    ' Removes the test's dossiers (completion of object starting with T9) and what they hold.
+    Friend Shared Sub Sterge()
+        Const ids As String = "(SELECT id_dosar FROM Dosar WHERE obiectdosar LIKE N'T9%')"
+        Db.Exec("DELETE FROM Document_Flux_Extern WHERE id_document IN (SELECT id_document FROM Document WHERE id_dosar IN " & ids & ") " &
+                "DELETE FROM Document WHERE id_dosar IN " & ids & " DELETE FROM Dosar_Obiect WHERE id_dosar IN " & ids & " " &
+                "DELETE FROM Dosar_Inclus WHERE id_dosar IN " & ids & " DELETE FROM Dosar_Registru_Unic WHERE id_dosar IN " & ids & " " &
+                "DELETE FROM Dosar_Associated WHERE numar_national IN (SELECT numar_national FROM Dosar WHERE obiectdosar LIKE N'T9%') " &
+                "DELETE FROM Dosar WHERE obiectdosar LIKE N'T9%'")
+    End Sub
+
+    ' The rows of a query as "a:b,c:d".
+    Friend Shared Function Randuri(ByVal sql As String) As String
+        Dim rows As New List(Of String)
+        For Each r As DataRow In Db.Table(sql).Rows
+            rows.Add(String.Join(":", r.ItemArray))
+        Next
+        Return String.Join(",", rows)
+    End Function
+
+    ' Opens the creation form from the menu and chooses the civil matter (the object lists follow).
+    Private Shared Function FormularCivil() As Browser
+        Dim b As Browser = LogIn("admin")
+        b.Get(Regex.Match(b.Get("Default.aspx"), "href=""([^""]*dosar_creare.aspx)""").Groups(1).Value)
+        b.PostBack("id_tipcategoriecaz_cnt", "", "id_tipcategoriecaz_cnt", "1", "uiSecondaryObjectsList", Nothing)
+        Return b
+    End Function
+
+    <Fact>
+    Public Sub ClerkRegistersADossier()
+        ' A civil dossier at first instance, its main object with a completion, a secondary object,
+        ' started by a person's claim; the register gives it the next national number of the year.
+        Try
+            Dim b As Browser = FormularCivil()
+            Assert.Contains(">pretenţii</option>", b.Html)
+            b.Post("btnSalveaza", "actiune", "adauga", "id_stadiuprocesual", "1", "id_tipobiect_cnt", "1", "completare_obiect", "T9 contract",
+                   "uiSecondaryObjectsList", "3", "id_tipdocument", "3", "tip_sursa", "1", "text_src", "Ion Popescu", "uxNumberOfPersonsText", "3")
+            Dim numar As String = Regex.Match(b.Html, "Numărul unic al dosarului este:&nbsp;&nbsp;<font class=mesajGenerareNumarUnic>([^<]*)</font>").Groups(1).Value
+            Assert.Contains("saved=1", b.Url)
+            Dim d As DataTable = Db.Table("SELECT id_dosar, numar_national, creator, NumberOfParties, id_tipcategoriecaz FROM Dosar WHERE obiectdosar = N'T9 contract'")
+            Assert.Equal(1, d.Rows.Count)
+            Assert.Equal(numar, d.Rows(0)("numar_national"))
+            Assert.Matches("^\d+/2/" & Date.Today.Year & "$", numar)
+            Assert.Equal(3, CInt(d.Rows(0)("NumberOfParties")))
+            Dim id As Long = CLng(d.Rows(0)("id_dosar"))
+            Assert.Equal("1:True,3:False", Randuri("SELECT id_tipobiectdosar, principal FROM Dosar_Obiect WHERE id_dosar = " & id & " ORDER BY id_tipobiectdosar"))
+            Assert.Equal("Ion Popescu", Db.Scalar("SELECT f.denumire FROM Document_Flux_Extern f JOIN Document d ON d.id_document = f.id_document WHERE d.genereaza_dosar = 1 AND d.id_dosar = " & id))
+            ' The list of the department's dossiers shows it; its link loads it into the form.
+            Assert.Contains("<b>" & numar & "</b>", b.Html)
+        Finally
+            Sterge()
+        End Try
+    End Sub
+    <Fact>
+    Public Sub CreationRefusesAnIncompleteOrExistingDossier()
+        Try
+            Dim existent As String = CStr(Db.Scalar("SELECT numar_national FROM Dosar WHERE id_dosar = " & Dosar("T9 existent")))
+            Dim b As Browser = FormularCivil()
+            Dim campuri() As String = {"actiune", "adauga", "id_stadiuprocesual", "1", "id_tipdocument", "3", "tip_sursa", "2", "completare_obiect", "T9 refuzat", "uiSecondaryObjectsList", Nothing}
+            ' Without an object the dossier is not saved.
+            b.Post("btnSalveaza", campuri)
+            Assert.Contains("Specificaţi obiectul dosarului.", b.Html)
+            ' A national number that is in use already: the procedure's message (50001) is shown.
+            b.Post("btnSalveaza", campuri.Concat({"id_tipobiect_cnt", "1", "genereaza_numar_unic", "2", "numar_unic_caz", existent}).ToArray())
+            Assert.Contains("Dosarul cu numărul " & existent & " există deja.", b.Html)
+            Assert.Contains("Dosarul nu a putut fi creat.", b.Html)
+            ' A secondary object the dossier already has (its main one): the object's procedure
+            ' refuses it and the whole dossier is rolled back.
+            b.Post("btnSalveaza", campuri.Concat({"id_tipobiect_cnt", "1", "genereaza_numar_unic", "1", "uiSecondaryObjectsList", "1"}).ToArray())
+            Assert.Contains("SECONDARY OBJECT FAILED TO SAVE", b.Html)
+            Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Dosar WHERE obiectdosar = N'T9 refuzat'")))
+        Finally
+            Sterge()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SearchFindsDossiersByTheirCriteria()
+        Try
+            Dim unu As Long = Dosar("T9 cautare unu", data:="02/03/2025")
+            Dim doi As Long = Dosar("T9 cautare doi", tipobiect:=3)
+            Db.Exec("EXEC Dosar_Obiect_Adauga @id_dosar = " & doi & ", @id_tipobiectdosar = 5")
+            Dim numar As String = CStr(Db.Scalar("SELECT numar_national FROM Dosar WHERE id_dosar = " & unu))
+            Dim b As Browser = LogIn("admin")
+            b.Get("Dosar_cautare.aspx")
+            Dim gasite = Function() String.Join(",", Regex.Matches(b.Html, "dosar_info_generale.aspx\?id_dosar=(\d+)").Cast(Of Match).Select(Function(m) m.Groups(1).Value))
+            b.Post("btnSearch", "numar_unic_contine", numar)
+            Assert.Equal(unu.ToString(), gasite())
+            b.Post("btnSearch", "numar_unic_contine", "", "data_dosar_ziua", "2", "data_dosar_luna", "3", "data_dosar_anul", "2025")
+            Assert.Equal(unu.ToString(), gasite())
+            b.Post("btnSearch", "data_dosar_ziua", "", "data_dosar_luna", "", "data_dosar_anul", "", "obiect", "T9 cautare")
+            Assert.Equal(doi & "," & unu, gasite())
+            b.Post("btnSearch", "obiect", "", "id_tipobiectsec", "5")
+            Assert.Equal(doi.ToString(), gasite())
+            ' Another department's dossiers only when the department filter is taken off.
+            Db.Exec("UPDATE Dosar SET id_departament = 2 WHERE id_dosar = " & unu)
+            b.Post("btnSearch", "id_tipobiectsec", "0", "obiect", "T9 cautare")
+            Assert.Equal(doi.ToString(), gasite())
+            b.Post("btnSearch", "id_departament_filter", "0")
+            Assert.Equal(doi & "," & unu, gasite())
+            Assert.Contains("Nu există inregistrări", b.Post("btnSearch", "obiect", "T9 nimic"))
+            ' The quick look-up by unique number from a link.
+            b.Get("Dosar_cautare.aspx?mode=1&dunic=" & numar)
+            Assert.Equal(unu.ToString(), gasite())
+        Finally
+            Sterge()
+        End Try
+    End Sub
+End Class
