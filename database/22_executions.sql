@@ -1510,3 +1510,12 @@ IF NOT EXISTS (SELECT 1 FROM Master_Config WHERE nume_parametru = 'id_institutie
     INSERT INTO Master_Config (nume_parametru, tip_valoare, valoare_int, valoare_str, descriere)
     SELECT 'id_institutie_curenta', 'int', id, CAST(id AS varchar(10)), 'Institutia curenta (Institutie)' FROM Institutie WHERE curenta = 1
 GO
+
+-- The ways of execution of the former penal code (inactive: only the executions kept under it,
+-- on Executions_Details, choose them) and the one that is supervised.
+INSERT INTO N_TipExecutarePedeapsa (id, nume, activ) VALUES
+(1, N'Executare în regim de detenţie', 0), (2, N'Suspendare condiţionată', 0), (3, N'Suspendare sub supraveghere', 0), (4, N'Executare la locul de muncă', 0)
+GO
+INSERT INTO Master_Config (nume_parametru, tip_valoare, valoare_int, valoare_str, descriere) VALUES
+('id_Suspendarea_executarii_pedepsei_sub_supraveghere', 'int', 3, '3', 'Modalitatea de executare supravegheata (N_TipExecutarePedeapsa)')
+GO

@@ -315,3 +315,75 @@ Public Class ExecutionTransfersTests
         Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Executions_Penal_Evdet_Transfer WHERE ID = " & id)))
     End Sub
 End Class
+
+' Page 059 (Executions_Details.aspx): an execution kept under the former penal code, with the
+' supervision of its way of execution, its objects' solution with the administrative fine, and its
+' deletion.
+Public Class ExecutionDetailsTests
+    Implements IDisposable
+
+    Public Sub New()
+        Clean()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Clean()
+    End Sub
+
+    Private Shared Function Open(ByVal id As Long, Optional ByVal tab As Boolean = True) As Browser
+        Db.Exec("UPDATE Executions_Penal SET IsNCPP = 0 WHERE id_execution = " & id)
+        Dim b As Browser = LogIn()
+        b.Get("Executions_Details.aspx?id_execution=" & id)
+        If tab Then b.PostBack(P & "butLeft1", "")
+        Return b
+    End Function
+
+    <Fact>
+    Public Sub TheSupervisionIsKeptOnlyWithTheSupervisedWay()
+        Dim id As Long = Execution(Dossier(1631), 1)
+        Dim b As Browser = Open(id)
+        b.Post(P & "uxButtonModify", "actiune", "modifica", P & "uxConvictionMainPunish_WayOfExecutionList", "3")
+        Assert.Contains("Pedeapsa rezultantă este obligatorie.", b.Html)
+        b.Post(P & "uxButtonModify", "actiune", "modifica", P & "uxConvictionMainPunish_WayOfExecutionList", "3", P & "uxJFPunishmentResultFinalValueYears", "1",
+               P & "uxConvictionMainPunish_SupervisionAuthorityList", "1", P & "uxConvictionMainPunish_ObligationsList", "6")
+        Assert.Contains("Executarea a fost salvată.", b.Html)
+        Const columns As String = "SELECT N_WayOfExecution_ID, FinalPunishents_Years, N_supervisionAuthority_ID, ObligationsIDs FROM Executions_Penal WHERE id_execution = "
+        Assert.Equal("3|1|1||6|", String.Join("|", Db.Table(columns & id).Rows(0).ItemArray))
+        b.Post(P & "uxButtonModify", "actiune", "modifica", P & "uxConvictionMainPunish_WayOfExecutionList", "1")
+        Assert.Equal("1|1||", String.Join("|", Db.Table(columns & id).Rows(0).ItemArray))
+    End Sub
+
+    <Fact>
+    Public Sub TheCommunicationCannotPrecedeTheHearing()
+        Dim id As Long = Execution(Dossier(1632), 1)
+        Dim b As Browser = Open(id, False)
+        b.Post(P & "uxButtonModify", "actiune", "modifica", P & "uxGeneralInfoStartDateTypeDateOfCommunication", "on",
+               P & "uxGeneralInfoDateOfCommunicationDateValue$date_z", "1", P & "uxGeneralInfoDateOfCommunicationDateValue$date_l", "3",
+               P & "uxGeneralInfoDateOfCommunicationDateValue$date_a", "2024")
+        Assert.Contains("Data comunicării hotărârii este prea veche.", Net.WebUtility.HtmlDecode(b.Html))
+        Assert.True(IsDBNull(Db.Scalar("SELECT CommunicationDate FROM Executions_Penal WHERE id_execution = " & id)))
+    End Sub
+
+    <Fact>
+    Public Sub AnObjectGetsItsSolutionAndAdministrativeFine()
+        Dim id As Long = Execution(Dossier(1633), 1)
+        Dim b As Browser = Open(id)
+        b.PostBack(Regex.Match(b.Html, "__doPostBack\(&#39;([^&]*uxJFDossierObjectsGridLinkButton)&#39;").Groups(1).Value, "")
+        Dim row As String = P & "uxJFObjectFrameworkDetails$RepeaterAttributeRows$ctl00$row$"
+        b.Post(P & "uxJFSaveObjectDetailsButton", row & "uxArticleTextBox", "228", row & "uxAlineatTextBox", "1", row & "uxActNormativList", "1",
+               P & "uxJFObjectPunishmentAdminFineAmmount", "abc")
+        Assert.Contains("Valoare incorectă pentru amenda administrativă.", b.Html)
+        b.Post(P & "uxJFSaveObjectDetailsButton", P & "uxJFObjectPunishmentAdminFineAmmount", "500", P & "uxJFObjectPunishmentAdminFineCurrency", "2")
+        Assert.Contains("Detaliile obiectului au fost salvate.", b.Html)
+        Assert.Equal("500.0000|2|True", String.Join("|", Db.Table("SELECT AdministrativeFine, AdministrativeFineCurrency_ID, IsAdministrativeFineEnabled FROM Executions_Penal_Objects WHERE Execution_ID = " & id).Rows(0).ItemArray))
+    End Sub
+
+    <Fact>
+    Public Sub ExecutionIsDeleted()
+        Dim id As Long = Execution(Dossier(1634), 1)
+        Dim b As Browser = Open(id, False)
+        b.Post(P & "uxButtonDelete", "actiune", "sterge")
+        Assert.EndsWith("/Executions_CreateSearch.aspx", b.Url)
+        Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Executions_Penal WHERE id_execution = " & id)))
+    End Sub
+End Class
