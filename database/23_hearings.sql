@@ -372,3 +372,46 @@ BEGIN
     RETURN 0
 END
 GO
+
+-- The parties as the summons and the hearing list print them: their role's name, their order in
+-- the dossier, whether they are judged under arrest (in this dossier or generally) and their
+-- kind of organisation; a person's sex and county of birth.
+ALTER TABLE Parte ADD ordine_in_dosar int NULL, id_tiporganizatieparte int NULL, JudecatInStareDeArestInAceastaCauza bit NULL
+GO
+ALTER TABLE Parte_Detalii ADD judecat_in_arest bit NULL, sex char(1) NULL, judet_nastere nvarchar(100) NULL
+GO
+ALTER VIEW v_Parte_Parte_Detalii AS
+SELECT p.id_parte, p.id_dosar, p.nume, p.id_tipnumaridentificare, p.numar_identificare, p.ModeOfParticipation, p.ModeOfInfractions,
+       d.pf_nume, d.pf_prenume, d.pf_initiala, d.nume_tata, d.nume_mama, d.data_nastere, d.loc_nastere, d.minor,
+       d.DataEmiteriiMandatulu, d.DataExpirariiMandatulu, d.EvdetPrisonerId,
+       p.id_tipcalitateparte, t.nume AS tipcalitateparte, p.completare_tipcalitateparte, p.ordine, p.ordine_in_dosar,
+       p.id_tiporganizatieparte, p.JudecatInStareDeArestInAceastaCauza, d.judecat_in_arest, d.sex, d.judet_nastere
+FROM Parte p
+LEFT OUTER JOIN Parte_Detalii d ON d.id_parte = p.id_parte
+LEFT OUTER JOIN N_TipParteInDosar t ON t.id = p.id_tipcalitateparte
+GO
+-- The summons of a list given to parties, and those given to participants (id_parte there is
+-- the participant; ordine and ordineParte: the order of the party he represents).
+CREATE VIEW v_Citativ_Citatie_Parte_ALL AS
+SELECT c.id_citativ, c.id_citatie, p.id_parte, p.nume, t.nume AS tipparteindosar, p.completare_tipcalitateparte, a.adresa, j.nume AS judet,
+       c.numar, ISNULL(pd.judecat_in_arest, 0) AS judecat_in_arest, pd.nume_tata, pd.nume_mama, pd.data_nastere, pd.loc_nastere, pd.sex,
+       pd.judet_nastere, ISNULL(ad.tip_adresa, 0) AS tip_adresa, c.id_adresa, c.id_participant, c.tip_citatie, p.ordine,
+       p.ordine_in_dosar AS ordineDetalii
+FROM Citatie c
+INNER JOIN Parte p ON p.id_parte = c.id_parte
+LEFT OUTER JOIN N_TipParteInDosar t ON t.id = p.id_tipcalitateparte
+LEFT OUTER JOIN Parte_Detalii pd ON pd.id_parte = p.id_parte
+LEFT OUTER JOIN Adresa a ON a.id_adresa = c.id_adresa
+LEFT OUTER JOIN Adresa_Detalii ad ON ad.id_adresa = c.id_adresa
+LEFT OUTER JOIN N_Judet j ON j.id = a.id_judet
+GO
+CREATE VIEW v_Citativ_Citatie_Participant_ALL AS
+SELECT c.id_citativ, c.id_citatie, r.id_participant AS id_parte, r.nume, t.nume AS tipparteindosar, CAST(NULL AS nvarchar(200)) AS completare_tipcalitateparte,
+       a.adresa, j.nume AS judet, c.numar, c.id_adresa, p.ordine, p.ordine AS ordineParte, p.ordine_in_dosar AS ordineParteDetalii
+FROM Citatie c
+INNER JOIN Participant r ON r.id_participant = c.id_participant
+LEFT OUTER JOIN Parte p ON p.id_parte = r.id_parte
+LEFT OUTER JOIN N_TipParteInDosar t ON t.id = r.id_tipparticipant
+LEFT OUTER JOIN Adresa a ON a.id_adresa = c.id_adresa
+LEFT OUTER JOIN N_Judet j ON j.id = a.id_judet
+GO

@@ -219,6 +219,14 @@ Partial Public Class dosar_citativ_tiparire2
 
         'setam data citativului
         SetCitativData()
+
+        ' the parties and participants summoned
+        _parteUnionParticipant = GetParte()
+        For Each row As DataRow In GetParticipant().Tables(0).Rows
+            _parteUnionParticipant.Tables(0).ImportRow(row)
+        Next
+        rptParte.DataSource = _parteUnionParticipant
+        rptParte.DataBind()
     End Sub
 
     Private Sub PrepareFunctieRepeater()

@@ -152,7 +152,8 @@ Public Class HearingsTests
     <Fact>
     Public Sub SummonsListPrintsTheDossierTheHearingAndThePanel()
         ' A summons list with the panel and the matter, in a department that prints the panel: the
-        ' president is left out of the members listed.
+        ' president is left out of the members listed; the parties in their order, then the
+        ' participants.
         Dim ids As Long() = NewHearing(1120, 0)
         Dim d As String = ids(0).ToString(), s As String = ids(1).ToString()
         Db.Exec("UPDATE Dosar SET numar_chr = '55/2001', obiectdosar = N'contract' WHERE id_dosar = " & d &
@@ -160,6 +161,13 @@ Public Class HearingsTests
                 " INSERT INTO Citativ (id_dosar, id_sedinta, data, cu_complet, IncludeMatter) VALUES (" & d & ", " & s & ", '20260301', 1, 1)" &
                 " INSERT INTO Sedinta_Dosar_Componenta (id_sedinta, id_dosar, id_personal, presedinte, ordine) SELECT " & s & ", " & d & ", id_personal, CASE utilizator WHEN 'admin' THEN 1 ELSE 0 END, id_personal FROM Personal WHERE utilizator IN ('admin', 'grefier')" &
                 " UPDATE Departament SET cu_nr_complet = 1 WHERE id_departament = 1")
+        ' Summoned: the defendant (second in the dossier) at his address, the claimant, and the
+        ' claimant's lawyer.
+        Db.Exec("INSERT INTO Parte (id_dosar, nume, id_tipcalitateparte, ordine) VALUES (" & d & ", N'Pârât1120', 2, 2), (" & d & ", N'Reclamant1120', 1, 1) " &
+                "INSERT INTO Participant (id_dosar, id_parte, nume, id_tipparticipant) SELECT " & d & ", id_parte, N'Avocat1120', 7 FROM Parte WHERE nume = N'Reclamant1120' " &
+                "INSERT INTO Adresa (id_parte, adresa, id_judet) SELECT id_parte, N'Str. Lungă nr. 3', NULL FROM Parte WHERE nume = N'Pârât1120' " &
+                "INSERT INTO Citatie (id_citativ, id_parte, id_adresa, numar) SELECT c.id_citativ, p.id_parte, a.id_adresa, 1 FROM Citativ c, Parte p LEFT OUTER JOIN Adresa a ON a.id_parte = p.id_parte WHERE c.id_dosar = " & d & " AND p.id_dosar = " & d & " " &
+                "INSERT INTO Citatie (id_citativ, id_participant, numar) SELECT c.id_citativ, r.id_participant, 2 FROM Citativ c, Participant r WHERE c.id_dosar = " & d & " AND r.id_dosar = " & d)
         Try
             Dim c As String = Db.Scalar("SELECT id_citativ FROM Citativ WHERE id_dosar = " & d).ToString()
             Dim html As String = LogIn("admin").Get("dosar_citativ_tiparire2.aspx?id_dosar=" & d & "&id_sedinta=" & s & "&id_citativ=" & c)
@@ -168,8 +176,11 @@ Public Class HearingsTests
             Assert.Contains("Data: ", html)
             Assert.Contains("<td>Grefier</td><td>Ionescu Maria</td>", html)
             Assert.DoesNotContain("Administrator Sistem", html)
+            Assert.Matches("<tr><td>Reclamant1120</td><td>Reclamant </td><td></td><td></td></tr><tr><td>Pârât1120</td><td>Pârât </td><td>Str. Lungă nr. 3</td><td></td></tr><tr><td>Avocat1120</td><td>Avocat </td>", html)
         Finally
-            Db.Exec("UPDATE Departament SET cu_nr_complet = 0 WHERE id_departament = 1 DELETE FROM Sedinta_Dosar_Componenta WHERE id_dosar = " & d & " DELETE FROM Citativ WHERE id_dosar = " & d)
+            Db.Exec("UPDATE Departament SET cu_nr_complet = 0 WHERE id_departament = 1 DELETE FROM Sedinta_Dosar_Componenta WHERE id_dosar = " & d &
+                    " DELETE FROM Citatie WHERE id_citativ IN (SELECT id_citativ FROM Citativ WHERE id_dosar = " & d & ") DELETE FROM Citativ WHERE id_dosar = " & d &
+                    " DELETE FROM Adresa WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar = " & d & ") DELETE FROM Participant WHERE id_dosar = " & d & " DELETE FROM Parte WHERE id_dosar = " & d)
             DropDossiers(1120, 1120)
         End Try
     End Sub
