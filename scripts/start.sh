@@ -15,7 +15,8 @@ export MONO_IOMAP=all
 stop() {
   [ -f "$RUN/lighttpd.pid" ] && kill "$(cat "$RUN/lighttpd.pid")" 2>/dev/null
   [ -f "$RUN/mono.pid" ] && kill "$(cat "$RUN/mono.pid")" 2>/dev/null
-  rm -f "$RUN/lighttpd.pid" "$RUN/mono.pid" "$RUN/mono.sock"
+  [ -f "$RUN/simo.pid" ] && kill "$(cat "$RUN/simo.pid")" 2>/dev/null
+  rm -f "$RUN/lighttpd.pid" "$RUN/mono.pid" "$RUN/mono.sock" "$RUN/simo.pid"
   bash stubs/sqlserver/db.sh stop
 }
 
@@ -33,6 +34,14 @@ if [ ! -f "$SITE/dbobjects.dat" ] || [ -n "$(find database -name '*.sql' -newer 
   mcs -nologo -r:"$SITE/bin/ECRISCourtBusinessLogic.dll" -r:System.Data -r:System.Xml -out:"$RUN/dbobjects.exe" scripts/dbobjects.cs \
     && MONO_PATH="$SITE/bin" mono "$RUN/dbobjects.exe" database "$SITE" || { stop; exit 1; }
 fi
+
+# The insolvency bulletin and trade register stand-in, on the port the URLs in Web.config name;
+# it delivers the proofs of publication to the site's SIMOWebService.asmx.
+SIMO=stubs/simo/bin/Debug/net10.0/Simo.dll
+[ -f "$SIMO" ] || dotnet build stubs/simo/Simo.csproj -nologo -v q || { stop; exit 1; }
+SIMO_PORT=$(grep -o '127.0.0.1:[0-9]*/SIMO.CererePublicare' "$SITE/Web.config" | cut -d: -f2 | cut -d/ -f1)
+setsid dotnet "$SIMO" "$SIMO_PORT" "http://127.0.0.1:$PORT/SIMOWebService.asmx" > "$RUN/simo.log" 2>&1 < /dev/null &
+echo $! > "$RUN/simo.pid"
 
 sed -e "s#@SITE@#$SITE#g" -e "s#@RUN@#$RUN#g" -e "s#@PORT@#$PORT#g" scripts/lighttpd.conf.in > "$RUN/lighttpd.conf"
 rm -f "$RUN/mono.sock"
