@@ -329,7 +329,8 @@ Partial Public Class IxridexUtilities
         dt.Columns.Add("CUI", GetType(String))
         dt.Columns.Add("J", GetType(String))
 
-        For Each d As SIMOSearchCompany.ResDetaliiDebitor In response.detaliiDebitor
+        ' An answer without companies has no detaliiDebitor, which gives the empty table.
+        For Each d As SIMOSearchCompany.ResDetaliiDebitor In If(response.detaliiDebitor, New SIMOSearchCompany.ResDetaliiDebitor() {})
             Dim dr As DataRow = dt.NewRow()
 
             dr("Denumire") = d.denumire

@@ -17,8 +17,8 @@ Partial Class CautaIXRIDEX
     Implements System.Web.SessionState.IRequiresSessionState
 
     ''' <summary>
-    ''' The order here is the order of the SelectPJ arguments, and every name must be a column of
-    ''' the search result, or the row lookup throws.
+    ''' The order here is the order of the SelectPJ arguments; a name that is not a column of the
+    ''' search result (it has Denumire, NumeReprezentant, CUI and J) is passed empty.
     ''' </summary>
     Protected columnsToGet As String() = {"Denumire", "Localitate", "CodPostal", "Strada", "Numar", "Bloc", "Scara", "Etaj", "Apartament", "CUI", "Tara", "Judet"}
 
@@ -78,7 +78,8 @@ Partial Class CautaIXRIDEX
 
         For Each element As String In columnsToGet
             Dim paramValue As String = String.Empty
-            paramValue = TryCast(e.Row.DataItem, DataRowView)(element).ToString()
+            Dim row As DataRowView = TryCast(e.Row.DataItem, DataRowView)
+            If row.Row.Table.Columns.Contains(element) Then paramValue = row(element).ToString()
             paramValue = EncodeMyVal(paramValue)
             paramText = paramText & String.Format("'{0}', ", paramValue)
         Next

@@ -121,4 +121,26 @@ Public Class ComunicariTests
             DropDossiers()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub CompanyIsFoundInTheTradeRegisterAndSelected()
+        Dim b As Browser = LogIn("admin")
+        b.Get("CautaIXRIDEX.aspx")
+        b.Post("btnCauta", "txtDenumire", "alfa")
+        Assert.Contains("<td>ALFA TRANS SA</td><td>RO1000029</td><td>J12/220/1998</td>", b.Html)
+        ' The select button hands the company to the page that opened the search.
+        Dim onclick As String = Regex.Match(WebUtility.HtmlDecode(b.Html), "onClick=""(SelectPJ\('ALFA CONSTRUCT[^""]*)""", RegexOptions.IgnoreCase).Groups(1).Value
+        Assert.Equal("SelectPJ('ALFA CONSTRUCT SRL', '', '', '', '', '', '', '', '', 'RO1000011', '', ''); return false;", onclick)
+    End Sub
+
+    <Fact>
+    Public Sub CompanySearchNeedsACriterionAndSaysWhenNothingIsFound()
+        Dim b As Browser = LogIn("admin")
+        b.Get("CautaIXRIDEX.aspx")
+        Assert.Contains("Trebuie sa completati cel putin unul dintre campuri", b.Post("btnCauta", "txtDenumire", " "))
+        Assert.Contains("Nu a fost gasita nicio inregistrare.", b.Post("btnCauta", "txtDenumire", "alfa", "txtCUI", "2000015"))
+        Dim html As String = b.Post("btnCauta", "txtDenumire", "", "txtCUI", "2000015")
+        Assert.Contains("<td>BETA AGRO SRL</td>", html)
+        Assert.DoesNotContain("ALFA", html)
+    End Sub
 End Class
