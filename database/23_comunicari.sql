@@ -33,12 +33,12 @@ CREATE TABLE dbo.BPI_DovadaPublicare (
 )
 GO
 -- The dossier's columns that DossierController (SqlClientDossier.PrepareSelect) reads from v_Dosar,
--- which the pages of this group open through CNrDosar and Utilities.GetDossieById.
+-- which the pages of this group open through CNrDosar and Utilities.GetDossieById (id_tiptermen
+-- comes from 21_distribution.sql).
 ALTER TABLE Dosar ADD
     id_tipdecizie_finala int NULL,
     data_solutionare datetime NULL,
     complexitate int NULL,
-    id_tiptermen int NULL,
     minori_arestati varchar(50) NULL,
     motiv_repartizare nvarchar(500) NULL,
     lista_complete_incompatibile varchar(500) NULL,
