@@ -701,6 +701,8 @@ Public Class dosar_comunicarep_creare
         ' data.
         doNotExecute = True
         HideData()
+        ' The version the page shows, posted back with the form.
+        ClientScript.RegisterHiddenField("id_versiune", CStr(id_versiune))
 
         MyBase.OnPreRender(e)
     End Sub
