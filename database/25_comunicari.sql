@@ -33,12 +33,11 @@ CREATE TABLE dbo.BPI_DovadaPublicare (
 )
 GO
 -- The dossier's columns that DossierController (SqlClientDossier.PrepareSelect) reads from v_Dosar,
--- which the pages of this group open through CNrDosar and Utilities.GetDossieById (id_tiptermen
--- comes from 21_distribution.sql).
+-- which the pages of this group open through CNrDosar and Utilities.GetDossieById (id_tiptermen,
+-- complexitate and the finalizate flags come from 21_distribution.sql).
 ALTER TABLE Dosar ADD
     id_tipdecizie_finala int NULL,
     data_solutionare datetime NULL,
-    complexitate int NULL,
     minori_arestati varchar(50) NULL,
     motiv_repartizare nvarchar(500) NULL,
     lista_complete_incompatibile varchar(500) NULL,
@@ -51,13 +50,10 @@ ALTER TABLE Dosar ADD
     ArchivingDate datetime NULL,
     StatisticalComplete bit NOT NULL DEFAULT 0,
     family_violence bit NULL,
-    acte_prealabile_finalizate bit NULL,
     texte_lege nvarchar(max) NULL,
     continut_sesizare nvarchar(max) NULL,
     cuvinte_cheie nvarchar(max) NULL,
     id_departamente varchar(500) NULL,
-    procedura_filtru_finalizate bit NULL,
-    camera_preliminara_finalizate bit NULL,
     rejudecare_ncpp bit NULL,
     alte_persoane_alertabile nvarchar(max) NULL
 GO
