@@ -69,11 +69,6 @@ SELECT id_dosar, numar, numar_chr, numar_national, data, data_initiala, data_inr
 FROM Dosar
 GO
 
--- The staff with their function's name, as lists of judges show them (023).
-CREATE VIEW v_Personal_Informatii_Complete AS
-SELECT p.id_personal, p.nume, p.prenume, p.id_departament, p.utilizator, p.id_functie, f.nume AS functie, f.in_complet, p.activ
-FROM Personal p LEFT OUTER JOIN L_Functie f ON f.id_functie = p.id_functie
-GO
 -- The alerts of prior communications (023): those of the department's dossiers, of the dossiers
 -- heard by the judge (@JudecatorId 0: any judge) and by the panel (@CompletId 0: any panel), the
 -- unread first, as ComunicarePrealabilaAlertsCount counts them.
@@ -552,12 +547,6 @@ GO
 CREATE VIEW v_N_Institutie_Informatii_Complete AS
 SELECT id, nume, adresa, localitate, judet, cod_postal, curenta FROM Institutie
 GO
--- The staff sitting in a hearing for a dossier (the judge and the clerk the publication request
--- names).
-CREATE VIEW v_Sedinta_Dosar_Componenta_Informatii_Complete AS
-SELECT c.id_sedinta, c.id_dosar, c.id_personal, p.nume, p.prenume, p.id_functie
-FROM Sedinta_Dosar_Componenta c INNER JOIN Personal p ON p.id_personal = c.id_personal
-GO
 -- A hearing of a dossier with its panel's name (126).
 CREATE VIEW v_Sedinta_Dosar_Informatii_Complete AS
 SELECT sd.id_sedinta, sd.id_dosar, s.data, s.ora, s.id_complet, c.nume AS complet, s.id_departament, d.obiectdosar AS obiect_sedinta
@@ -598,43 +587,7 @@ LEFT OUTER JOIN N_TipParteInDosar t ON t.id = p.id_tipcalitateparte
 LEFT OUTER JOIN v_Adresa_Adresa_Detalii a ON a.id_adresa = c.id_adresa
 LEFT OUTER JOIN L_Cale_Fisier l ON l.id_cale_fisier = c.id_cale_fisier
 GO
--- The summons lists of a dossier's hearings (citative) and their summons, one to a party or its
--- representative at an address, its file kept in the folder id_cale_fisier (126).
-CREATE TABLE Citativ (
-    id_citativ bigint IDENTITY(1,1) PRIMARY KEY,
-    id_dosar bigint NOT NULL,
-    id_sedinta bigint NOT NULL,
-    data datetime NOT NULL DEFAULT GETDATE(),
-    SalaID int NULL
-)
-GO
-CREATE VIEW v_Citativ AS SELECT id_citativ, id_dosar, id_sedinta, data, SalaID FROM Citativ
-GO
-CREATE TABLE Citatie (
-    id_citatie bigint IDENTITY(1,1) PRIMARY KEY,
-    id_citativ bigint NOT NULL,
-    id_parte bigint NULL,
-    id_participant bigint NULL,
-    id_adresa bigint NULL,
-    id_cale_fisier smallint NULL,
-    numar int NULL,
-    data_expediere datetime NULL,
-    data_primire_dovada datetime NULL,
-    val_amenda decimal(18, 2) NULL,
-    informatii nvarchar(max) NULL,
-    chk_intampinare bit NULL, chk_val_amenda bit NULL, chk_termen_incunostiintare bit NULL, chk_adresanecunoscuta bit NULL,
-    chk_copieactiune bit NULL, chk_copiemotive bit NULL, chk_stampila_unitatii bit NULL, chkTrimitere bit NULL,
-    tip_citatie int NULL,
-    a_fost_editat_textul bit NULL,
-    exista_text bit NULL
-)
-GO
-CREATE VIEW v_Citatie AS
-SELECT id_citatie, id_citativ, id_parte, id_participant, id_adresa, id_cale_fisier, numar, data_expediere, data_primire_dovada,
-       val_amenda, informatii, chk_intampinare, chk_val_amenda, chk_termen_incunostiintare, chk_adresanecunoscuta,
-       chk_copieactiune, chk_copiemotive, chk_stampila_unitatii, chkTrimitere, tip_citatie, a_fost_editat_textul, exista_text
-FROM Citatie
-GO
+-- The summons lists (Citativ, Citatie: 23_hearings.sql) as the IXRIDEX summons reads them (126).
 -- A summons with its dossier, addressee, role, county and folder.
 CREATE VIEW v_Citativ_Citatie_Parte AS
 SELECT ct.id_dosar, ct.id_sedinta, c.id_citativ, c.id_citatie, c.id_parte, c.id_participant, c.id_adresa, c.numar,
