@@ -108,23 +108,8 @@ BEGIN
 END
 GO
 
--- Parties, their representatives and addresses, as the communications read them. The
--- representatives (lawyers, legal advisers) of a dossier's parties: id_parte is the party they
--- represent.
-CREATE TABLE Participant (
-    id_participant bigint IDENTITY(1,1) PRIMARY KEY,
-    id_dosar bigint NOT NULL,
-    id_parte bigint NULL,
-    nume nvarchar(300) NOT NULL
-)
-GO
--- The party's role in the dossier (Reclamant, Pârât, Debitor ...).
-CREATE TABLE N_TipParteInDosar (id int NOT NULL PRIMARY KEY, nume nvarchar(100) NOT NULL)
-GO
-CREATE VIEW v_N_TipParteInDosar AS SELECT id, nume FROM N_TipParteInDosar
-GO
-INSERT INTO N_TipParteInDosar (id, nume) VALUES (1, N'Reclamant'), (2, N'Pârât'), (3, N'Debitor'), (4, N'Creditor'), (5, N'Inculpat')
-GO
+-- Parties, their representatives (Participant, N_TipParteInDosar: 23_hearings.sql) and addresses,
+-- as the communications read them.
 ALTER TABLE Adresa_Detalii ADD
     strada nvarchar(200) NULL,
     numar nvarchar(20) NULL,
@@ -547,11 +532,14 @@ GO
 CREATE VIEW v_N_Institutie_Informatii_Complete AS
 SELECT id, nume, adresa, localitate, judet, cod_postal, curenta FROM Institutie
 GO
--- A hearing of a dossier with its panel's name (126).
-CREATE VIEW v_Sedinta_Dosar_Informatii_Complete AS
-SELECT sd.id_sedinta, sd.id_dosar, s.data, s.ora, s.id_complet, c.nume AS complet, s.id_departament, d.obiectdosar AS obiect_sedinta
+-- A hearing of a dossier (23_hearings.sql) with its panel's name, hour and the dossier's object (126).
+ALTER VIEW v_Sedinta_Dosar_Informatii_Complete AS
+SELECT sd.id_sedinta_dosar, sd.id_sedinta, sd.id_dosar, s.data, s.id_complet, s.id_departament, sd.id_procuror, sd.id_tipdecizie,
+       t.nume AS tipdecizie, t.calea_completa AS tipdecizie_calea_completa, sd.data_pronuntare, sd.solutie_sumar, sd.minutes,
+       c.nume AS complet, s.ora, d.obiectdosar AS obiect_sedinta
 FROM Sedinta_Dosar sd
 INNER JOIN Sedinta s ON s.id_sedinta = sd.id_sedinta
+LEFT OUTER JOIN N_TipDecizie t ON t.id = sd.id_tipdecizie
 LEFT OUTER JOIN Complet c ON c.id_complet = s.id_complet
 INNER JOIN Dosar d ON d.id_dosar = sd.id_dosar
 GO
