@@ -52,7 +52,15 @@ Public Module ExecutionsData
         Return CLng(Db.Scalar("SELECT ISNULL(MAX(id), 0) FROM WebTransactionLog"))
     End Function
 
+    ' An alert of the type for the execution (0: none), started yesterday; returns its id.
+    Public Function Alert(ByVal execution As Long, ByVal type As Integer, ByVal message As String, Optional ByVal systemData As String = Nothing) As Long
+        Return CLng(Db.Scalar("INSERT INTO Executions_Penal_Alerts (ExecutionID, Message, IsInternal, AlertStartDate, AlertType, SystemData) VALUES (" &
+                              If(execution = 0, "NULL", execution.ToString()) & ", N'" & message & "', 0, DATEADD(day, -1, GETDATE()), " & type & ", " &
+                              If(systemData Is Nothing, "NULL", "N'" & systemData & "'") & ") SELECT SCOPE_IDENTITY()"))
+    End Function
+
     Public Sub Clean()
+        Db.Exec("DELETE FROM Executions_Penal_Alerts WHERE Message LIKE N'alerta 16%'")
         Const dossiers As String = "(SELECT id_dosar FROM Dosar WHERE numar BETWEEN 1600 AND 1699)"
         Const executions As String = "(SELECT id_execution FROM Executions_Penal WHERE Dossier_ID IN " & dossiers & ")"
         Db.Exec("DELETE FROM Executions_Penal_Alerts WHERE ExecutionID IN " & executions & " " &
@@ -386,4 +394,66 @@ Public Class ExecutionDetailsTests
         Assert.EndsWith("/Executions_CreateSearch.aspx", b.Url)
         Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Executions_Penal WHERE id_execution = " & id)))
     End Sub
+End Class
+
+' Page 068 (Executions_Alerts.aspx): the alerts of the department's executions (and those of no
+' execution), unread first; an alert opened is read and leads to its execution, to its action, or
+' shows the data it came with.
+Public Class ExecutionAlertsTests
+    Implements IDisposable
+
+    Public Sub New()
+        Clean()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Clean()
+    End Sub
+
+    <Fact>
+    Public Sub AnAlertOpensItsExecutionAndIsRead()
+        Dim id As Long = Execution(Dossier(1641), 1)
+        Dim other As Long = Execution(Dossier(1642), 1)
+        Db.Exec("UPDATE Executions_Penal SET Department_ID = 2 WHERE id_execution = " & other)
+        Dim alertId As Long = Alert(id, 1, "alerta 1641")
+        Alert(other, 1, "alerta 1642")
+        Dim b As Browser = LogIn()
+        b.Get("Executions_CreateSearch.aspx")
+        Assert.Matches("uxAlertsCount""[^>]*>[1-9]", b.Html)
+        b.Get("Executions_Alerts.aspx")
+        Assert.Contains("alerta 1641", b.Html)
+        Assert.DoesNotContain("alerta 1642", b.Html)
+        b.Post(Button(b.Html, "alerta 1641"))
+        Assert.EndsWith("/Executions_Details_ncpp.aspx?id_execution=" & id, b.Url)
+        Assert.Equal("True|1", String.Join("|", Db.Table("SELECT IsReaded, ReadedByUserID FROM Executions_Penal_Alerts WHERE id = " & alertId).Rows(0).ItemArray))
+    End Sub
+
+    <Fact>
+    Public Sub AProcedureAlertOpensItsAction()
+        Dim id As Long = Execution(Dossier(1643), 1)
+        Alert(id, 12, "alerta 1643", "77")
+        Dim b As Browser = LogIn()
+        b.Get("Executions_Alerts.aspx")
+        b.Post(Button(b.Html, "alerta 1643"))
+        Assert.EndsWith("/Executions_Actions.aspx?id_execution=" & id & "&id_action=77", b.Url)
+    End Sub
+
+    <Fact>
+    Public Sub AnAlertOfNoExecutionShowsItsData()
+        Alert(0, 13, "alerta 16 persoana identificata", "person_name=Ion|person_surname=Popescu|person_cnp=1700101400011|cod=x")
+        Dim b As Browser = LogIn()
+        b.Get("Executions_Alerts.aspx")
+        b.Post(Button(b.Html, "alerta 16 persoana identificata"))
+        Assert.Contains("alerta 16 persoana identificata", b.Html)
+        Assert.Contains("Prenume: Ion<br />Nume: Popescu<br />CNP: 1700101400011<br />", b.Html)
+        Assert.DoesNotContain("cod", b.Html.Substring(b.Html.IndexOf("Prenume: Ion")))
+        b.Post(P & "uxReturnBtn")
+        Assert.EndsWith("/Executions_CreateSearch.aspx", b.Url)
+    End Sub
+
+    ' The open button of the row of the alert with the message.
+    Private Shared Function Button(ByVal html As String, ByVal message As String) As String
+        Dim row As String = Regex.Match(html, "<tr((?!</tr>)[\s\S])*?" & message & "((?!</tr>)[\s\S])*?</tr>").Value
+        Return Regex.Match(row, "name=""([^""]*GridDetailsBtn)""").Groups(1).Value
+    End Function
 End Class
