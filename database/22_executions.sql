@@ -818,7 +818,7 @@ BEGIN
 END
 GO
 -- Deletes an execution with its objects, their qualification and measures, its alerts, its
--- supervision request, transfers and documents' links (RETURN 1: no such execution).
+-- supervision request, transfers, actions and documents' links (RETURN 1: no such execution).
 CREATE PROCEDURE Executions_Penal_Delete
     @execution_id bigint
 AS
@@ -833,6 +833,7 @@ BEGIN
     DELETE FROM Executions_Penal_Transfers WHERE id_execution = @execution_id
     DELETE FROM Executions_Penal_Evdet_Transfer WHERE ID = @execution_id
     DELETE FROM Document_Executions_Penal WHERE id_execution = @execution_id
+    DELETE FROM Executions_Penal_Actions WHERE ExecutionID = @execution_id
     DELETE FROM Executions_Penal WHERE id_execution = @execution_id
     RETURN 0
 END
@@ -1518,4 +1519,223 @@ INSERT INTO N_TipExecutarePedeapsa (id, nume, activ) VALUES
 GO
 INSERT INTO Master_Config (nume_parametru, tip_valoare, valoare_int, valoare_str, descriere) VALUES
 ('id_Suspendarea_executarii_pedepsei_sub_supraveghere', 'int', 3, '3', 'Modalitatea de executare supravegheata (N_TipExecutarePedeapsa)')
+GO
+
+-- The courts among the institutions (an institution of no type is a court), active or not.
+ALTER VIEW v_N_Institutie_Instanta AS
+SELECT id, nume, localitate, judet, codECLI, activ FROM Institutie WHERE ISNULL(id_tipentitatejudiciara, 2) = 2
+GO
+
+-- The actions on an execution (postponement, interruption, ... of the punishment): outgoing
+-- ones, sent to another court's execution (Dest_*), and incoming ones received from another
+-- court (Source_*, s_IsIncoming, waiting to be accepted while s_PendingAccept). A postponement
+-- accepted takes the next number of its department's postponement register for the year.
+CREATE TABLE N_TipActiunePedeapsa (id int NOT NULL PRIMARY KEY, nume nvarchar(200) NOT NULL, activ bit NOT NULL DEFAULT 1)
+GO
+CREATE VIEW v_N_TipActiunePedeapsa AS SELECT id, nume, activ FROM N_TipActiunePedeapsa
+GO
+CREATE TABLE Executions_Penal_Actions (
+    id bigint IDENTITY(1,1) PRIMARY KEY,
+    ExecutionID bigint NOT NULL,
+    N_ActionTypeID int NULL,
+    SuspensionPeriod_Years smallint NULL, SuspensionPeriod_Months smallint NULL, SuspensionPeriod_Days smallint NULL,
+    ActionDate datetime NULL,
+    ActionEndDate datetime NULL,
+    Imprisonment_Years smallint NULL, Imprisonment_Months smallint NULL, Imprisonment_Days smallint NULL,
+    PenalFine_Value money NULL,
+    PenalFine_Currency bigint NULL,
+    WarrantNumber varchar(50) NULL,
+    PreviousSolution varchar(255) NULL,
+    DeductionPeriod varchar(255) NULL,
+    Observations varchar(255) NULL,
+    SolutionInstitution_ID int NULL,
+    Dest_Institution_ID int NULL,
+    Dest_SolutionsNumber varchar(20) NULL,
+    Dest_SolutionsDate datetime NULL,
+    Dest_ExecutionNumber bigint NULL,
+    Dest_DossierNumber varchar(25) NULL,
+    Source_Action_ID bigint NULL,
+    Source_ExecutionID bigint NULL,
+    Source_Institution_ID int NULL,
+    Source_SolutionsNumber varchar(20) NULL,
+    Source_SolutionsDate datetime NULL,
+    Source_DossierNumber varchar(25) NULL,
+    Source_ExecutionNumber bigint NULL,
+    s_DateCreated datetime NOT NULL DEFAULT GETDATE(),
+    s_DateReceived datetime NULL,
+    s_DateSent datetime NULL,
+    s_IsIncoming bit NOT NULL DEFAULT 0,
+    s_NotificationStatus int NULL,
+    s_HasBeenSent bit NOT NULL DEFAULT 0,
+    s_PendingAccept bit NOT NULL DEFAULT 0,
+    Amanare_registry_number int NULL,
+    Amanare_Year int NULL,
+    EVDETTransferDate datetime NULL
+)
+GO
+-- An action with its type's name, its institutions' names and its execution's number, dossier and
+-- solution (x_*, the data an outgoing action carries as its source).
+CREATE VIEW v_Executions_Penal_Actions AS
+SELECT a.*, t.nume AS N_ActionTypeName, d.nume AS Dest_Institution_Name, s.nume AS Source_Institution_Name,
+       e.ExecutionNumber AS x_ExecutionNumber, e.DossierNumarNational AS x_DossierNumber, e.DocumentNumber AS x_SolutionNumber,
+       e.SessionDate AS x_SolutionDate
+FROM Executions_Penal_Actions a
+INNER JOIN Executions_Penal e ON e.id_execution = a.ExecutionID
+LEFT OUTER JOIN N_TipActiunePedeapsa t ON t.id = a.N_ActionTypeID
+LEFT OUTER JOIN Institutie d ON d.id = a.Dest_Institution_ID
+LEFT OUTER JOIN Institutie s ON s.id = a.Source_Institution_ID
+GO
+-- The postponement register: the numbered postponements of the department's executions.
+CREATE VIEW v_Amanare_Registry AS
+SELECT a.*, t.nume AS N_ActionTypeIDName, e.ExecutionNumber, e.ExecutionNumberYear, e.DossierNumarNational, e.Department_ID
+FROM Executions_Penal_Actions a
+INNER JOIN Executions_Penal e ON e.id_execution = a.ExecutionID
+LEFT OUTER JOIN N_TipActiunePedeapsa t ON t.id = a.N_ActionTypeID
+WHERE a.Amanare_registry_number IS NOT NULL
+GO
+CREATE PROCEDURE Executions_Penal_Actions_Create
+    @dest_Institution_ID int, @dest_SolutionsNumber varchar(20), @dest_SolutionsDate smalldatetime, @dest_DossierNumber varchar(25),
+    @dest_ExecutionNumber bigint, @execution_id bigint, @n_actiontype_id int,
+    @suspension_period_years smallint, @suspension_period_months smallint, @suspension_period_days smallint,
+    @action_date smalldatetime, @action_enddate smalldatetime,
+    @imprisonment_years smallint, @imprisonment_months smallint, @imprisonment_days smallint,
+    @penalfine_value money, @penalfine_currency bigint, @warrant_number varchar(50), @previous_solution varchar(255),
+    @deduction_period varchar(255), @observations varchar(255), @SolutionInstitution_ID int
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF NOT EXISTS (SELECT 1 FROM Executions_Penal WHERE id_execution = @execution_id) RETURN 1
+    INSERT INTO Executions_Penal_Actions (ExecutionID, N_ActionTypeID, SuspensionPeriod_Years, SuspensionPeriod_Months, SuspensionPeriod_Days,
+        ActionDate, ActionEndDate, Imprisonment_Years, Imprisonment_Months, Imprisonment_Days, PenalFine_Value, PenalFine_Currency,
+        WarrantNumber, PreviousSolution, DeductionPeriod, Observations, SolutionInstitution_ID, Dest_Institution_ID, Dest_SolutionsNumber,
+        Dest_SolutionsDate, Dest_ExecutionNumber, Dest_DossierNumber, s_IsIncoming)
+    VALUES (@execution_id, @n_actiontype_id, @suspension_period_years, @suspension_period_months, @suspension_period_days,
+        @action_date, @action_enddate, @imprisonment_years, @imprisonment_months, @imprisonment_days, @penalfine_value, @penalfine_currency,
+        @warrant_number, @previous_solution, @deduction_period, @observations, @SolutionInstitution_ID, @dest_Institution_ID, @dest_SolutionsNumber,
+        @dest_SolutionsDate, @dest_ExecutionNumber, @dest_DossierNumber, 0)
+    RETURN 0
+END
+GO
+CREATE PROCEDURE Executions_Penal_Actions_Modify
+    @action_id bigint,
+    @dest_Institution_ID int, @dest_SolutionsNumber varchar(20), @dest_SolutionsDate smalldatetime, @dest_DossierNumber varchar(25),
+    @dest_ExecutionNumber bigint, @execution_id bigint, @n_actiontype_id int,
+    @suspension_period_years smallint, @suspension_period_months smallint, @suspension_period_days smallint,
+    @action_date smalldatetime, @action_enddate smalldatetime,
+    @imprisonment_years smallint, @imprisonment_months smallint, @imprisonment_days smallint,
+    @penalfine_value money, @penalfine_currency bigint, @warrant_number varchar(50), @previous_solution varchar(255),
+    @deduction_period varchar(255), @observations varchar(255), @SolutionInstitution_ID int
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE Executions_Penal_Actions SET N_ActionTypeID = @n_actiontype_id, SuspensionPeriod_Years = @suspension_period_years,
+        SuspensionPeriod_Months = @suspension_period_months, SuspensionPeriod_Days = @suspension_period_days, ActionDate = @action_date,
+        ActionEndDate = @action_enddate, Imprisonment_Years = @imprisonment_years, Imprisonment_Months = @imprisonment_months,
+        Imprisonment_Days = @imprisonment_days, PenalFine_Value = @penalfine_value, PenalFine_Currency = @penalfine_currency,
+        WarrantNumber = @warrant_number, PreviousSolution = @previous_solution, DeductionPeriod = @deduction_period, Observations = @observations,
+        SolutionInstitution_ID = @SolutionInstitution_ID, Dest_Institution_ID = @dest_Institution_ID, Dest_SolutionsNumber = @dest_SolutionsNumber,
+        Dest_SolutionsDate = @dest_SolutionsDate, Dest_ExecutionNumber = @dest_ExecutionNumber, Dest_DossierNumber = @dest_DossierNumber
+    WHERE id = @action_id AND ExecutionID = @execution_id
+    IF @@ROWCOUNT = 0 RETURN 1
+    RETURN 0
+END
+GO
+CREATE PROCEDURE Executions_Penal_Actions_Delete
+    @action_id bigint,
+    @execution_id bigint
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM Executions_Penal_Actions WHERE id = @action_id AND ExecutionID = @execution_id
+    IF @@ROWCOUNT = 0 RETURN 1
+    RETURN 0
+END
+GO
+-- An action received from another court, waiting to be accepted; @action_id: its id here.
+CREATE PROCEDURE Executions_Penal_Actions_Create_Incoming
+    @dest_Institution_ID int, @dest_SolutionsNumber varchar(20), @dest_SolutionsDate smalldatetime, @dest_DossierNumber varchar(25),
+    @dest_ExecutionNumber bigint, @execution_id bigint, @n_actiontype_id int,
+    @suspension_period_years smallint, @suspension_period_months smallint, @suspension_period_days smallint,
+    @action_date smalldatetime, @action_enddate smalldatetime,
+    @imprisonment_years smallint, @imprisonment_months smallint, @imprisonment_days smallint,
+    @penalfine_value money, @penalfine_currency bigint, @warrant_number varchar(50), @previous_solution varchar(255),
+    @deduction_period varchar(255), @observations varchar(255), @SolutionInstitution_ID int,
+    @Source_Action_ID bigint, @Source_DossierNumber varchar(25), @Source_ExecutionID bigint, @Source_Institution_ID int,
+    @Source_SolutionsDate smalldatetime, @Source_SolutionsNumber varchar(20), @Source_ExecutionNumber bigint,
+    @action_id bigint OUTPUT
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF NOT EXISTS (SELECT 1 FROM Executions_Penal WHERE id_execution = @execution_id) RETURN 1
+    INSERT INTO Executions_Penal_Actions (ExecutionID, N_ActionTypeID, SuspensionPeriod_Years, SuspensionPeriod_Months, SuspensionPeriod_Days,
+        ActionDate, ActionEndDate, Imprisonment_Years, Imprisonment_Months, Imprisonment_Days, PenalFine_Value, PenalFine_Currency,
+        WarrantNumber, PreviousSolution, DeductionPeriod, Observations, SolutionInstitution_ID, Dest_Institution_ID, Dest_SolutionsNumber,
+        Dest_SolutionsDate, Dest_ExecutionNumber, Dest_DossierNumber, Source_Action_ID, Source_DossierNumber, Source_ExecutionID,
+        Source_Institution_ID, Source_SolutionsDate, Source_SolutionsNumber, Source_ExecutionNumber, s_IsIncoming, s_PendingAccept, s_DateReceived)
+    VALUES (@execution_id, @n_actiontype_id, @suspension_period_years, @suspension_period_months, @suspension_period_days,
+        @action_date, @action_enddate, @imprisonment_years, @imprisonment_months, @imprisonment_days, @penalfine_value, @penalfine_currency,
+        @warrant_number, @previous_solution, @deduction_period, @observations, @SolutionInstitution_ID, @dest_Institution_ID, @dest_SolutionsNumber,
+        @dest_SolutionsDate, @dest_ExecutionNumber, @dest_DossierNumber, @Source_Action_ID, @Source_DossierNumber, @Source_ExecutionID,
+        @Source_Institution_ID, @Source_SolutionsDate, @Source_SolutionsNumber, @Source_ExecutionNumber, 1, 1, GETDATE())
+    SET @action_id = SCOPE_IDENTITY()
+    RETURN 0
+END
+GO
+CREATE PROCEDURE Executions_Penal_Actions_AcceptIncoming
+    @action_id bigint,
+    @execution_id bigint
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE Executions_Penal_Actions SET s_PendingAccept = 0 WHERE id = @action_id AND ExecutionID = @execution_id AND s_IsIncoming = 1
+    IF @@ROWCOUNT = 0 RETURN 1
+    RETURN 0
+END
+GO
+CREATE PROCEDURE Executions_Penal_Actions_SaveAmanarePosition
+    @ActionID bigint,
+    @AmanarePosition int
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE Executions_Penal_Actions SET Amanare_registry_number = @AmanarePosition, Amanare_Year = YEAR(GETDATE()) WHERE id = @ActionID
+    IF @@ROWCOUNT = 0 RETURN 1
+    RETURN 0
+END
+GO
+CREATE PROCEDURE Executions_Penal_Actions_UpdateNotificationStatus
+    @ActionID bigint,
+    @NewStatus int
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE Executions_Penal_Actions SET s_NotificationStatus = @NewStatus WHERE id = @ActionID
+    IF @@ROWCOUNT = 0 RETURN 1
+    RETURN 0
+END
+GO
+CREATE PROCEDURE Executions_Penal_Actions_UpdateSendState
+    @id bigint,
+    @s_DateSent smalldatetime,
+    @s_HasBeenSent bit
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE Executions_Penal_Actions SET s_DateSent = @s_DateSent, s_HasBeenSent = @s_HasBeenSent WHERE id = @id
+    IF @@ROWCOUNT = 0 RETURN 1
+    RETURN 0
+END
+GO
+CREATE PROCEDURE Executions_Penal_Actions_UpdateEVDETTransferDate
+    @ActionID bigint
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE Executions_Penal_Actions SET EVDETTransferDate = GETDATE() WHERE id = @ActionID
+    RETURN 0
+END
+GO
+INSERT INTO N_TipActiunePedeapsa (id, nume) VALUES
+(1, N'Amânarea executării pedepsei'), (2, N'Întreruperea executării pedepsei'), (3, N'Revocarea întreruperii'),
+(4, N'Liberarea condiţionată'), (5, N'Contopirea pedepselor')
 GO

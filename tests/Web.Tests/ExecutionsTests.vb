@@ -64,6 +64,7 @@ Public Module ExecutionsData
         Const dossiers As String = "(SELECT id_dosar FROM Dosar WHERE numar BETWEEN 1600 AND 1699)"
         Const executions As String = "(SELECT id_execution FROM Executions_Penal WHERE Dossier_ID IN " & dossiers & ")"
         Db.Exec("DELETE FROM Executions_Penal_Alerts WHERE ExecutionID IN " & executions & " " &
+                "DELETE FROM Executions_Penal_Actions WHERE ExecutionID IN " & executions & " " &
                 "DELETE FROM Executions_Penal_Transfers WHERE id_execution IN " & executions & " " &
                 "DELETE FROM Executions_Penal_Evdet_Transfer WHERE ID IN " & executions & " " &
                 "DELETE FROM Dosar_Circuit_Extern WHERE id_dosar IN " & dossiers & " " &
@@ -456,4 +457,75 @@ Public Class ExecutionAlertsTests
         Dim row As String = Regex.Match(html, "<tr((?!</tr>)[\s\S])*?" & message & "((?!</tr>)[\s\S])*?</tr>").Value
         Return Regex.Match(row, "name=""([^""]*GridDetailsBtn)""").Groups(1).Value
     End Function
+End Class
+
+' Page 090 (Executions_Actions.aspx) with the execution's header (131): the actions sent to
+' another court (saved, loaded, modified, deleted, sent into the transfer log) and those received
+' from one (accepted, a postponement taking the next number of its register, or rejected).
+Public Class ExecutionActionsTests
+    Implements IDisposable
+
+    Private ReadOnly since As Long = LastPackage()
+
+    Public Sub New()
+        Clean()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Clean()
+        Db.Exec("DELETE FROM WebTransactionLog WHERE id > " & since)
+    End Sub
+
+    ' The actions page as the execution's details page opens it: sent (outgoing) or received ones.
+    Private Shared Function Actions(ByVal id As Long, ByVal button As String) As Browser
+        Dim b As Browser = LogIn()
+        b.Get("Executions_Details_ncpp.aspx?id_execution=" & id)
+        b.Post(P & button)
+        Return b
+    End Function
+
+    <Fact>
+    Public Sub AnActionIsSentToAnotherCourt()
+        Dim id As Long = Execution(Dossier(1651), 3)
+        Dim b As Browser = Actions(id, "uxButtonActionsOutgoing")
+        Assert.Contains(">3/2024<", b.Html)
+        Dim fields() As String = {"actiune", "adauga", P & "uxInstitutionDDL", "1601", P & "uxDosarIDTXT", "900/1601/2024", P & "uxExecutionNoTXT", "12",
+            P & "uxNumarTXT", "45", P & "uxSolutionDateTXT$date_z", "2", P & "uxSolutionDateTXT$date_l", "4", P & "uxSolutionDateTXT$date_a", "2024",
+            P & "uxSolutionInstitutionDDL", "1601", P & "uxActionTypeDDL", "2", P & "uxObservationsTXT", "prima"}
+        b.Post(P & "uxSaveBTN", fields.Concat({P & "uxDosarIDTXT", "900/2024"}).ToArray())
+        Assert.Contains("Numărul dosarului este incorect.", b.Html)
+        b.Post(P & "uxSaveBTN", fields)
+        Assert.Equal("1601|900/1601/2024|12|2|prima|False", String.Join("|", Db.Table("SELECT Dest_Institution_ID, Dest_DossierNumber, Dest_ExecutionNumber, N_ActionTypeID, Observations, s_IsIncoming FROM Executions_Penal_Actions WHERE ExecutionID = " & id).Rows(0).ItemArray))
+        b.PostBack(Regex.Match(b.Html, "__doPostBack\(&#39;([^&]*uxGridLink)&#39;").Groups(1).Value, "")
+        Assert.Contains("value=""900/1601/2024""", b.Html)
+        b.Post(P & "uxModifyBTN", "actiune", "modifica", P & "uxObservationsTXT", "a doua")
+        Assert.Equal("a doua", Db.Scalar("SELECT Observations FROM Executions_Penal_Actions WHERE ExecutionID = " & id))
+        b.Post(P & "TransferStatusControl1$uxSendBTN")
+        Assert.Contains("Transfer în curs către instituţia destinaţie.", b.Html)
+        Assert.Equal("Court->Court:ExecutionAction:|127.0.0.1|127.0.0.1", String.Join("|", Packages(since).Rows(0).ItemArray))
+        b.Post(P & "uxDeleteBTN", "actiune", "sterge")
+        Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Executions_Penal_Actions WHERE ExecutionID = " & id)))
+    End Sub
+
+    <Fact>
+    Public Sub AReceivedPostponementIsAcceptedWithItsRegisterNumberAndAnotherRejected()
+        Dim id As Long = Execution(Dossier(1652), 4)
+        Dim incoming As String = "DECLARE @a bigint EXEC Executions_Penal_Actions_Create_Incoming NULL, '', NULL, '1652/2/2024', 4, " & id & ", {0}, " &
+            "NULL, 6, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, N'{1}', 1601, 7, '77/1601/2024', 70, 1601, '2024-04-01', '9', 2, @a OUTPUT SELECT @a"
+        Dim postponed As Long = CLng(Db.Scalar(String.Format(incoming, 1, "amanare")))
+        Dim year As Integer = Date.Today.Year
+        Dim b As Browser = Actions(id, "uxButtonActionsIncomming")
+        Assert.Contains("77/1601/2024", b.Html)
+        b.PostBack(Regex.Match(b.Html, "__doPostBack\(&#39;([^&]*uxGridLink)&#39;").Groups(1).Value, "")
+        Assert.Contains("value=""amanare""", b.Html)
+        b.Post(P & "uxAcceptBtn", "actiune", "modifica")
+        Assert.Equal("False|1|" & year, String.Join("|", Db.Table("SELECT s_PendingAccept, Amanare_registry_number, Amanare_Year FROM Executions_Penal_Actions WHERE id = " & postponed).Rows(0).ItemArray))
+        Dim rejected As Long = CLng(Db.Scalar(String.Format(incoming, 2, "intrerupere")))
+        b = Actions(id, "uxButtonActionsIncomming")
+        b.PostBack(Regex.Match(b.Html, "__doPostBack\(&#39;([^&]*uxGridLink)&#39;").Groups(1).Value, "")
+        Assert.Contains("value=""intrerupere""", b.Html)
+        b.Post(P & "uxRejectBtn", "actiune", "sterge")
+        Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Executions_Penal_Actions WHERE id = " & rejected)))
+        Assert.Equal(1, CInt(Db.Scalar("SELECT COUNT(*) FROM Executions_Penal_Actions WHERE id = " & postponed)))
+    End Sub
 End Class
