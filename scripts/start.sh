@@ -16,7 +16,8 @@ stop() {
   [ -f "$RUN/lighttpd.pid" ] && kill "$(cat "$RUN/lighttpd.pid")" 2>/dev/null
   [ -f "$RUN/mono.pid" ] && kill "$(cat "$RUN/mono.pid")" 2>/dev/null
   [ -f "$RUN/simo.pid" ] && kill "$(cat "$RUN/simo.pid")" 2>/dev/null
-  rm -f "$RUN/lighttpd.pid" "$RUN/mono.pid" "$RUN/mono.sock" "$RUN/simo.pid"
+  [ -f "$RUN/transfer.pid" ] && kill "$(cat "$RUN/transfer.pid")" 2>/dev/null
+  rm -f "$RUN/lighttpd.pid" "$RUN/mono.pid" "$RUN/mono.sock" "$RUN/simo.pid" "$RUN/transfer.pid"
   bash stubs/sqlserver/db.sh stop
 }
 
@@ -49,6 +50,14 @@ setsid fastcgi-mono-server4 /applications=/:"$SITE" /socket=unix:"$RUN/mono.sock
 echo $! > "$RUN/mono.pid"
 for i in $(seq 30); do [ -S "$RUN/mono.sock" ] && break; sleep 1; done
 lighttpd -f "$RUN/lighttpd.conf" || { stop; exit 1; }
+
+# The transfer service of the institutions' network (stubs/transferservice): the request router,
+# the delivery of the queued packages and the partner institutions, on the ports Web.config names;
+# the courts of this installation are the site's.
+TRANSFER=stubs/transferservice/bin/Debug/net48/TransferService.exe
+[ -f "$TRANSFER" ] || dotnet build stubs/transferservice/TransferService.csproj -nologo -v q || { stop; exit 1; }
+setsid mono "$TRANSFER" "$SITE" "http://127.0.0.1:$PORT/" > "$RUN/transfer.log" 2>&1 < /dev/null &
+echo $! > "$RUN/transfer.pid"
 
 # The first request starts the application (Application_Start) and compiles the pages.
 python3 -c "import urllib.request as u; u.urlopen('http://127.0.0.1:$PORT/index.aspx', timeout=300)" 2>/dev/null

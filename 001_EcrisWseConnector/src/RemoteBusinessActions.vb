@@ -695,7 +695,7 @@ Public Class RemoteBusinessActions
     ''' <param name="bodyData"></param>
     ''' <param name="metaData"></param>
     ''' <remarks></remarks>
-    Public Shared Sub GetDossierFromCourt(ByVal bodyData As DataTransferUtilities.clBodyData, ByVal metaData As DataTransferUtilities.clMetaData)
+    Public Shared Function GetDossierFromCourt(ByVal bodyData As DataTransferUtilities.clBodyData, ByVal metaData As DataTransferUtilities.clMetaData) As DataSet
         Dim strConnectionWebTransaction As String = System.Configuration.ConfigurationManager.ConnectionStrings("ConnectionWebTransaction").ConnectionString
 
 
@@ -804,9 +804,9 @@ Public Class RemoteBusinessActions
         End If
 
 
+        Dim ds_Send As DataSet = Nothing
         If id_dosar > 0 Then
             Dim courtXml As New Main.CourtXmlHelper
-            Dim ds_Send As New DataSet
             Dim ms As New MemoryStream
             Try
                 ' MapPath resolves relative to the current request, so this needs
@@ -829,7 +829,8 @@ Public Class RemoteBusinessActions
                 ms.Close()
             End Try
         End If
-    End Sub
+        Return ds_Send
+    End Function
 #End Region
 
     ''' <summary>

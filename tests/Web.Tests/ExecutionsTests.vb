@@ -297,7 +297,7 @@ Public Class ExecutionTransfersTests
         b.Post(P & "TransferStatusControl1$uxSendBTN")
         Assert.Contains("Transfer în curs către instituţia destinaţie.", b.Html)
         Assert.Equal("1603|1", String.Join("|", Db.Table("SELECT ProbationOfficeID, s_NotificationStatus FROM Executions_Penal_SupervisionRequest WHERE ID = " & id).Rows(0).ItemArray))
-        Assert.Equal("Court->Probation:SupervisionRequest:|127.0.0.1|127.0.0.1", String.Join("|", Packages(since).Rows(0).ItemArray))
+        Assert.Equal("Court->Probation:SupervisionRequest:|127.0.0.1:8093|127.0.0.1:8093", String.Join("|", Packages(since).Rows(0).ItemArray))
     End Sub
 
     <Fact>
@@ -311,7 +311,7 @@ Public Class ExecutionTransfersTests
         b.Post(P & "TransferStatusExecutionSend$uxSendBTN", P & "uxSendExecution_InstitutionCheckedList$0", "1")
         Assert.Contains("INST.: Curtea de Apel Exemplu", b.Html)
         Assert.Equal("1601|1622/2/2024|1", String.Join("|", Db.Table("SELECT dest_institution_id, dest_dossier_national_number, s_NotificationStatus FROM Executions_Penal_Transfers WHERE id_execution = " & id).Rows(0).ItemArray))
-        Assert.Equal("Court->Court:ExecutionTransfer:|127.0.0.1|127.0.0.1", String.Join("|", Packages(since).Rows(0).ItemArray))
+        Assert.Equal("Court->Court:ExecutionTransfer:|127.0.0.1:8093|127.0.0.1:8093", String.Join("|", Packages(since).Rows(0).ItemArray))
     End Sub
 
     <Fact>
