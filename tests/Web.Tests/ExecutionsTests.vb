@@ -502,7 +502,7 @@ Public Class ExecutionActionsTests
         Assert.Equal("a doua", Db.Scalar("SELECT Observations FROM Executions_Penal_Actions WHERE ExecutionID = " & id))
         b.Post(P & "TransferStatusControl1$uxSendBTN")
         Assert.Contains("Transfer în curs către instituţia destinaţie.", b.Html)
-        Assert.Equal("Court->Court:ExecutionAction:|127.0.0.1|127.0.0.1", String.Join("|", Packages(since).Rows(0).ItemArray))
+        Assert.Equal("Court->Court:ExecutionAction:|127.0.0.1:8093|127.0.0.1:8093", String.Join("|", Packages(since).Rows(0).ItemArray))
         b.Post(P & "uxDeleteBTN", "actiune", "sterge")
         Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Executions_Penal_Actions WHERE ExecutionID = " & id)))
     End Sub
