@@ -415,3 +415,37 @@ LEFT OUTER JOIN N_TipParteInDosar t ON t.id = r.id_tipparticipant
 LEFT OUTER JOIN Adresa a ON a.id_adresa = c.id_adresa
 LEFT OUTER JOIN N_Judet j ON j.id = a.id_judet
 GO
+
+-- Queues a mail of a document to the parties and participants of its dossier that have an
+-- e-mail address: those in @ids_parti ("<id_parte>_1,<id_participant>_2,..."), or all of them
+-- when it is NULL. Its recipients wait in MailSendingDetail (no data_trimitere yet) for the
+-- mail service. @iErrorCode 1: the document has no file stored, nothing is queued.
+CREATE PROCEDURE Document_SendMail
+    @id_dosar bigint,
+    @id_document bigint,
+    @id_utilizator int,
+    @ids_parti varchar(4000),
+    @iErrorCode int OUTPUT
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @id int, @lista varchar(4002)
+    IF NOT EXISTS (SELECT 1 FROM Document WHERE id_document = @id_document AND id_dosar = @id_dosar AND DocumentContent IS NOT NULL)
+    BEGIN
+        SET @iErrorCode = 1
+        RETURN
+    END
+    SET @lista = ',' + @ids_parti + ','
+    INSERT INTO MailSending (id_dosar, id_document, id_utilizator) VALUES (@id_dosar, @id_document, @id_utilizator)
+    SET @id = SCOPE_IDENTITY()
+    INSERT INTO MailSendingDetail (id_mailsending, adrese_email, status)
+    SELECT @id, email_address, N'În aşteptare' FROM Parte
+    WHERE id_dosar = @id_dosar AND email_address IS NOT NULL
+      AND (@lista IS NULL OR CHARINDEX(',' + CAST(id_parte AS varchar(30)) + '_1,', @lista) > 0)
+    UNION ALL
+    SELECT @id, email_address, N'În aşteptare' FROM Participant
+    WHERE id_dosar = @id_dosar AND email_address IS NOT NULL
+      AND (@lista IS NULL OR CHARINDEX(',' + CAST(id_participant AS varchar(30)) + '_2,', @lista) > 0)
+    SET @iErrorCode = 0
+END
+GO

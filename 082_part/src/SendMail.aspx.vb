@@ -38,7 +38,7 @@ Public Class SendMail
       End If
       If Not Page.IsPostBack Then
 
-         divInfo.InnerHtml = (divError.InnerHtml = String.Empty)
+         divInfo.InnerHtml = String.Empty : divError.InnerHtml = String.Empty
 
          chkMemberList.DataValueField = ID
          chkMemberList.DataTextField = NUME
@@ -141,8 +141,9 @@ Public Class SendMail
          spParam(1).Value = id_document
          spParam(2).Value = id_user
          ' With nothing selected, @ids_parti is sent as NULL.
-         If chkMemberList.SelectedValue.Length > 0 Then
-            spParam(3).Value = chkMemberList.SelectedValue
+         Dim ids As String = String.Join(",", (From item As ListItem In chkMemberList.Items Where item.Selected Select item.Value).ToArray())
+         If ids.Length > 0 Then
+            spParam(3).Value = ids
          Else
             spParam(3).Value = DBNull.Value
          End If

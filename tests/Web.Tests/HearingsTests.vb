@@ -266,4 +266,42 @@ Public Class HearingsTests
             DropDossiers(1140, 1140)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub MailOfADocumentIsQueuedForTheChosenRecipients()
+        ' Two parties with an address and one without, a lawyer with an address; a document with
+        ' its file and one without.
+        Dim d As String = NewHearing(1150, 0)(0).ToString()
+        Db.Exec("INSERT INTO Parte (id_dosar, nume, email_address) VALUES (" & d & ", N'Parte1150A', 'a1150@exemplu.ro'), (" & d & ", N'Parte1150B', 'b1150@exemplu.ro'), (" & d & ", N'Parte1150C', NULL) " &
+                "INSERT INTO Participant (id_dosar, nume, id_tipparticipant, email_address) VALUES (" & d & ", N'Avocat1150', 7, 'c1150@exemplu.ro') " &
+                "INSERT INTO Document (id_dosar, id_tipdocument, numar_full, DocumentContent) VALUES (" & d & ", 1, 'M-1150', 0x01), (" & d & ", 1, 'M-1151', NULL)")
+        Dim withFile As String = Db.Scalar("SELECT id_document FROM Document WHERE numar_full = 'M-1150'").ToString()
+        Dim noFile As String = Db.Scalar("SELECT id_document FROM Document WHERE numar_full = 'M-1151'").ToString()
+        Try
+            Dim b As Browser = LogIn("admin")
+            b.Get("SendMail.aspx?id_dosar=" & d & "&id_document=" & withFile)
+            Assert.DoesNotContain("Parte1150C", b.Html)
+            ' A box of the list, ticked: its field and value.
+            Dim box = Function(name As String) Regex.Match(b.Html, "name=""([^""]+)""[^>]* value=""([^""]+)"" />\s*<label[^>]*>" & name & "<").Groups.Cast(Of Group)().Skip(1).Select(Function(g) g.Value).ToArray()
+            Dim list As String = FieldName(b.Html, "ddlSendToType"), send As String = FieldName(b.Html, "btnSend")
+            ' Nobody chosen for the chosen recipients: refused.
+            b.Post(send, list, "1")
+            Assert.Contains("Selectati cel putin o parte / participant.", b.Html)
+            b.Post(send, {list, "1"}.Concat(box("Parte1150A")).Concat(box("Avocat1150")).ToArray())
+            Assert.Contains("Trimiterea s-a efectuat cu succes.", b.Html)
+            Dim queued As String = "SELECT adrese_email FROM MailSendingDetail m INNER JOIN MailSending s ON s.id_mailsending = m.id_mailsending WHERE s.id_dosar = " & d
+            Assert.Equal({"a1150@exemplu.ro", "c1150@exemplu.ro"}, Db.Table(queued & " ORDER BY adrese_email").Rows.Cast(Of System.Data.DataRow)().Select(Function(r) r(0).ToString()))
+            Assert.Equal("Administrator", Db.Scalar("SELECT p.nume FROM MailSending s INNER JOIN Personal p ON p.id_personal = s.id_utilizator WHERE s.id_dosar = " & d).ToString())
+            ' Everyone with an address, and a document with no file.
+            b.Post(send, list, "0", box("Parte1150A")(0), Nothing, box("Avocat1150")(0), Nothing)
+            Assert.Equal(5, Db.Table(queued).Rows.Count)
+            b.Get("SendMail.aspx?id_dosar=" & d & "&id_document=" & noFile)
+            b.Post(send, FieldName(b.Html, "ddlSendToType"), "0")
+            Assert.Contains("Nu exista un fisier in sistem pentru document.", b.Html)
+        Finally
+            Db.Exec("DELETE FROM MailSendingDetail WHERE id_mailsending IN (SELECT id_mailsending FROM MailSending WHERE id_dosar = " & d & ") DELETE FROM MailSending WHERE id_dosar = " & d &
+                    " DELETE FROM Participant WHERE id_dosar = " & d & " DELETE FROM Parte WHERE id_dosar = " & d)
+            DropDossiers(1150, 1150)
+        End Try
+    End Sub
 End Class
