@@ -818,7 +818,8 @@ BEGIN
 END
 GO
 -- Deletes an execution with its objects, their qualification and measures, its alerts, its
--- supervision request, transfers, actions and documents' links (RETURN 1: no such execution).
+-- supervision request, transfers, actions, previous convictions and documents' links (RETURN 1:
+-- no such execution).
 CREATE PROCEDURE Executions_Penal_Delete
     @execution_id bigint
 AS
@@ -834,6 +835,8 @@ BEGIN
     DELETE FROM Executions_Penal_Evdet_Transfer WHERE ID = @execution_id
     DELETE FROM Document_Executions_Penal WHERE id_execution = @execution_id
     DELETE FROM Executions_Penal_Actions WHERE ExecutionID = @execution_id
+    DELETE FROM Executions_Penal_PreviousObjectsUnmerged WHERE PreviousObjectID IN (SELECT id FROM Executions_Penal_PreviousObjects WHERE Execution_ID = @execution_id)
+    DELETE FROM Executions_Penal_PreviousObjects WHERE Execution_ID = @execution_id
     DELETE FROM Executions_Penal WHERE id_execution = @execution_id
     RETURN 0
 END
@@ -1738,4 +1741,141 @@ GO
 INSERT INTO N_TipActiunePedeapsa (id, nume) VALUES
 (1, N'Amânarea executării pedepsei'), (2, N'Întreruperea executării pedepsei'), (3, N'Revocarea întreruperii'),
 (4, N'Liberarea condiţionată'), (5, N'Contopirea pedepselor')
+GO
+
+-- The previous convictions of an execution's person (for the merging of punishments) and, for
+-- each, its unmerged parts (the punishment of each deed, IsMerged once merged into the result).
+CREATE TABLE N_Executions_ObjectsPunishmentActions (id int NOT NULL PRIMARY KEY, Name nvarchar(200) NOT NULL, activ bit NOT NULL DEFAULT 1)
+GO
+CREATE VIEW v_N_Executions_ObjectsPunishmentActions AS SELECT id, Name, activ FROM N_Executions_ObjectsPunishmentActions
+GO
+CREATE TABLE Executions_Penal_PreviousObjects (
+    id bigint IDENTITY(1,1) PRIMARY KEY,
+    Execution_ID bigint NOT NULL,
+    Fapte varchar(255) NULL,
+    Dossier_Number varchar(25) NULL,
+    Court_ID int NULL,
+    SolutionDocument_Number varchar(50) NULL,
+    SolutionDate datetime NULL,
+    FapteDate datetime NULL,
+    DateBecomeFinal datetime NULL,
+    Imprisonment_Years smallint NULL, Imprisonment_Months smallint NULL, Imprisonment_Days smallint NULL,
+    FineAmount money NULL,
+    FineCurrency_ID int NULL,
+    ActionToPerform_ID int NULL
+)
+GO
+CREATE TABLE Executions_Penal_PreviousObjectsUnmerged (
+    id bigint IDENTITY(1,1) PRIMARY KEY,
+    PreviousObjectID bigint NOT NULL,
+    Fapte varchar(255) NULL,
+    PunishmentInchisoare_Years smallint NULL, PunishmentInchisoare_Months smallint NULL, PunishmentInchisoare_Days smallint NULL,
+    PunishmentAmendaPenal_Value money NULL,
+    PunishmentAmendaPenal_Currency int NULL,
+    ActiuneDeEfectuat int NULL,
+    IsMerged bit NOT NULL DEFAULT 0
+)
+GO
+CREATE VIEW v_Executions_Penal_PreviousObjectsUnmerged AS
+SELECT id, Fapte, PreviousObjectID, PunishmentInchisoare_Years, PunishmentInchisoare_Months, PunishmentInchisoare_Days,
+       PunishmentAmendaPenal_Value, PunishmentAmendaPenal_Currency, ActiuneDeEfectuat, IsMerged
+FROM Executions_Penal_PreviousObjectsUnmerged
+GO
+-- HasUnmergedObjects: the conviction was split into parts; IsMerged: a part of it was merged.
+CREATE VIEW v_Executions_Penal_PreviousObjects AS
+SELECT p.id, p.Execution_ID, p.Fapte, p.Dossier_Number, p.Court_ID, c.nume AS Court_Name, p.SolutionDocument_Number, p.SolutionDate, p.FapteDate,
+       p.DateBecomeFinal, p.Imprisonment_Years, p.Imprisonment_Months, p.Imprisonment_Days, p.FineAmount, p.FineCurrency_ID, p.ActionToPerform_ID,
+       CAST(CASE WHEN EXISTS (SELECT 1 FROM Executions_Penal_PreviousObjectsUnmerged u WHERE u.PreviousObjectID = p.id) THEN 1 ELSE 0 END AS bit) AS HasUnmergedObjects,
+       CAST(CASE WHEN EXISTS (SELECT 1 FROM Executions_Penal_PreviousObjectsUnmerged u WHERE u.PreviousObjectID = p.id AND u.IsMerged = 1) THEN 1 ELSE 0 END AS bit) AS IsMerged
+FROM Executions_Penal_PreviousObjects p LEFT OUTER JOIN Institutie c ON c.id = p.Court_ID
+GO
+CREATE PROCEDURE Executions_Penal_PreviousObjects_Create
+    @Fapte varchar(255), @Dossier_Number varchar(25), @Court_ID int, @SolutionDocument_Number varchar(50),
+    @SolutionDate smalldatetime, @FapteDate smalldatetime, @DateBecomeFinal smalldatetime,
+    @Imprisonment_Years smallint, @Imprisonment_Months smallint, @Imprisonment_Days smallint,
+    @FineAmount money, @FineCurrency_ID int, @ActionToPerform_ID int, @Execution_ID bigint
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF NOT EXISTS (SELECT 1 FROM Executions_Penal WHERE id_execution = @Execution_ID) RETURN 1
+    INSERT INTO Executions_Penal_PreviousObjects (Execution_ID, Fapte, Dossier_Number, Court_ID, SolutionDocument_Number, SolutionDate, FapteDate,
+        DateBecomeFinal, Imprisonment_Years, Imprisonment_Months, Imprisonment_Days, FineAmount, FineCurrency_ID, ActionToPerform_ID)
+    VALUES (@Execution_ID, @Fapte, @Dossier_Number, @Court_ID, @SolutionDocument_Number, @SolutionDate, @FapteDate,
+        @DateBecomeFinal, @Imprisonment_Years, @Imprisonment_Months, @Imprisonment_Days, @FineAmount, @FineCurrency_ID, @ActionToPerform_ID)
+    RETURN 0
+END
+GO
+CREATE PROCEDURE Executions_Penal_PreviousObjects_Modify
+    @prvobj_id bigint,
+    @Fapte varchar(255), @Dossier_Number varchar(25), @Court_ID int, @SolutionDocument_Number varchar(50),
+    @SolutionDate smalldatetime, @FapteDate smalldatetime, @DateBecomeFinal smalldatetime,
+    @Imprisonment_Years smallint, @Imprisonment_Months smallint, @Imprisonment_Days smallint,
+    @FineAmount money, @FineCurrency_ID int, @ActionToPerform_ID int, @Execution_ID bigint
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE Executions_Penal_PreviousObjects SET Fapte = @Fapte, Dossier_Number = @Dossier_Number, Court_ID = @Court_ID,
+        SolutionDocument_Number = @SolutionDocument_Number, SolutionDate = @SolutionDate, FapteDate = @FapteDate, DateBecomeFinal = @DateBecomeFinal,
+        Imprisonment_Years = @Imprisonment_Years, Imprisonment_Months = @Imprisonment_Months, Imprisonment_Days = @Imprisonment_Days,
+        FineAmount = @FineAmount, FineCurrency_ID = @FineCurrency_ID, ActionToPerform_ID = @ActionToPerform_ID
+    WHERE id = @prvobj_id AND Execution_ID = @Execution_ID
+    IF @@ROWCOUNT = 0 RETURN 1
+    RETURN 0
+END
+GO
+CREATE PROCEDURE Executions_Penal_PreviousObjects_Delete
+    @prvobj_id bigint
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM Executions_Penal_PreviousObjectsUnmerged WHERE PreviousObjectID = @prvobj_id
+    DELETE FROM Executions_Penal_PreviousObjects WHERE id = @prvobj_id
+    IF @@ROWCOUNT = 0 RETURN 1
+    RETURN 0
+END
+GO
+CREATE PROCEDURE Executions_Penal_PreviousObjectsUnmerged_Create
+    @fapte varchar(255), @previous_object_id bigint,
+    @punishment_inchisoare_years smallint, @punishment_inchisoare_months smallint, @punishment_inchisoare_days smallint,
+    @punishment_amendapenal_value money, @punishment_amendapenal_currency int, @actiune_de_efectuat int, @is_merged int
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF NOT EXISTS (SELECT 1 FROM Executions_Penal_PreviousObjects WHERE id = @previous_object_id) RETURN 1
+    INSERT INTO Executions_Penal_PreviousObjectsUnmerged (PreviousObjectID, Fapte, PunishmentInchisoare_Years, PunishmentInchisoare_Months,
+        PunishmentInchisoare_Days, PunishmentAmendaPenal_Value, PunishmentAmendaPenal_Currency, ActiuneDeEfectuat, IsMerged)
+    VALUES (@previous_object_id, @fapte, @punishment_inchisoare_years, @punishment_inchisoare_months,
+        @punishment_inchisoare_days, @punishment_amendapenal_value, @punishment_amendapenal_currency, @actiune_de_efectuat, ISNULL(@is_merged, 0))
+    RETURN 0
+END
+GO
+CREATE PROCEDURE Executions_Penal_PreviousObjectsUnmerged_Modify
+    @prv_id bigint,
+    @fapte varchar(255), @previous_object_id bigint,
+    @punishment_inchisoare_years smallint, @punishment_inchisoare_months smallint, @punishment_inchisoare_days smallint,
+    @punishment_amendapenal_value money, @punishment_amendapenal_currency int, @actiune_de_efectuat int, @is_merged int
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE Executions_Penal_PreviousObjectsUnmerged SET Fapte = @fapte, PunishmentInchisoare_Years = @punishment_inchisoare_years,
+        PunishmentInchisoare_Months = @punishment_inchisoare_months, PunishmentInchisoare_Days = @punishment_inchisoare_days,
+        PunishmentAmendaPenal_Value = @punishment_amendapenal_value, PunishmentAmendaPenal_Currency = @punishment_amendapenal_currency,
+        ActiuneDeEfectuat = @actiune_de_efectuat, IsMerged = ISNULL(@is_merged, 0)
+    WHERE id = @prv_id AND PreviousObjectID = @previous_object_id
+    IF @@ROWCOUNT = 0 RETURN 1
+    RETURN 0
+END
+GO
+CREATE PROCEDURE Executions_Penal_PreviousObjectsUnmerged_Delete
+    @prv_id bigint,
+    @previous_object_id bigint
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM Executions_Penal_PreviousObjectsUnmerged WHERE id = @prv_id AND PreviousObjectID = @previous_object_id
+    IF @@ROWCOUNT = 0 RETURN 1
+    RETURN 0
+END
+GO
+INSERT INTO N_Executions_ObjectsPunishmentActions (id, Name) VALUES (1, N'se contopeşte'), (2, N'se execută separat'), (3, N'se descontopeşte')
 GO

@@ -336,9 +336,7 @@ Public MustInherit Class DataAccessBaseClass
         End If
 
         Select Case type
-            Case SqlDbType.SmallDateTime
-
-            Case SqlDbType.DateTime
+            Case SqlDbType.SmallDateTime, SqlDbType.DateTime
                 Dim dateVal As DateTime
                 If Not TypeOf val Is DateTime Then
 

@@ -169,20 +169,21 @@ Partial Class Executions_PreviousObjects
             uxbtnDescontopeste.Visible = True
         End If
 
-        ' And does not short-circuit, so ControlVisibility is called even when btnadd is False.
+        ' And does not short-circuit, so ControlVisibility is called in both modes. Save belongs
+        ' to the add mode, Modify and Delete to a loaded record.
         If btnadd And ControlVisibility(GetCurrentPageName(), "A") Then
             uxbtnSave.Visible = True
         Else
             uxbtnSave.Visible = False
         End If
 
-        If btnadd And ControlVisibility(GetCurrentPageName(), "M") Then
+        If Not btnadd And ControlVisibility(GetCurrentPageName(), "M") Then
             uxbtnModify.Visible = True
         Else
             uxbtnModify.Visible = False
         End If
 
-        If btnadd And ControlVisibility(GetCurrentPageName(), "S") Then
+        If Not btnadd And ControlVisibility(GetCurrentPageName(), "S") Then
             uxbtnDelete.Visible = True
         Else
             uxbtnDelete.Visible = False

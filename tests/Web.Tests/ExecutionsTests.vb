@@ -63,7 +63,9 @@ Public Module ExecutionsData
         Db.Exec("DELETE FROM Executions_Penal_Alerts WHERE Message LIKE N'alerta 16%'")
         Const dossiers As String = "(SELECT id_dosar FROM Dosar WHERE numar BETWEEN 1600 AND 1699)"
         Const executions As String = "(SELECT id_execution FROM Executions_Penal WHERE Dossier_ID IN " & dossiers & ")"
-        Db.Exec("DELETE FROM Executions_Penal_Alerts WHERE ExecutionID IN " & executions & " " &
+        Db.Exec("DELETE FROM Executions_Penal_PreviousObjectsUnmerged WHERE PreviousObjectID IN (SELECT id FROM Executions_Penal_PreviousObjects WHERE Execution_ID IN " & executions & ") " &
+                "DELETE FROM Executions_Penal_PreviousObjects WHERE Execution_ID IN " & executions & " " &
+                "DELETE FROM Executions_Penal_Alerts WHERE ExecutionID IN " & executions & " " &
                 "DELETE FROM Executions_Penal_Actions WHERE ExecutionID IN " & executions & " " &
                 "DELETE FROM Executions_Penal_Transfers WHERE id_execution IN " & executions & " " &
                 "DELETE FROM Executions_Penal_Evdet_Transfer WHERE ID IN " & executions & " " &
@@ -527,5 +529,77 @@ Public Class ExecutionActionsTests
         b.Post(P & "uxRejectBtn", "actiune", "sterge")
         Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Executions_Penal_Actions WHERE id = " & rejected)))
         Assert.Equal(1, CInt(Db.Scalar("SELECT COUNT(*) FROM Executions_Penal_Actions WHERE id = " & postponed)))
+    End Sub
+End Class
+
+' Pages 100 (Executions_PreviousObjects.aspx) and 093 (Executions_PreviousObjectsUnmerged.aspx):
+' the previous convictions of an execution's person, added, modified and deleted, and one split
+' into the parts merged into the punishment.
+Public Class ExecutionPreviousObjectsTests
+    Implements IDisposable
+
+    Public Sub New()
+        Clean()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Clean()
+    End Sub
+
+    Private Shared Function Previous(ByVal id As Long) As Browser
+        Dim b As Browser = LogIn()
+        b.Get("Executions_Details_ncpp.aspx?id_execution=" & id)
+        b.PostBack(P & "butLeft1", "")
+        b.Post(P & "uxJFMergingButton")
+        Return b
+    End Function
+
+    Private Shared Sub Load(ByVal b As Browser)
+        b.PostBack(Regex.Match(b.Html, "__doPostBack\(&#39;([^&]*uxGridLink)&#39;").Groups(1).Value, "")
+    End Sub
+
+    <Fact>
+    Public Sub APreviousConvictionIsAddedModifiedAndDeleted()
+        Dim id As Long = Execution(Dossier(1661), 1)
+        Dim b As Browser = Previous(id)
+        Dim fields() As String = {"actiune", "adauga", P & "uxtxtDossierID", "50/1601/2019", P & "uxddlCourtsSelect", "1601", P & "uxtxtHotarareID", "8",
+            P & "uxtxtDateHotararii$date_z", "3", P & "uxtxtDateHotararii$date_l", "2", P & "uxtxtDateHotararii$date_a", "2020", P & "uxtxtPedeapsa1", "2"}
+        b.Post(P & "uxbtnSave", fields)
+        Assert.Contains("Completaţi faptele.", b.Html)
+        b.Post(P & "uxbtnSave", fields.Concat({P & "uxtxtFapte", "furt 2019"}).ToArray())
+        Assert.Contains("Adăugare efectuată.", Net.WebUtility.HtmlDecode(b.Html))
+        Assert.Equal("furt 2019|50/1601/2019|1601|2|03/02/2020", String.Join("|", Db.Table("SELECT Fapte, Dossier_Number, Court_ID, Imprisonment_Years, CONVERT(varchar(10), SolutionDate, 103) FROM Executions_Penal_PreviousObjects WHERE Execution_ID = " & id).Rows(0).ItemArray))
+        ' A loaded conviction offers Modify and Delete, not Save.
+        Assert.DoesNotContain(P & "uxbtnModify", b.Html)
+        Load(b)
+        Assert.Contains("value=""furt 2019""", b.Html)
+        Assert.DoesNotContain(P & "uxbtnSave", b.Html)
+        b.Post(P & "uxbtnModify", "actiune", "modifica", P & "uxtxtFapte", "furt calificat 2019")
+        Assert.Contains("Modificare reuşită.", b.Html)
+        Assert.Equal("furt calificat 2019", Db.Scalar("SELECT Fapte FROM Executions_Penal_PreviousObjects WHERE Execution_ID = " & id))
+        b.Post(P & "uxbtnDelete", "actiune", "sterge")
+        Assert.Contains("Obiectul a fost şters.", b.Html)
+        Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Executions_Penal_PreviousObjects WHERE Execution_ID = " & id)))
+    End Sub
+
+    <Fact>
+    Public Sub AConvictionIsSplitIntoItsMergedParts()
+        Dim id As Long = Execution(Dossier(1662), 1)
+        Dim conviction As Long = CLng(Db.Scalar("EXEC Executions_Penal_PreviousObjects_Create N'doua furturi', '51/1601/2019', 1601, '9', NULL, NULL, NULL, 3, NULL, NULL, NULL, NULL, 1, " & id &
+                                                " SELECT MAX(id) FROM Executions_Penal_PreviousObjects WHERE Execution_ID = " & id))
+        Dim b As Browser = Previous(id)
+        Load(b)
+        b.Post(P & "uxbtnDescontopeste")
+        Assert.EndsWith("/Executions_PreviousObjectsUnmerged.aspx?id_execution=" & id & "&id_previousObject=" & conviction, b.Url)
+        b.Post(P & "uxbtnSave", "actiune", "adauga", P & "uxtxtFapte", "primul furt", P & "uxtxtPedeapsa1", "1", P & "uxtxtPedeapsa2", "6")
+        Assert.Contains("Înregistrarea a fost adăugată.", Net.WebUtility.HtmlDecode(b.Html))
+        Assert.Equal("primul furt|1|6|True", String.Join("|", Db.Table("SELECT Fapte, PunishmentInchisoare_Years, PunishmentInchisoare_Months, IsMerged FROM Executions_Penal_PreviousObjectsUnmerged WHERE PreviousObjectID = " & conviction).Rows(0).ItemArray))
+        Load(b)
+        b.Post(P & "uxbtnModify", "actiune", "modifica", P & "uxtxtFapte", "primul furt simplu")
+        Assert.Equal("primul furt simplu", Db.Scalar("SELECT Fapte FROM Executions_Penal_PreviousObjectsUnmerged WHERE PreviousObjectID = " & conviction))
+        b.Post(P & "uxReturnBtn")
+        Assert.EndsWith("/Executions_PreviousObjects.aspx?id_execution=" & id & "&id=" & conviction, b.Url)
+        Assert.Contains("value=""doua furturi""", b.Html)
+        Assert.Equal("True|True", String.Join("|", Db.Table("SELECT HasUnmergedObjects, IsMerged FROM v_Executions_Penal_PreviousObjects WHERE id = " & conviction).Rows(0).ItemArray))
     End Sub
 End Class
