@@ -24,12 +24,15 @@ namespace ADODB
     [ProgId("ADODB.Connection")]
     public class Connection
     {
-        internal SqlConnection Sql;
+        // An open connection keeps its connection string; each statement takes a pooled SqlClient
+        // connection for its run and gives it back, so a connection kept open for a whole session
+        // (Session("conexiune")) holds none of the pool while idle.
+        private string connectionString;
         public int ConnectionTimeout = 15;
 
         public ObjectStateEnum State
         {
-            get { return Sql != null && Sql.State == ConnectionState.Open ? ObjectStateEnum.adStateOpen : ObjectStateEnum.adStateClosed; }
+            get { return connectionString != null ? ObjectStateEnum.adStateOpen : ObjectStateEnum.adStateClosed; }
         }
 
         // The "Provider=...;" part names the OLE DB provider and is set aside; the rest goes to SqlClient.
@@ -39,13 +42,21 @@ namespace ADODB
             if (!string.IsNullOrEmpty(UserID)) b.UserID = UserID;
             if (!string.IsNullOrEmpty(Password)) b.Password = Password;
             b.ConnectTimeout = ConnectionTimeout;
-            Sql = new SqlConnection(b.ConnectionString);
-            Sql.Open();
+            using (var sql = new SqlConnection(b.ConnectionString)) sql.Open();
+            connectionString = b.ConnectionString;
         }
 
         public void Close()
         {
-            if (Sql != null) Sql.Close();
+            connectionString = null;
+        }
+
+        internal SqlConnection Connect()
+        {
+            if (connectionString == null) throw new InvalidOperationException("Operation is not allowed when the object is closed.");
+            var sql = new SqlConnection(connectionString);
+            sql.Open();
+            return sql;
         }
     }
 
@@ -99,7 +110,8 @@ namespace ADODB
             if (Table != null) throw new InvalidOperationException("Operation is not allowed when the object is open.");
             var conn = (Connection)ActiveConnection;
             var table = new DataTable();
-            using (var cmd = new SqlCommand(Convert.ToString(Source), conn.Sql))
+            using (var sql = conn.Connect())
+            using (var cmd = new SqlCommand(Convert.ToString(Source), sql))
             using (var da = new SqlDataAdapter(cmd))
                 da.Fill(table);
             Load(table);
@@ -217,7 +229,7 @@ namespace ADODB
         // It runs as "EXEC @r = proc @p0, @p1 OUTPUT", so positions, not names, decide.
         public Recordset Execute()
         {
-            var cmd = new SqlCommand { Connection = ((Connection)ActiveConnection).Sql };
+            var cmd = new SqlCommand();
             var bound = new List<KeyValuePair<Parameter, SqlParameter>>();
             var m = Regex.Match(CommandText, @"^\s*\{\s*(\?\s*=\s*)?call\s+([^\s(}]+)\s*(?:\((.*)\))?\s*\}\s*$", RegexOptions.IgnoreCase | RegexOptions.Singleline);
             if (m.Success)
@@ -257,6 +269,7 @@ namespace ADODB
             foreach (var b in bound) cmd.Parameters.Add(b.Value);
 
             var table = new DataTable();
+            using (cmd.Connection = ((Connection)ActiveConnection).Connect())
             using (cmd)
             using (var reader = cmd.ExecuteReader())
             {
