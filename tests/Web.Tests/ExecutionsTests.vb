@@ -603,3 +603,28 @@ Public Class ExecutionPreviousObjectsTests
         Assert.Equal("True|True", String.Join("|", Db.Table("SELECT HasUnmergedObjects, IsMerged FROM v_Executions_Penal_PreviousObjects WHERE id = " & conviction).Rows(0).ItemArray))
     End Sub
 End Class
+
+' The pages of the group that hold no data of their own: the template (036) answers its two
+' buttons, the merging page (114) and the penal executions report (058) open from the menus.
+Public Class ExecutionShellPagesTests
+    <Fact>
+    Public Sub TheTemplateSearchesAndRefusesItsAdd()
+        Dim b As Browser = LogIn()
+        b.Get("execution_template.aspx")
+        b.Post(P & "Button1", "actiune", "cauta")
+        Assert.Contains("cauta succeded!!", b.Html)
+        b.Post(P & "Button2", "actiune", "adauga")
+        Assert.Contains("Control mycontrol is empty. You must select a value.", b.Html)
+        Assert.Contains("adauga failed!!", b.Html)
+    End Sub
+
+    <Fact>
+    Public Sub TheMergingPageAndThePenalReportOpenFromTheMenus()
+        Dim b As Browser = LogIn()
+        Dim menu As String = b.Get("Executions_CreateSearch.aspx")
+        Assert.Contains("Executions_Penal_Merging.aspx", menu)
+        Assert.Contains("rap_executari_penale_view.aspx", menu)
+        Assert.Contains("name=""" & P & "uxbtnRevoAnu""", b.Get("Executions_Penal_Merging.aspx"))
+        Assert.Contains("<h1>Raport executări penale</h1>", b.Get("rap_executari_penale_view.aspx"))
+    End Sub
+End Class
