@@ -410,3 +410,126 @@ BEGIN
     RETURN 0
 END
 GO
+
+-- A dossier on a hearing, as the manual assignments list it.
+CREATE VIEW v_Sedinta_Dosar_Simplu_Dosar AS
+SELECT sd.id_sedinta, s.data, s.ora, s.id_complet, c.nume AS complet, s.id_departament, d.id_dosar, d.numar_national,
+       d.numar_chr, d.automat, sd.data_inregistrare
+FROM Sedinta_Dosar sd
+INNER JOIN Sedinta s ON s.id_sedinta = sd.id_sedinta
+INNER JOIN Complet c ON c.id_complet = s.id_complet
+INNER JOIN Dosar d ON d.id_dosar = sd.id_dosar
+GO
+
+-- Moves the dossier from the hearing @id_sedinta_old to the panel's hearing of @data (dd/mm/yyyy),
+-- made at @ora when the panel has none that day, and records why. @raspuns warns of a hearing
+-- made and of a day excluded from distribution. Error 50000 when the dossier is not on the old
+-- hearing or is already on the new one.
+CREATE PROCEDURE Sedinta_Dosar_Complet_Modifica
+    @id_sedinta_old bigint,
+    @id_dosar bigint,
+    @data varchar(10),
+    @ora varchar(5),
+    @id_complet int,
+    @id_departament int,
+    @id_personal int,
+    @motiv varchar(300),
+    @raspuns varchar(100) OUTPUT
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @zi datetime, @id_sedinta bigint
+    SET @raspuns = ''
+    SET @zi = CONVERT(datetime, @data, 103)
+    IF NOT EXISTS (SELECT 1 FROM Sedinta_Dosar WHERE id_sedinta = @id_sedinta_old AND id_dosar = @id_dosar)
+    BEGIN
+        RAISERROR(N'Dosarul nu se află pe şedinţa aleasă.', 16, 1)
+        RETURN 1
+    END
+    SELECT @id_sedinta = id_sedinta FROM Sedinta WHERE id_complet = @id_complet AND id_departament = @id_departament AND DATEDIFF(day, data, @zi) = 0
+    IF @id_sedinta = @id_sedinta_old
+    BEGIN
+        RAISERROR(N'Dosarul se află deja pe această şedinţă.', 16, 1)
+        RETURN 1
+    END
+    IF @id_sedinta IS NULL
+    BEGIN
+        INSERT INTO Sedinta (data, id_complet, id_departament, ora) VALUES (@zi, @id_complet, @id_departament, @ora)
+        SET @id_sedinta = SCOPE_IDENTITY()
+        SET @raspuns = 'A fost creată şedinţa completului din ' + @data + '.'
+    END
+    IF EXISTS (SELECT 1 FROM ExcludedDistributionDays WHERE DATEDIFF(day, ExcludedDay, @zi) = 0)
+        SET @raspuns = @raspuns + ' Ziua este exclusă de la repartizare.'
+    UPDATE Sedinta_Dosar SET id_sedinta = @id_sedinta, data_inregistrare = GETDATE() WHERE id_sedinta = @id_sedinta_old AND id_dosar = @id_dosar
+    UPDATE Dosar SET complet_responsabil = @id_complet WHERE id_dosar = @id_dosar
+    INSERT INTO Dosar_Repartizare_Sedinta_Istoric (id_dosar, id_departament, id_sedinta, previoushearing, mod_repartizare, id_personal, motiv, actiune)
+    VALUES (@id_dosar, @id_departament, @id_sedinta, @id_sedinta_old, 0, @id_personal, @motiv, N'Modificare')
+    RETURN 0
+END
+GO
+
+-- Takes the dossier off the hearing and records why. Error 50000 when it is not on it.
+CREATE PROCEDURE Sedinta_Dosar_Complet_Sterge
+    @id_dosar bigint,
+    @id_sedinta bigint,
+    @id_departament int,
+    @motiv varchar(300),
+    @id_personal int
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM Sedinta_Dosar WHERE id_sedinta = @id_sedinta AND id_dosar = @id_dosar
+    IF @@ROWCOUNT = 0
+    BEGIN
+        RAISERROR(N'Dosarul nu se află pe şedinţa aleasă.', 16, 1)
+        RETURN 1
+    END
+    INSERT INTO Dosar_Repartizare_Sedinta_Istoric (id_dosar, id_departament, previoushearing, mod_repartizare, id_personal, motiv, actiune)
+    VALUES (@id_dosar, @id_departament, @id_sedinta, 0, @id_personal, @motiv, N'Ştergere')
+    RETURN 0
+END
+GO
+
+-- Sends the dossier to the other department that has the fewest dossiers (the lowest id among
+-- equals), taking it off its hearing @id_sedinta_old (-1: none) and its panel, and records the
+-- move. Error 50000 when the court has no other department.
+CREATE PROCEDURE Dosar_Repartizare_Departament_ByIdDosar
+    @id_dosar bigint,
+    @id_user int,
+    @id_sedinta_old bigint,
+    @motiv varchar(300),
+    @id_departament int OUTPUT,
+    @departament_nume varchar(200) OUTPUT
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @sursa int, @numar_national varchar(25)
+    SELECT @sursa = id_departament, @numar_national = numar_national FROM Dosar WHERE id_dosar = @id_dosar
+    SET @id_departament = NULL
+    SELECT TOP 1 @id_departament = dp.id_departament, @departament_nume = dp.nume FROM Departament dp
+    WHERE dp.id_departament <> @sursa
+    ORDER BY (SELECT COUNT(*) FROM Dosar d WHERE d.id_departament = dp.id_departament), dp.id_departament
+    IF @id_departament IS NULL
+    BEGIN
+        RAISERROR(N'Instanţa nu are altă secţie.', 16, 1)
+        RETURN 1
+    END
+    BEGIN TRANSACTION
+    DELETE FROM Sedinta_Dosar WHERE id_dosar = @id_dosar AND id_sedinta = @id_sedinta_old
+    DELETE FROM DosareAlocateComplet WHERE DosarId = @id_dosar
+    UPDATE Dosar SET id_departament = @id_departament, complet_responsabil = NULL, data_recomandata = NULL WHERE id_dosar = @id_dosar
+    INSERT INTO Department_Movement (id_dosar, numar_national, id_departament_sursa, id_departament_destinatie, id_institutie, data, note, id_personal)
+    SELECT @id_dosar, @numar_national, @sursa, @id_departament, id, GETDATE(), @motiv, @id_user FROM Institutie WHERE curenta = 1
+    INSERT INTO Dosar_Repartizare_Sedinta_Istoric (id_dosar, id_departament, previoushearing, mod_repartizare, id_personal, motiv, detalii, actiune)
+    VALUES (@id_dosar, @id_departament, CASE WHEN @id_sedinta_old > 0 THEN @id_sedinta_old END, 0, @id_user, @motiv,
+            N'Din secţia ' + (SELECT nume FROM Departament WHERE id_departament = @sursa), N'Repartizare pe secţie')
+    COMMIT TRANSACTION
+    RETURN 0
+END
+GO
+
+-- The department distribution of 011 is on (are_modul_repartizare_dosare_sectie = 1).
+IF NOT EXISTS (SELECT 1 FROM Master_Config WHERE nume_parametru = 'are_modul_repartizare_dosare_sectie')
+    INSERT INTO Master_Config (nume_parametru, tip_valoare, valoare_int, valoare_str, descriere)
+    VALUES ('are_modul_repartizare_dosare_sectie', 'int', 1, '1', N'Dosarele se pot repartiza pe secţii (1/0)')
+GO

@@ -19,6 +19,7 @@ Public Class ModificareRepartizareDosare
     Protected automat As Boolean
     Protected cmdx As CStoredProcSQL
     Protected sqlx As CSQL_sql
+    Protected WithEvents phCampuri As Global.System.Web.UI.WebControls.PlaceHolder
 
     Protected Overloads Overrides Sub OnInit(ByVal e As EventArgs)
         Me.components = New System.ComponentModel.Container
@@ -78,6 +79,7 @@ Public Class ModificareRepartizareDosare
             numar_dosar = GetParamValue("numar_dosar")
             motiv = GetParamValue("motiv")
             actiune1 = GetParamValue("actiune1")
+            phCampuri.SetRenderMethodDelegate(AddressOf ScrieCampuri)
 
             btnAutomat.Text = Resources.GlobalResources.Automat
             btnDistributeDepartment.Text = Resources.GlobalResources.Distribute_Department
@@ -200,6 +202,7 @@ Public Class ModificareRepartizareDosare
                 mpMessage.SuccesfulMessage = String.Format(Resources.GlobalResources.Dosar_distributed_to_section, cmdx.Param("departament_nume"), cmdx.Param("id_departament"))
 
                 GridDatabind()
+                gb.ApplyFilter()
             Catch ex As Exception
                 mpMessage.ErrorMessage = ex.Message
             End Try
@@ -214,6 +217,7 @@ Public Class ModificareRepartizareDosare
 
     Protected Sub btnReset_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReset.Click
         GridDatabind()
+        gb.ApplyFilter()
     End Sub
 
     Protected Sub btnEdit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnEdit.Click
@@ -255,6 +259,7 @@ Public Class ModificareRepartizareDosare
             motiv = ""
             id_sedinta_old = ""
             GridDatabind()
+            gb.ApplyFilter()
         Catch ex As Exception
             mpMessage.ErrorMessage = "Eroare la modificarea termenului." & "<br/>" & ex.Message
         End Try
@@ -285,6 +290,7 @@ Public Class ModificareRepartizareDosare
             btnAutomat.Visible = False
             btnDistributeDepartment.Visible = False
             GridDatabind()
+            gb.ApplyFilter()
         Catch ex As Exception
             mpMessage.ErrorMessage = ex.Message
         End Try
@@ -304,6 +310,18 @@ Public Class ModificareRepartizareDosare
         Catch ex As Exception
             mpMessage.ErrorMessage = ex.Message
         End Try
+    End Sub
+
+    ' The form's fields, written at phCampuri as the markup wrote them inline (the date, the calendar and the panels' list write into the response).
+    Private Sub ScrieCampuri(ByVal w As HtmlTextWriter, ByVal container As Control)
+        w.Write("<input type=""hidden"" name=""actiune"" /><input type=""hidden"" name=""id_dosar"" value=""" & Inloc(id_dosar) & """ /><input type=""hidden"" name=""id_sedinta_old"" value=""" & Inloc(id_sedinta_old) & """ />")
+        w.Write("<table><tr><td>Număr dosar</td><td><input type=""text"" name=""numar_dosar"" value=""" & Inloc(numar_dosar) & """ /></td><td rowspan=""5"">")
+        cal.Desenare("")
+        w.Write("</td></tr><tr><td>Data</td><td>") : sDate.Write("dt")
+        w.Write("</td></tr><tr><td>Complet</td><td>")
+        combo.FillCombo("id_complet", "SELECT id_complet, nume FROM v_Complet WHERE activ = 1 AND id_departament = " & CInt(Session("id_departament")) & " ORDER BY nume", id_complet, "onchange=""if (ore_complete[this.value]) this.form.ora.value = ore_complete[this.value];""")
+        w.Write("</td></tr><tr><td>Ora</td><td><input type=""text"" name=""ora"" value=""" & Inloc(ora) & """ /></td></tr>")
+        w.Write("<tr><td>Motiv</td><td><input type=""text"" name=""motiv"" value=""" & Inloc(motiv) & """ /></td></tr></table>")
     End Sub
 
 End Class

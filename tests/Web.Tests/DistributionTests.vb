@@ -139,4 +139,93 @@ Public Class DistributionTests
             Clean("142__/2/2099", "T14 A")
         End Try
     End Sub
+
+    <Fact>
+    Public Sub ClerkModifiesDeletesAndSendsAManualAssignment()
+        ' A dossier put on a hearing by hand is listed, found, loaded, moved to another panel's
+        ' day (its hearing is made), taken off it, and sent to another department; the reason is
+        ' required.
+        Dim b As Browser = LogIn("admin")
+        Dim day As Date = Date.Today.AddDays(6)
+        Try
+            Dim m1 As Long = Panel("T14 M1", 100), m2 As Long = Panel("T14 M2", 100)
+            Dim s As Long = Hearing(m1, 5)
+            Dim d As Long = Dossier("14301/2/2099", 1, 1)
+            Db.Exec("UPDATE Dosar SET automat = 0 WHERE id_dosar = " & d & " INSERT INTO Sedinta_Dosar (id_sedinta, id_dosar) VALUES (" & s & ", " & d & ")")
+            Dim noDate As String() = {"dt_z", "", "dt_l", "", "dt_a", ""}
+            Assert.Contains(">14301/2/2099</a>", b.Get("modificare_repartizare_dosare_new.aspx"))
+            b.Post("btnSearch", noDate.Concat({"actiune", "cauta", "numar_dosar", "14302/2/2099"}).ToArray())
+            Assert.DoesNotContain(">14301/2/2099</a>", b.Html)
+            Assert.Contains("name=""numar_dosar"" value=""14302/2/2099""", b.Html)
+            b.Post("btnSearch", noDate.Concat({"actiune", "cauta", "numar_dosar", "14301/2/2099"}).ToArray())
+            Assert.Contains(">14301/2/2099</a>", b.Html)
+            b.Get("modificare_repartizare_dosare_new.aspx?id_dosar=" & d & "&id_sedinta_old=" & s)
+            Assert.Contains("name=""numar_dosar"" value=""14301/2/2099""", b.Html)
+            Assert.Contains("name=""btnAutomat""", b.Html)
+            Dim move As String() = {"actiune", "modifica", "id_complet", CStr(m2), "dt_z", CStr(day.Day), "dt_l", CStr(day.Month), "dt_a", CStr(day.Year), "ora", "11:00"}
+            b.Post("btnEdit", move)
+            Assert.Contains("Datele completate in formular sunt incomplete sau incorecte.", b.Html)
+            b.Post("btnEdit", move.Concat({"motiv", "T14 mutat"}).ToArray())
+            Assert.Contains("Modificarea efectuată", b.Html)
+            Assert.Contains("A fost creată şedinţa completului din " & day.ToString("dd\/MM\/yyyy") & ".", b.Html)
+            Assert.Matches(">14301/2/2099</a></td><td>14301/2/2099</td><td>" & day.ToString("dd\.MM\.yyyy") & "</td><td>T14 M2</td>", b.Html)
+            Dim s2 As Long = CLng(Db.Scalar("SELECT id_sedinta FROM Sedinta_Dosar WHERE id_dosar = " & d))
+            Assert.Equal(m2, CLng(Db.Scalar("SELECT id_complet FROM Sedinta WHERE id_sedinta = " & s2)))
+            b.Get("modificare_repartizare_dosare_new.aspx?id_dosar=" & d & "&id_sedinta_old=" & s2)
+            b.Post("btnDelete", "actiune", "sterge", "motiv", "T14 şters")
+            Assert.Contains("Termenul a fost şters din baza de date.", b.Html)
+            Assert.DoesNotContain(">14301/2/2099</a>", b.Html)
+            Assert.Equal("T14 şters", Db.Scalar("SELECT motiv FROM Dosar_Repartizare_Sedinta_Istoric WHERE actiune = N'Ştergere' AND id_dosar = " & d))
+            Db.Exec("INSERT INTO Sedinta_Dosar (id_sedinta, id_dosar) VALUES (" & s & ", " & d & ")")
+            b.Get("modificare_repartizare_dosare_new.aspx?id_dosar=" & d & "&id_sedinta_old=" & s)
+            b.Post("btnDistributeDepartment", "motiv", "T14 secţie")
+            Assert.Contains("Dosarul a fost repartizat la secţia", b.Html)
+            Assert.NotEqual(1, CInt(Db.Scalar("SELECT id_departament FROM Dosar WHERE id_dosar = " & d)))
+            Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Sedinta_Dosar WHERE id_dosar = " & d)))
+            Dim d2 As Long = Dossier("14302/2/2099", 1, 1)
+            Db.Exec("UPDATE Dosar SET automat = 0 WHERE id_dosar = " & d2 & " INSERT INTO Sedinta_Dosar (id_sedinta, id_dosar) VALUES (" & s & ", " & d2 & ")")
+            b.Get("modificare_repartizare_dosare_new.aspx?id_dosar=" & d2 & "&id_sedinta_old=" & s)
+            b.Post("btnAutomat")
+            Assert.EndsWith("/dosar_repartizare.aspx?id_dosar=" & d2, b.Url)
+        Finally
+            Clean("143__/2/2099", "T14 M_")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub HistoryOfAssignmentsFiltersPrintsAndExports()
+        ' A dossier distributed to a hearing, then moved by hand to another: both changes are in
+        ' the history, the first flagged as changed later; the mode filters them, the export
+        ' downloads them as a spreadsheet.
+        Dim b As Browser = LogIn("admin")
+        Try
+            Dim c As Long = Panel("T14 I", 100)
+            Dim s1 As Long = Hearing(c, 4), s2 As Long = Hearing(c, 5)
+            Dim d As Long = Dossier("14401/2/2099", 1, 1)
+            Db.Exec("DECLARE @r varchar(100) EXEC DistributeDossier " & d & ", " & s1 & ", 1, 1 " &
+                    "EXEC Sedinta_Dosar_Complet_Modifica " & s1 & ", " & d & ", '" & Date.Today.AddDays(5).ToString("dd\/MM\/yyyy") & "', '09:00', " & c & ", 1, 1, 'T14 motiv', @r OUTPUT")
+            b.Get("istoric_repartizare_dosare.aspx")
+            Dim filter As String() = {"ddlDepartement", "1", "txbNumarNational", "14401/2/2099"}
+            b.Post("btnFilter", filter)
+            Assert.Matches("<td>14401/2/2099</td><td>Secţia I civilă</td><td>Repartizare automată</td>(<td>[^<]*</td>){7}<td>\*</td>", b.Html)
+            Assert.Matches("<td>14401/2/2099</td><td>Secţia I civilă</td><td>Modificare</td>(<td>[^<]*</td>){5}<td>T14 motiv</td>", b.Html)
+            b.Post("btnFilter", filter.Concat({"rblModRepartizare", "0"}).ToArray())
+            Assert.DoesNotContain("Repartizare automată", b.Html)
+            Assert.Contains("<td>Modificare</td>", b.Html)
+            b.Post("btnPrint")
+            Assert.DoesNotContain("name=""btnFilter""", b.Html)
+            Assert.Contains("<td>Modificare</td>", b.Html)
+            b.Post("btnBack")
+            b.Post("wcReportExport$btnSubmit", "OutputType", "radioXLS", "wcReportExport$txtTopLimit", "10")
+            Assert.Contains("filename=istoric_repartizare.xls", b.Headers("Content-Disposition"))
+            Assert.Contains("<td>Modificare</td>", b.Html)
+            b.Get("istoric_repartizare_dosare.aspx")
+            b.Post("btnFilter", filter)
+            b.Post("btnReset")
+            Assert.Contains("<input type=""text"" name=""txbNumarNational"" id=""txbNumarNational"" />", b.Html)
+            Assert.Contains("<option selected=""selected"" value=""0"">", b.Html)
+        Finally
+            Clean("144__/2/2099", "T14 I")
+        End Try
+    End Sub
 End Class
