@@ -449,3 +449,10 @@ BEGIN
     SET @iErrorCode = 0
 END
 GO
+
+-- The document editor (DocumentEditView): a document's stored file, and the template of its
+-- type a document without one starts from (a path under the site root).
+CREATE VIEW v_DocumentContents AS SELECT id_document, DocumentContent FROM Document
+GO
+UPDATE N_TipDocument SET cale_fisier = 'Templates\Document.doc' WHERE id IN (1, 2)
+GO

@@ -168,7 +168,7 @@ Partial Public Class PageBase
         cmd_dosar = Nothing
 
         ' Page specific Document security
-        If security_user_is_authorised AndAlso GetParamValueAsLong("id_document") <> 0 AndAlso pagina_curenta_temp = "document_editare_afisare_doc.aspx" Then
+        If security_user_is_authorised AndAlso GetParamValueAsLong("id_document") <> 0 AndAlso pagina_curenta_temp = "DocumentEditView.aspx" Then
             Dim user_is_authorised_preview As Boolean = False
             Dim user_is_authorised_edit As Boolean = False
             Dim preview As Boolean = IIf(GetParamValue("preview") = "1", True, False)

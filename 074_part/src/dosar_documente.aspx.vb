@@ -1379,7 +1379,7 @@ Partial Class _contents_dossiers_dosar_documente
                         btnedit1.Attributes.Add("class", "but")
                         btnedit1.InnerText = "Editare"
                         btnedit1.Attributes.Add("onclick", _
-                                                String.Format("javascript:document.location='document_editare_afisare_doc.aspx?id_document={0}&id_dosar={1}&id_parte={2}&asp_finalizare=document_print_preview.aspx&return_to_page=dosar_sedinta_rezultat.aspx&id_user={3}&id_sedinta={4}';return false;", _
+                                                String.Format("javascript:document.location='DocumentEditView.aspx?id_document={0}&id_dosar={1}&id_parte={2}&asp_finalizare=document_print_preview.aspx&return_to_page=dosar_sedinta_rezultat.aspx&id_user={3}&id_sedinta={4}';return false;", _
                                                               r.Item("id_document"), r.Item("id_dosar"), id_parte, Session("id_user"), r.Item("SedintaID")))
                         phButtons.Controls.Add(btnedit1)
                     End If
@@ -1389,7 +1389,7 @@ Partial Class _contents_dossiers_dosar_documente
                 btnprev.Attributes.Add("class", "but")
                 btnprev.InnerText = "Vizualizare"
                 btnprev.Attributes.Add("onclick", _
-                                        String.Format("javascript:document.location='document_editare_afisare_doc.aspx?preview=1&id_document={0}&id_dosar={1}&return_to_page=dosar_sedinta_rezultat.aspx&id_user={2}&id_sedinta={3}';return false;", _
+                                        String.Format("javascript:document.location='DocumentEditView.aspx?preview=1&id_document={0}&id_dosar={1}&return_to_page=dosar_sedinta_rezultat.aspx&id_user={2}&id_sedinta={3}';return false;", _
                                                       r.Item("id_document"), r.Item("id_dosar"), Session("id_user"), r.Item("SedintaID")))
                 phButtons.Controls.Add(btnprev)
             End If

@@ -981,10 +981,10 @@ Public Class DosarSedintaRezultat
             Dim btnDelete As Button = DirectCast(e.Row.FindControl("btnDelete"), Button)
 
             If btnModify IsNot Nothing Then
-                btnModify.Attributes.Add("onclick", String.Format("javascript:document.location='document_editare_afisare_doc.aspx?id_dosar={0}&id_sedinta={1}&id_document={2}&asp_finalizare=document_print_preview.asp&return_to_page=dosar_sedinta_rezultat.aspx&id_user={3}';", id.Item("id_dosar"), id.Item("id_sedinta"), id.Item("id_document"), Session("id_user")))
+                btnModify.Attributes.Add("onclick", String.Format("javascript:document.location='DocumentEditView.aspx?id_dosar={0}&id_sedinta={1}&id_document={2}&asp_finalizare=document_print_preview.asp&return_to_page=dosar_sedinta_rezultat.aspx&id_user={3}';", id.Item("id_dosar"), id.Item("id_sedinta"), id.Item("id_document"), Session("id_user")))
             End If
             If btnShow IsNot Nothing Then
-                btnShow.Attributes.Add("onclick", String.Format("javascript:document.location='document_editare_afisare_doc.aspx?preview=1&id_dosar={0}&id_sedinta={1}&id_document={2}&id_user={3}&return_to_page=dosar_sedinta_rezultat.aspx';", id.Item("id_dosar"), id.Item("id_sedinta"), id.Item("id_document"), Session("id_user")))
+                btnShow.Attributes.Add("onclick", String.Format("javascript:document.location='DocumentEditView.aspx?preview=1&id_dosar={0}&id_sedinta={1}&id_document={2}&id_user={3}&return_to_page=dosar_sedinta_rezultat.aspx';", id.Item("id_dosar"), id.Item("id_sedinta"), id.Item("id_document"), Session("id_user")))
             End If
 
             If btnDelete IsNot Nothing Then

@@ -304,4 +304,31 @@ Public Class HearingsTests
             DropDossiers(1150, 1150)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub DocumentOpensFromItsFileOrItsTypesTemplate()
+        ' A drafted document comes back as stored; one not drafted yet starts from its type's
+        ' template. The clerk drafts the first: another user may preview it, not edit it.
+        Dim d As String = NewHearing(1160, 0)(0).ToString()
+        Db.Exec("INSERT INTO Document (id_dosar, id_tipdocument, numar_full, DocumentContent, id_personal_redactare) SELECT " & d & ", 1, 'E-1160', 0x0102030405, id_personal FROM Personal WHERE utilizator = 'grefier' " &
+                "INSERT INTO Document (id_dosar, id_tipdocument, numar_full) VALUES (" & d & ", 2, 'E-1161')")
+        Dim drafted As String = Db.Scalar("SELECT id_document FROM Document WHERE numar_full = 'E-1160'").ToString()
+        Dim blank As String = Db.Scalar("SELECT id_document FROM Document WHERE numar_full = 'E-1161'").ToString()
+        Try
+            Dim b As Browser = LogIn("grefier")
+            Dim url As String = "DocumentEditView.aspx?id_dosar=" & d & "&id_user=" & Db.Scalar("SELECT id_personal FROM Personal WHERE utilizator = 'grefier'").ToString() & "&id_document="
+            b.Get(url & drafted)
+            Assert.Equal(New Byte() {1, 2, 3, 4, 5}, b.Bytes)
+            Assert.Equal("application/msword", b.Headers("Content-Type"))
+            b.Get(url & blank)
+            Assert.StartsWith("{\rtf1", b.Html)
+            b = LogIn("admin")
+            b.Get(url & drafted)
+            Assert.Contains("Nu aveţi permisiuni de acces în interfaţa curentă", b.Html)
+            b.Get(url & drafted & "&preview=1")
+            Assert.Equal(New Byte() {1, 2, 3, 4, 5}, b.Bytes)
+        Finally
+            DropDossiers(1160, 1160)
+        End Try
+    End Sub
 End Class
