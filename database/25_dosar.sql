@@ -167,7 +167,7 @@ SELECT d.id_dosar, d.numar, d.numar_chr, d.numar_national, d.data, d.id_departam
        d.id_tipcategoriecaz, d.id_tipstadiuprocesual, s.nume AS tipstadiuprocesual, s.nume AS tipstadiuprocesualobiectdosar,
        d.id_tipobiectdosar, o.denumire AS tipobiectdosar, d.obiect, d.obiectdosar, d.minori_arestati, d.texte_lege,
        d.continut_sesizare, d.cuvinte_cheie, d.id_tipdecizie_finala, d.data_solutionare, d.automat, d.confidential,
-       d.creator, d.DossierIsVisible
+       d.creator, d.DossierIsVisible, d.data_initiala
 FROM Dosar d
 INNER JOIN Departament dep ON dep.id_departament = d.id_departament
 LEFT OUTER JOIN N_TipStadiuProcesual s ON s.id = d.id_tipstadiuprocesual
@@ -179,7 +179,8 @@ GO
 -- gives the next national number of the dossier's year (number/court/year); a given number must
 -- be new. The main object goes to Dosar_Obiect, the starting document (@id_tipdocument) with its
 -- outside flow to Document and Document_Flux_Extern, the dossier at the source court
--- (@nr_dosar_src) to Dosar_Inclus. RETURN 0; errors the user must read are raised as 50001.
+-- (@nr_dosar_src) to Dosar_Inclus; its complexity and term follow its objects' types. RETURN 0;
+-- errors the user must read are raised as 50001.
 CREATE PROCEDURE Dosar_Adauga
     @id_departament int OUTPUT,
     @data_dosar varchar(20),
@@ -297,6 +298,7 @@ BEGIN
         WHERE CHARINDEX(',' + numar_national + ',', ',' + @IdenticalDossiers + ',') > 0
     IF @numar_national_versionare IS NOT NULL
         INSERT INTO Dosar_Associated (numar_national, ParentNumarNational) VALUES (@numar_unic_caz_out, @numar_national_versionare)
+    EXEC Dossier_Complexity_Update @id_dosar
     RETURN 0
 END
 GO
@@ -322,6 +324,7 @@ BEGIN
     IF EXISTS (SELECT 1 FROM Dosar_Obiect WHERE id_dosar = @id_dosar AND id_tipobiectdosar = @id_tipobiectdosar) RETURN 3
     INSERT INTO Dosar_Obiect (id_dosar, id_tipobiectdosar, obiectdosar, principal, obiectdosarart13cp, family_violence)
     VALUES (@id_dosar, @id_tipobiectdosar, @obiectdosar, 0, @obiectdosarart13cp, @family_violence)
+    EXEC Dossier_Complexity_Update @id_dosar
     RETURN 0
 END
 GO
@@ -351,4 +354,385 @@ INSERT INTO Master_Config (nume_parametru, tip_valoare, valoare_int, valoare_str
 ('id_dep_ril', 'int', 0, '0', N'Secţia recursurilor în interesul legii (doar la instanţa supremă)'),
 ('id_stadiu_ril', 'int', 0, '0', N'Stadiul procesual al recursurilor în interesul legii (doar la instanţa supremă)'),
 ('departamente_sesizare_prealabila', 'varchar', NULL, '', N'Secţiile care pot fi sesizate (id-uri despărţite prin virgulă)')
+GO
+
+-- Keeps a dossier's complexity (the sum of its objects' types' complexity) and, when it has none,
+-- the distribution term of its main object's type. RETURN 0.
+CREATE PROCEDURE Dossier_Complexity_Update
+    @id_dosar bigint
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE Dosar SET complexitate = (SELECT SUM(ISNULL(t.complexitate, 0)) FROM Dosar_Obiect o
+                                     INNER JOIN N_TipObiectDosar t ON t.id_tipobiectdosar = o.id_tipobiectdosar
+                                     WHERE o.id_dosar = @id_dosar),
+                     id_tiptermen = ISNULL(id_tiptermen, (SELECT t.id_tiptermen FROM N_TipObiectDosar t
+                                                         WHERE t.id_tipobiectdosar = Dosar.id_tipobiectdosar))
+    WHERE id_dosar = @id_dosar
+    RETURN 0
+END
+GO
+
+-- Modifies a dossier's general data and its main object. @data and @data_initiala come as the
+-- page's culture writes a date: dd.mm.yyyy [hh:mi:ss], or mm/dd/yyyy; '' leaves no date.
+-- RETURN 0; 1 when the dossier does not exist.
+CREATE PROCEDURE Dosar_Modifica
+    @id bigint,
+    @id_departament int,
+    @numar int,
+    @numar_chr varchar(25),
+    @data varchar(30),
+    @data_initiala varchar(30),
+    @id_stadiu_procesual int,
+    @id_categorie_caz int,
+    @confidential bit,
+    @minori_arestati varchar(20),
+    @id_tipobiect int,
+    @obiectdosar nvarchar(500),
+    @id_user int,
+    @obiectdosarart13cp bit,
+    @DossierIsVisible bit,
+    @CrimeObjects bit,
+    @CrimeObjectsText nvarchar(1000),
+    @id_tipstadiuprocesual2 int,
+    @family_violence bit,
+    @ArchivingDate datetime,
+    @StatisticalComplete bit,
+    @DBArchiveName varchar(200),
+    @NumberOfParties smallint,
+    @NumberOfComponents smallint,
+    @judecator_responsabil int,
+    @acte_prealabile_finalizate bit,
+    @texte_lege nvarchar(500),
+    @continut_sesizare nvarchar(1000),
+    @cuvinte_cheie nvarchar(500),
+    @id_departs varchar(50),
+    @procedura_filtru_finalizate bit,
+    @camera_preliminara_finalizate bit,
+    @rejudecare_ncpp bit,
+    @alte_persoane_alertabile varchar(1000)
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF NOT EXISTS (SELECT 1 FROM Dosar WHERE id_dosar = @id) RETURN 1
+    DECLARE @d datetime, @di datetime
+    IF ISNULL(@data, '') <> ''
+        SET @d = CASE WHEN CHARINDEX('.', @data) > 0 THEN CONVERT(datetime, @data, 104) ELSE CONVERT(datetime, @data, 101) END
+    IF ISNULL(@data_initiala, '') <> ''
+        SET @di = CASE WHEN CHARINDEX('.', @data_initiala) > 0 THEN CONVERT(datetime, @data_initiala, 104) ELSE CONVERT(datetime, @data_initiala, 101) END
+    UPDATE Dosar SET id_departament = @id_departament, numar = ISNULL(@numar, numar), numar_chr = @numar_chr, data = @d,
+        data_initiala = @di, id_tipstadiuprocesual = @id_stadiu_procesual, id_tipcategoriecaz = @id_categorie_caz,
+        confidential = ISNULL(@confidential, 0), minori_arestati = @minori_arestati, id_tipobiectdosar = @id_tipobiect,
+        obiectdosar = @obiectdosar, obiectdosarart13cp = @obiectdosarart13cp, DossierIsVisible = ISNULL(@DossierIsVisible, 1),
+        CrimeObjects = ISNULL(@CrimeObjects, 0), CrimeObjectsText = @CrimeObjectsText, id_tipstadiuprocesual2 = @id_tipstadiuprocesual2,
+        family_violence = @family_violence, ArchivingDate = @ArchivingDate, StatisticalComplete = ISNULL(@StatisticalComplete, 0),
+        NumberOfParties = @NumberOfParties, NumberOfComponents = @NumberOfComponents, judecator_responsabil = NULLIF(@judecator_responsabil, 0),
+        acte_prealabile_finalizate = ISNULL(@acte_prealabile_finalizate, 0), texte_lege = @texte_lege,
+        continut_sesizare = @continut_sesizare, cuvinte_cheie = @cuvinte_cheie, id_departamente = @id_departs,
+        procedura_filtru_finalizate = ISNULL(@procedura_filtru_finalizate, 0),
+        camera_preliminara_finalizate = ISNULL(@camera_preliminara_finalizate, 0), rejudecare_ncpp = @rejudecare_ncpp,
+        alte_persoane_alertabile = @alte_persoane_alertabile
+    WHERE id_dosar = @id
+    IF EXISTS (SELECT 1 FROM Dosar_Obiect WHERE id_dosar = @id AND principal = 1)
+        UPDATE Dosar_Obiect SET id_tipobiectdosar = @id_tipobiect, obiectdosar = @obiectdosar,
+            obiectdosarart13cp = @obiectdosarart13cp, family_violence = @family_violence
+        WHERE id_dosar = @id AND principal = 1
+    ELSE IF @id_tipobiect IS NOT NULL
+        INSERT INTO Dosar_Obiect (id_dosar, id_tipobiectdosar, obiectdosar, principal, obiectdosarart13cp, family_violence)
+        VALUES (@id, @id_tipobiect, @obiectdosar, 1, @obiectdosarart13cp, @family_violence)
+    RETURN 0
+END
+GO
+
+-- Modifies a secondary object of a dossier. RETURN 0; 1 when it is not a secondary object of the
+-- dossier, 3 when the dossier has another object of the new type.
+CREATE PROCEDURE Dosar_Obiect_Modifica
+    @id_dosar_obiect bigint,
+    @id_dosar bigint,
+    @id_tipobiectdosar int,
+    @obiectdosar nvarchar(500) = NULL,
+    @obiectdosarart13cp bit = NULL,
+    @family_violence bit = NULL,
+    @userID int = NULL,
+    @ip varchar(50) = NULL
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF NOT EXISTS (SELECT 1 FROM Dosar_Obiect WHERE id_dosar_obiect = @id_dosar_obiect AND id_dosar = @id_dosar AND principal = 0) RETURN 1
+    IF EXISTS (SELECT 1 FROM Dosar_Obiect WHERE id_dosar = @id_dosar AND id_tipobiectdosar = @id_tipobiectdosar AND id_dosar_obiect <> @id_dosar_obiect) RETURN 3
+    UPDATE Dosar_Obiect SET id_tipobiectdosar = @id_tipobiectdosar, obiectdosar = @obiectdosar,
+        obiectdosarart13cp = @obiectdosarart13cp, family_violence = @family_violence
+    WHERE id_dosar_obiect = @id_dosar_obiect
+    EXEC Dossier_Complexity_Update @id_dosar
+    RETURN 0
+END
+GO
+
+-- Deletes a secondary object of a dossier and logs it (with the dossier's complexity before and
+-- after) in SecondaryObjectsDeletionLog. RETURN 0; 1 when it is not a secondary object of the dossier.
+CREATE PROCEDURE Dosar_Obiect_Sterge
+    @id_dosar_obiect bigint,
+    @id_dosar bigint,
+    @userID int = NULL,
+    @ip varchar(50) = NULL
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @tip int, @inainte int, @dupa int
+    SELECT @tip = id_tipobiectdosar FROM Dosar_Obiect WHERE id_dosar_obiect = @id_dosar_obiect AND id_dosar = @id_dosar AND principal = 0
+    IF @tip IS NULL RETURN 1
+    SELECT @inainte = complexitate FROM Dosar WHERE id_dosar = @id_dosar
+    DELETE FROM Dosar_Obiect WHERE id_dosar_obiect = @id_dosar_obiect
+    EXEC Dossier_Complexity_Update @id_dosar
+    SELECT @dupa = complexitate FROM Dosar WHERE id_dosar = @id_dosar
+    INSERT INTO SecondaryObjectsDeletionLog (DossierId, TipObiectDosar, ComplexityOfDossierBefore, ComplexityOfDossierAfter, userID, userName, ip)
+    SELECT @id_dosar, @tip, @inainte, @dupa, @userID, nume + ' ' + prenume, @ip FROM Personal WHERE id_personal = @userID
+    RETURN 0
+END
+GO
+
+-- The deleted dossiers: who deleted them, when and why (@action: D a deletion from its page).
+CREATE TABLE Dosar_Sters (
+    id bigint IDENTITY(1,1) PRIMARY KEY,
+    id_dosar bigint NOT NULL,
+    numar_national varchar(25) NULL,
+    id_departament int NULL,
+    id_user int NULL,
+    motiv nvarchar(500) NULL,
+    actiune varchar(10) NULL,
+    data datetime NOT NULL DEFAULT GETDATE()
+)
+GO
+-- Deletes a dossier with its objects, documents, parties, movements and the other data the page
+-- warns of; its national number stays used in the register. A dossier put on a hearing is not
+-- deleted (the message starts with "Detalii:", which the page shows). RETURN 0; 1 when it does not exist.
+CREATE PROCEDURE Dosar_Sterge
+    @id_dosar bigint,
+    @id_user int,
+    @reasonForDeletion nvarchar(500),
+    @action varchar(10)
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF NOT EXISTS (SELECT 1 FROM Dosar WHERE id_dosar = @id_dosar) RETURN 1
+    IF EXISTS (SELECT 1 FROM Sedinta_Dosar WHERE id_dosar = @id_dosar)
+    BEGIN
+        RAISERROR (N'Detalii: dosarul are termene de judecată; nu poate fi şters.', 16, 1)
+        RETURN 2
+    END
+    BEGIN TRANSACTION
+    INSERT INTO Dosar_Sters (id_dosar, numar_national, id_departament, id_user, motiv, actiune)
+    SELECT id_dosar, numar_national, id_departament, @id_user, @reasonForDeletion, @action FROM Dosar WHERE id_dosar = @id_dosar
+    DELETE FROM Attachment WHERE DocumentId IN (SELECT id_document FROM Document WHERE id_dosar = @id_dosar)
+    DELETE FROM Document_Flux_Extern WHERE id_document IN (SELECT id_document FROM Document WHERE id_dosar = @id_dosar)
+    DELETE FROM Document WHERE id_dosar = @id_dosar
+    DELETE FROM Adresa WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar = @id_dosar)
+    DELETE FROM Parte_Detalii WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar = @id_dosar)
+    DELETE FROM Participant WHERE id_dosar = @id_dosar
+    DELETE FROM Parte WHERE id_dosar = @id_dosar
+    DELETE FROM Dosar_Obiect WHERE id_dosar = @id_dosar
+    DELETE FROM Dosar_Inclus WHERE id_dosar = @id_dosar
+    DELETE FROM Department_Movement WHERE id_dosar = @id_dosar
+    DELETE FROM ComunicarePrealabila WHERE id_dosar = @id_dosar
+    DELETE FROM Dosar_Associated WHERE numar_national = (SELECT numar_national FROM Dosar WHERE id_dosar = @id_dosar)
+    UPDATE Dosar_Registru_Unic SET id_dosar = NULL WHERE id_dosar = @id_dosar
+    DELETE FROM Dosar WHERE id_dosar = @id_dosar
+    COMMIT TRANSACTION
+    RETURN 0
+END
+GO
+
+-- The versions of a dossier: a transfer or a re-registration makes a new dossier (id_dosar_dst)
+-- from another (id_dosar_src); all the versions keep the national number of the first one.
+CREATE TABLE Version_History (
+    id_version_history bigint IDENTITY(1,1) PRIMARY KEY,
+    national_no_firstversion varchar(25) NOT NULL,
+    id_dosar_src bigint NULL,
+    id_dosar_dst bigint NULL,
+    numar_national varchar(25) NULL,
+    DateOfMovement datetime NOT NULL DEFAULT GETDATE(),
+    TypeOfMovement nvarchar(100) NULL,
+    Actiune nvarchar(200) NULL,
+    action_type int NULL,
+    id_departament_sursa int NULL,
+    id_departament_destinatie int NULL,
+    id_institutie int NULL,
+    id_institutie_sursa int NULL,
+    id_institutie_destinatie int NULL
+)
+GO
+CREATE VIEW v_VersionHistory AS
+SELECT v.id_version_history, v.national_no_firstversion, v.id_dosar_src, v.id_dosar_dst, v.numar_national AS NumarNational,
+       v.id_dosar_dst AS DossierID, v.DateOfMovement, v.TypeOfMovement, v.Actiune, v.action_type,
+       v.id_departament_sursa, ds.nume AS departament_sursa, v.id_departament_destinatie, dd.nume AS departament_destinatie,
+       v.id_institutie, i.nume AS institutie, v.id_institutie_sursa, isr.nume AS institutie_sursa,
+       v.id_institutie_destinatie, idst.nume AS institutie_destinatie
+FROM Version_History v
+LEFT OUTER JOIN Departament ds ON ds.id_departament = v.id_departament_sursa
+LEFT OUTER JOIN Departament dd ON dd.id_departament = v.id_departament_destinatie
+LEFT OUTER JOIN Institutie i ON i.id = v.id_institutie
+LEFT OUTER JOIN Institutie isr ON isr.id = v.id_institutie_sursa
+LEFT OUTER JOIN Institutie idst ON idst.id = v.id_institutie_destinatie
+GO
+
+-- Archives a dossier: copies it, its objects, the dossiers it holds, its documents and associated
+-- dossiers into the archive database @BD_Archive and notes the archiving date on it. Anyone may
+-- take it out again (Arhiva_Sterge) for @perioada_arhivare years (0: permanent archiving).
+-- RETURN 0; an archived dossier raises an error.
+CREATE PROCEDURE Arhiva_Adauga
+    @id_dosar bigint,
+    @perioada_arhivare int,
+    @BD_Archive varchar(200)
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @acum datetime, @sql nvarchar(4000)
+    IF NOT EXISTS (SELECT 1 FROM Dosar WHERE id_dosar = @id_dosar) RETURN 1
+    IF EXISTS (SELECT 1 FROM Dosar WHERE id_dosar = @id_dosar AND ArchivingDate IS NOT NULL)
+    BEGIN
+        RAISERROR (N'Dosarul este deja arhivat.', 16, 1)
+        RETURN 2
+    END
+    SET XACT_ABORT ON
+    SET @acum = GETDATE()
+    SET @sql = N'INSERT INTO ' + @BD_Archive + N'.dbo.Arhiva_Dosar (id_dosar, numar, numar_chr, numar_national, data, data_initiala, '
+        + N'id_departament, DepartamentNume, id_tipcategoriecaz, id_tipstadiuprocesual, tipstadiuprocesual, id_tipobiectdosar, tipobiectdosar, '
+        + N'obiect, obiectdosar, minori_arestati, id_tipdecizie_finala, data_solutionare, texte_lege, continut_sesizare, cuvinte_cheie, '
+        + N'ArchivingDate, perioada_arhivare) '
+        + N'SELECT id_dosar, numar, numar_chr, numar_national, data, data_initiala, id_departament, DepartamentNume, id_tipcategoriecaz, '
+        + N'id_tipstadiuprocesual, tipstadiuprocesual, id_tipobiectdosar, tipobiectdosar, obiect, obiectdosar, minori_arestati, '
+        + N'id_tipdecizie_finala, data_solutionare, texte_lege, continut_sesizare, cuvinte_cheie, @acum, @perioada '
+        + N'FROM v_Dosar_Creare WHERE id_dosar = @id; '
+        + N'INSERT INTO ' + @BD_Archive + N'.dbo.Arhiva_Dosar_Obiect (id_dosar_obiect, id_dosar, id_tipobiectdosar, denumire, obiectdosar, principal) '
+        + N'SELECT id_dosar_obiect, id_dosar, id_tipobiectdosar, denumire, obiectdosar, principal FROM v_Dosar_Obiect WHERE id_dosar = @id; '
+        + N'INSERT INTO ' + @BD_Archive + N'.dbo.Arhiva_Dosar_Inclus (id_dosar_inclus, id_dosar, numar, data, id_institutie) '
+        + N'SELECT id_dosar_inclus, id_dosar, numar, data, id_institutie FROM Dosar_Inclus WHERE id_dosar = @id; '
+        + N'INSERT INTO ' + @BD_Archive + N'.dbo.Arhiva_Document (id_document, id_dosar, id_tipdocument, numar, numar_full, data, genereaza_dosar, '
+        + N'id_institutie, denumire) SELECT d.id_document, d.id_dosar, d.id_tipdocument, d.numar, d.numar_full, d.data, d.genereaza_dosar, '
+        + N'f.id_institutie, f.denumire FROM Document d LEFT OUTER JOIN Document_Flux_Extern f ON f.id_document = d.id_document WHERE d.id_dosar = @id; '
+        + N'INSERT INTO ' + @BD_Archive + N'.dbo.Arhiva_Dosar_Associated (numar_national, ParentNumarNational, Identical) '
+        + N'SELECT a.numar_national, a.ParentNumarNational, a.Identical FROM Dosar_Associated a INNER JOIN Dosar d ON d.numar_national = a.numar_national '
+        + N'WHERE d.id_dosar = @id'
+    BEGIN TRANSACTION
+    EXEC sp_executesql @sql, N'@id bigint, @acum datetime, @perioada int', @id = @id_dosar, @acum = @acum, @perioada = @perioada_arhivare
+    UPDATE Dosar SET ArchivingDate = @acum WHERE id_dosar = @id_dosar
+    COMMIT TRANSACTION
+    RETURN 0
+END
+GO
+
+-- Takes a dossier out of the archive: the copy made at @ArchivingDate. RETURN 0.
+CREATE PROCEDURE Arhiva_Sterge
+    @id_dosar bigint,
+    @ArchivingDate datetime
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM ecris_cdms_arhiva.dbo.Arhiva_Dosar_Obiect WHERE id_dosar = @id_dosar
+    DELETE FROM ecris_cdms_arhiva.dbo.Arhiva_Dosar_Inclus WHERE id_dosar = @id_dosar
+    DELETE FROM ecris_cdms_arhiva.dbo.Arhiva_Document WHERE id_dosar = @id_dosar
+    DELETE FROM ecris_cdms_arhiva.dbo.Arhiva_Dosar_Associated
+    WHERE numar_national IN (SELECT numar_national FROM ecris_cdms_arhiva.dbo.Arhiva_Dosar WHERE id_dosar = @id_dosar)
+    DELETE FROM ecris_cdms_arhiva.dbo.Arhiva_Dosar WHERE id_dosar = @id_dosar AND ArchivingDate = @ArchivingDate
+    UPDATE Dosar SET ArchivingDate = NULL WHERE id_dosar = @id_dosar
+    RETURN 0
+END
+GO
+
+-- The archive database (ConnectionStringArchive, appSetting DBArchiveName): the archived dossiers
+-- as the search shows them, their objects, the dossiers they hold, their documents with the
+-- document's source, and their associated dossiers; the views the search reads in archive mode.
+USE ecris_cdms_arhiva
+GO
+CREATE TABLE Arhiva_Dosar (
+    id_dosar bigint NOT NULL PRIMARY KEY,
+    numar int NULL,
+    numar_chr varchar(25) NULL,
+    numar_national varchar(25) NULL,
+    data datetime NULL,
+    data_initiala datetime NULL,
+    id_departament int NOT NULL,
+    DepartamentNume nvarchar(200) NULL,
+    id_tipcategoriecaz int NULL,
+    id_tipstadiuprocesual int NULL,
+    tipstadiuprocesual nvarchar(100) NULL,
+    id_tipobiectdosar int NULL,
+    tipobiectdosar nvarchar(300) NULL,
+    obiect nvarchar(500) NULL,
+    obiectdosar nvarchar(500) NULL,
+    minori_arestati varchar(20) NULL,
+    id_tipdecizie_finala int NULL,
+    data_solutionare datetime NULL,
+    texte_lege nvarchar(500) NULL,
+    continut_sesizare nvarchar(1000) NULL,
+    cuvinte_cheie nvarchar(500) NULL,
+    ArchivingDate datetime NOT NULL,
+    perioada_arhivare int NULL
+)
+GO
+CREATE VIEW v_Arhiva_Dosar AS
+SELECT id_dosar, numar, numar_chr, numar_national, data, data_initiala, id_departament, id_tipcategoriecaz, id_tipstadiuprocesual,
+       id_tipobiectdosar, obiect, obiectdosar, minori_arestati, id_tipdecizie_finala, data_solutionare, ArchivingDate, perioada_arhivare
+FROM Arhiva_Dosar
+GO
+CREATE VIEW v_Arhiva_Dosar_Cautare AS
+SELECT id_dosar, numar, numar_chr, numar_national, data, id_departament, DepartamentNume, id_tipcategoriecaz, id_tipstadiuprocesual,
+       tipstadiuprocesual, tipstadiuprocesual AS tipstadiuprocesualobiectdosar, id_tipobiectdosar, tipobiectdosar, obiect, obiectdosar,
+       minori_arestati, texte_lege, continut_sesizare, cuvinte_cheie, id_tipdecizie_finala, data_solutionare, ArchivingDate
+FROM Arhiva_Dosar
+GO
+CREATE TABLE Arhiva_Dosar_Obiect (
+    id_dosar_obiect bigint NOT NULL PRIMARY KEY,
+    id_dosar bigint NOT NULL,
+    id_tipobiectdosar int NOT NULL,
+    denumire nvarchar(300) NULL,
+    obiectdosar nvarchar(500) NULL,
+    principal bit NOT NULL DEFAULT 0
+)
+GO
+CREATE VIEW v_Arhiva_Dosar_Obiect AS
+SELECT id_dosar_obiect, id_dosar, id_tipobiectdosar, denumire, obiectdosar, principal FROM Arhiva_Dosar_Obiect
+GO
+CREATE TABLE Arhiva_Dosar_Inclus (
+    id_dosar_inclus bigint NOT NULL PRIMARY KEY,
+    id_dosar bigint NOT NULL,
+    numar varchar(50) NULL,
+    data datetime NULL,
+    id_institutie int NULL
+)
+GO
+CREATE VIEW v_Arhiva_Dosar_Inclus AS SELECT id_dosar_inclus, id_dosar, numar, data, id_institutie FROM Arhiva_Dosar_Inclus
+GO
+CREATE TABLE Arhiva_Document (
+    id_document bigint NOT NULL PRIMARY KEY,
+    id_dosar bigint NOT NULL,
+    id_tipdocument int NOT NULL,
+    numar varchar(50) NULL,
+    numar_full varchar(100) NULL,
+    data datetime NULL,
+    genereaza_dosar bit NOT NULL DEFAULT 0,
+    id_institutie int NULL,
+    denumire nvarchar(200) NULL
+)
+GO
+CREATE VIEW v_Arhiva_Document AS
+SELECT id_document, id_dosar, id_tipdocument, numar, numar_full, data, genereaza_dosar FROM Arhiva_Document
+GO
+CREATE VIEW v_Arhiva_Document_Document_Flux_Extern AS
+SELECT id_document, id_dosar, id_tipdocument, numar, data, genereaza_dosar, id_institutie, denumire
+FROM Arhiva_Document WHERE id_institutie IS NOT NULL OR denumire IS NOT NULL
+GO
+CREATE TABLE Arhiva_Dosar_Associated (
+    id bigint IDENTITY(1,1) PRIMARY KEY,
+    numar_national varchar(25) NOT NULL,
+    ParentNumarNational varchar(25) NOT NULL,
+    Identical bit NOT NULL DEFAULT 0
+)
+GO
+CREATE VIEW v_Arhiva_Dosar_Associated AS
+SELECT id, numar_national, ParentNumarNational, Identical FROM Arhiva_Dosar_Associated
+GO
+-- The object types, for the search of archived dossiers by their objects' names.
+CREATE VIEW N_TipObiectDosar AS
+SELECT id_tipobiectdosar, denumire, id_tipcategoriecaz, activ FROM ecris_cdms_2007.dbo.N_TipObiectDosar
 GO

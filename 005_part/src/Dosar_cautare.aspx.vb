@@ -494,7 +494,7 @@ Partial Class DosarCautare
                 temp = temp & " obiect LIKE '%" & InlocSQL(obiect) & "%' OR obiectdosar LIKE '%" & InlocSQL(obiect) & "%' OR T.denumire LIKE '%" & InlocSQL(obiect) & "%' "
             End If
             If Len(Trim(temp)) > 0 Then
-                Filtru = Filtru & " AND id_dosar IN (SELECT id_dosar FROM v_Dosar AS D WITH (NOLOCK) LEFT OUTER JOIN N_TipObiectDosar AS T ON D.id_tipobiectdosar = T.id_tipobiectdosar WHERE " & temp & ")"
+                Filtru = Filtru & " AND id_dosar IN (SELECT id_dosar FROM [v_Dosar] AS D WITH (NOLOCK) LEFT OUTER JOIN N_TipObiectDosar AS T ON D.id_tipobiectdosar = T.id_tipobiectdosar WHERE " & temp & ")"
             End If
         Else
             nume_oc = ""

@@ -45,6 +45,7 @@ Partial Public Class DosarInfoGenerale
 #Region "Page Load"
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Utilities.ResetLabels(Me)
+        phDataDosar.SetRenderMethodDelegate(AddressOf ScrieDataDosar)
 
         'btnStergeDossar
         btnStergeDossar.Text = Resources.GlobalResources.dosar_info_generale_btn_sterge_Text
@@ -114,14 +115,14 @@ Partial Public Class DosarInfoGenerale
 
     End Sub
 
-    Private Sub CheckStatusObject()
-        If Not IsNothing(_dossierObjectPrimary) Then
+    Private Sub CheckStatusObject(ByVal obiect As DossierObject, ByVal lblInactiveObject As Label)
+        If Not IsNothing(obiect) Then
             Dim masterController As New NationalNomenclatureController
             Dim tip As NationalNomenclature.N_TipObiectDosar
-            tip = masterController.Get_N_TipObiectDosarById(_dossierObjectPrimary.Id_tipobiectdosar)
+            tip = masterController.Get_N_TipObiectDosarById(obiect.Id_tipobiectdosar)
             If tip.Activ = "0" Then
-                lblInactiveObjectPrincipal.Text = "Inactive obiect: " & tip.Nume
-                lblInactiveObjectPrincipal.Visible = True
+                lblInactiveObject.Text = "Inactive obiect: " & tip.Nume
+                lblInactiveObject.Visible = True
             End If
         End If
     End Sub
@@ -1011,7 +1012,7 @@ Partial Public Class DosarInfoGenerale
         Dim li As ListItem = combo.Items.FindByValue(txtObjectId.Text)
         If Not li Is Nothing Then
             li.Selected = True
-            CheckStatusObject()
+            CheckStatusObject(_dossierObjectPrimary, lblInactiveObjectPrincipal)
             WcComboObiectulPrincipal_SelectedIndexChanged(WcComboObiectulPrincipal, New EventArgs)
             phPrimaryObjectError.Visible = False
         Else
@@ -1025,7 +1026,7 @@ Partial Public Class DosarInfoGenerale
         Dim li As ListItem = combo.Items.FindByValue(txtSecondaryObjectId.Text)
         If Not li Is Nothing Then
             li.Selected = True
-            CheckStatusObject()
+            CheckStatusObject(_dossierObjectSecondary, lblInactiveObjectSecondary)
             WcComboObiectulSec_SelectedIndexChanged(WcComboObiectulSec, New EventArgs)
             phSecondaryObjectError.Visible = False
         Else
@@ -1040,6 +1041,27 @@ Partial Public Class DosarInfoGenerale
     ''' <remarks></remarks>
     Protected Sub cbPenalCode_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cbPenalCode.SelectedIndexChanged
         BindBothFileObjectTypeLists()
+    End Sub
+
+    Protected WithEvents phDataDosar As Global.System.Web.UI.WebControls.PlaceHolder
+
+    ' The dossier's date and time, raw fields the lost markup wrote inline (read back by ValidateForm).
+    Private Sub ScrieDataDosar(ByVal w As HtmlTextWriter, ByVal container As Control)
+        Dim parti() As String = {"ziua", "luna", "anul", "ora", "minute", "secunde"}
+        Dim valori() As Object = {data_dosar_ziua, data_dosar_luna, data_dosar_anul, data_dosar_ora, data_dosar_minute, data_dosar_secunde}
+        For i As Integer = 0 To 5
+            Dim v As String = CStr(If(valori(i), GetParamValue("data_dosar_" & parti(i))))
+            If i < 3 Then
+                w.Write("<input type=""text"" name=""data_dosar_" & parti(i) & """ value=""" & Inloc(v) & """ size=""4"" />")
+            Else
+                w.Write("<select name=""data_dosar_" & parti(i) & """>")
+                For n As Integer = 0 To IIf(i = 3, 23, 59)
+                    w.Write("<option value=""" & n & """" & IIf(v = CStr(n), " selected", "") & ">" & n.ToString("00") & "</option>")
+                Next
+                w.Write("</select>")
+            End If
+            w.Write("// :: "(i))
+        Next
     End Sub
 
 End Class

@@ -2,7 +2,8 @@ Imports System.Data
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' The dossier's pages (issue 9), as a user runs them over HTTP: the creation (054), the search (005).
+' The dossier's pages (issue 9), as a user runs them over HTTP: the creation (054), the search (005),
+' the general data (008).
 ' Every dossier a test makes has the completion of object "T9 ..." and is removed after.
 Public Class DosarTests
 
@@ -22,15 +23,36 @@ Public Class DosarTests
             "@id_user = 1, @id_dosar = @id OUTPUT, @numar_unic_caz_out = @nr OUTPUT, @numar_unic_caz = " & If(numar Is Nothing, "NULL", "'" & numar & "'") & " SELECT @id"))
     End Function
 
-    ' Removes the test's dossiers (completion of object starting with T9) and what they hold.
+    ' Removes the test's dossiers (completion of object starting with T9), what they hold, their
+    ' copies in the archive and the logs of their deletions (reason starting with T9).
     Friend Shared Sub Sterge()
         Const ids As String = "(SELECT id_dosar FROM Dosar WHERE obiectdosar LIKE N'T9%')"
+        Const arhiva As String = "(SELECT id_dosar FROM ecris_cdms_arhiva.dbo.Arhiva_Dosar WHERE obiectdosar LIKE N'T9%')"
         Db.Exec("DELETE FROM Document_Flux_Extern WHERE id_document IN (SELECT id_document FROM Document WHERE id_dosar IN " & ids & ") " &
                 "DELETE FROM Document WHERE id_dosar IN " & ids & " DELETE FROM Dosar_Obiect WHERE id_dosar IN " & ids & " " &
                 "DELETE FROM Dosar_Inclus WHERE id_dosar IN " & ids & " DELETE FROM Dosar_Registru_Unic WHERE id_dosar IN " & ids & " " &
                 "DELETE FROM Dosar_Associated WHERE numar_national IN (SELECT numar_national FROM Dosar WHERE obiectdosar LIKE N'T9%') " &
+                "DELETE FROM SecondaryObjectsDeletionLog WHERE DossierId IN " & ids & " " &
+                "DELETE FROM Version_History WHERE id_dosar_src IN " & ids & " OR id_dosar_dst IN " & ids & " " &
+                "DELETE FROM Sedinta_Dosar WHERE id_dosar IN " & ids & " " &
+                "DELETE FROM Dosar_Registru_Unic WHERE id_dosar IS NULL AND CAST(numar_national AS varchar(10)) + '/2/' + CAST(an AS varchar(4)) IN (SELECT numar_national FROM Dosar_Sters WHERE motiv LIKE N'T9%') " &
+                "DELETE FROM Dosar_Sters WHERE motiv LIKE N'T9%' " &
+                "DELETE FROM ecris_cdms_arhiva.dbo.Arhiva_Dosar_Obiect WHERE id_dosar IN " & arhiva & " " &
+                "DELETE FROM ecris_cdms_arhiva.dbo.Arhiva_Document WHERE id_dosar IN " & arhiva & " " &
+                "DELETE FROM ecris_cdms_arhiva.dbo.Arhiva_Dosar_Inclus WHERE id_dosar IN " & arhiva & " " &
+                "DELETE FROM ecris_cdms_arhiva.dbo.Arhiva_Dosar WHERE obiectdosar LIKE N'T9%' " &
                 "DELETE FROM Dosar WHERE obiectdosar LIKE N'T9%'")
     End Sub
+
+    ' Opens a dossier's general data from the search's result, as a user does.
+    Private Shared Function Deschide(ByVal b As Browser, ByVal id As Long) As String
+        b.Get("Dosar_cautare.aspx")
+        b.Post("btnSearch", "numar_unic_contine", CStr(Db.Scalar("SELECT numar_national FROM Dosar WHERE id_dosar = " & id)))
+        Return b.Get(Regex.Match(b.Html, "href=""(dosar_info_generale.aspx\?id_dosar=" & id & ")""").Groups(1).Value)
+    End Function
+
+    ' The lists of the general data page that hold nothing chosen (a browser posts none of them).
+    Private Shared ReadOnly Liste() As String = {"lstMinoriArestati", Nothing, "lstAltePersAlertabile", Nothing, "lstDepartments", Nothing}
 
     ' The rows of a query as "a:b,c:d".
     Friend Shared Function Randuri(ByVal sql As String) As String
@@ -126,6 +148,111 @@ Public Class DosarTests
             b.Get("Dosar_cautare.aspx?mode=1&dunic=" & numar)
             Assert.Equal(unu.ToString(), gasite())
         Finally
+            Sterge()
+        End Try
+    End Sub
+    <Fact>
+    Public Sub DossierIsOpenedAndModified()
+        ' From the search's result to the general data; the date is read day first.
+        Try
+            Dim id As Long = Dosar("T9 general")
+            Dim b As Browser = LogIn("admin")
+            Assert.Contains("value=""T9 general""", Deschide(b, id))
+            b.Post("btnDosarModifica", Liste.Concat({"tbxCompletareObiect", "T9 general modificat", "txtNumberOfPersons", "4",
+                   "data_dosar_ziua", "5", "data_dosar_luna", "3", "data_dosar_anul", "2025", "data_dosar_ora", "9",
+                   "WcDataInitiala$date_z", "4", "WcDataInitiala$date_l", "3", "WcDataInitiala$date_a", "2025", "lstMinoriArestati", "2"}).ToArray())
+            Assert.Contains("Informaţiile au fost salvate.", b.Html)
+            Assert.Equal("T9 general modificat:4:2025-03-05 09:00:2025-03-04:|2|", Randuri("SELECT obiectdosar, NumberOfParties, CONVERT(varchar(16), data, 120), " &
+                         "CONVERT(varchar(10), data_initiala, 120), minori_arestati FROM Dosar WHERE id_dosar = " & id))
+            ' The main object follows the dossier's.
+            Assert.Equal("T9 general modificat", Db.Scalar("SELECT obiectdosar FROM Dosar_Obiect WHERE principal = 1 AND id_dosar = " & id))
+            ' A date after today is refused.
+            b.Post("btnDosarModifica", Liste.Concat({"data_dosar_anul", CStr(Date.Today.Year + 1)}).ToArray())
+            Assert.Contains("Data specificată de dumneavoastră trebuie să fie mai mică sau egală cu data curentă.", b.Html)
+        Finally
+            Sterge()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DossierIsArchivedAndFoundInTheArchive()
+        Try
+            Dim id As Long = Dosar("T9 arhivat")
+            Dim b As Browser = LogIn("admin")
+            Deschide(b, id)
+            b.Post("btnArchivare", Liste)
+            Assert.Contains("Nu aţi specificat perioada de arhivare.", b.Html)
+            b.Post("btnArchivare", Liste.Concat({"cmbPerioadaArhivare", "5"}).ToArray())
+            Assert.EndsWith("/arhivare_dosar_cautare.aspx", b.Url)
+            Assert.Equal("5", Randuri("SELECT perioada_arhivare FROM ecris_cdms_arhiva.dbo.Arhiva_Dosar WHERE id_dosar = " & id))
+            Assert.NotNull(Db.Scalar("SELECT ArchivingDate FROM Dosar WHERE id_dosar = " & id))
+            ' The search in the archive finds it; it is archived once.
+            b.Get("Dosar_cautare.aspx")
+            b.Post("btnSearch", "obiect", "T9 arhivat", "chbSearchArchive", "on")
+            Assert.Contains(">T9 arhivat</td>", b.Html)
+            Deschide(b, id)
+            b.Post("btnArchivare", Liste.Concat({"cmbPerioadaArhivare", "5"}).ToArray())
+            Assert.Contains("Eroare la arhivarea dosarului.Dosarul este deja arhivat.", b.Html)
+        Finally
+            Sterge()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DossierIsDeletedWithAReasonUnlessHeardOrVersioned()
+        Try
+            Dim sters As Long = Dosar("T9 sters"), judecat As Long = Dosar("T9 judecat"), versionat As Long = Dosar("T9 versionat")
+            Db.Exec("INSERT INTO Sedinta_Dosar (id_sedinta, id_dosar) VALUES (0, " & judecat & ") " &
+                    "INSERT INTO Version_History (national_no_firstversion, id_dosar_src) SELECT numar_national, id_dosar FROM Dosar WHERE id_dosar = " & versionat)
+            Dim b As Browser = LogIn("admin")
+            Deschide(b, sters)
+            b.Post("btnStergeDossar", Liste.Concat({"txtMotivulStergerii", "T9 greşeală"}).ToArray())
+            Assert.EndsWith("/dosar_creare.aspx", b.Url)
+            Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Dosar WHERE id_dosar = " & sters)))
+            Assert.Equal("T9 greşeală:D", Randuri("SELECT motiv, actiune FROM Dosar_Sters WHERE id_dosar = " & sters))
+            Deschide(b, judecat)
+            b.Post("btnStergeDossar", Liste.Concat({"txtMotivulStergerii", "T9 greşeală"}).ToArray())
+            Assert.Contains("Detalii: dosarul are termene de judecată; nu poate fi şters.", b.Html)
+            Deschide(b, versionat)
+            b.Post("btnStergeDossar", Liste.Concat({"txtMotivulStergerii", "T9 greşeală"}).ToArray())
+            Assert.Contains("Dosarul a fost versionat, ştergerea nu este permisă.", b.Html)
+            Assert.Equal(2, CInt(Db.Scalar("SELECT COUNT(*) FROM Dosar WHERE id_dosar IN (" & judecat & ", " & versionat & ")")))
+        Finally
+            Sterge()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SecondaryObjectsAreAddedModifiedAndDeleted()
+        Try
+            Dim id As Long = Dosar("T9 secundare")
+            Dim b As Browser = LogIn("admin")
+            Deschide(b, id)
+            b.Post("btnAdaugaSecondaryObject", Liste)
+            Assert.Contains("Nu se poate adăuga un obiect nou.", b.Html)
+            b.Post("btnAdaugaSecondaryObject", Liste.Concat({"WcComboObiectulSec$DropDownList1", "5", "tbxCompletareObiectSecundar", "partaj"}).ToArray())
+            Assert.Contains("Obiectul dosarului a fost adaugat.", b.Html)
+            Dim obiect As String = Regex.Match(b.Html, "id_dosar_obiect_secondary=(\d+)"">Civil - divorţ</a>").Groups(1).Value
+            ' The object loaded from the list; its completion changed.
+            b.Get("dosar_info_generale.aspx?id_dosar=" & id & "&id_dosar_obiect_secondary=" & obiect)
+            b.Post("btnModificaSecondaryObject", Liste.Concat({"tbxCompletareObiectSecundar", "partaj bunuri"}).ToArray())
+            Assert.Contains("Obiectul dosarului a fost modificat.", b.Html)
+            Assert.Equal("5:partaj bunuri", Randuri("SELECT id_tipobiectdosar, obiectdosar FROM Dosar_Obiect WHERE id_dosar_obiect = " & obiect))
+            ' A search of another object by its code tells when the secondary object's type went out
+            ' of use meanwhile (and of the main object's, only the main object's search).
+            b.Get("dosar_info_generale.aspx?id_dosar=" & id & "&id_dosar_obiect_secondary=" & obiect)
+            Db.Exec("UPDATE N_TipObiectDosar SET activ = 0 WHERE id_tipobiectdosar IN (1, 5)")
+            b.Post("btnSecondaryCauta", Liste.Concat({"txtSecondaryObjectId", "3"}).ToArray())
+            Db.Exec("UPDATE N_TipObiectDosar SET activ = 1 WHERE id_tipobiectdosar IN (1, 5)")
+            Assert.Contains("Inactive obiect: divorţ", b.Html)
+            Assert.DoesNotContain("Inactive obiect: pretenţii", b.Html)
+            b.Get("dosar_info_generale.aspx?id_dosar=" & id & "&id_dosar_obiect_secondary=" & obiect)
+            b.Post("btnStergeSecondaryObject", Liste)
+            Assert.Contains("Obiectul dosarului a fost sters.", b.Html)
+            Assert.Equal("5", Randuri("SELECT TipObiectDosar FROM SecondaryObjectsDeletionLog WHERE DossierId = " & id))
+            Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Dosar_Obiect WHERE principal = 0 AND id_dosar = " & id)))
+        Finally
+            Db.Exec("UPDATE N_TipObiectDosar SET activ = 1 WHERE id_tipobiectdosar IN (1, 3, 5)")
             Sterge()
         End Try
     End Sub
