@@ -378,7 +378,7 @@ GO
 -- kind of organisation; a person's sex and county of birth.
 ALTER TABLE Parte ADD ordine_in_dosar int NULL, id_tiporganizatieparte int NULL, JudecatInStareDeArestInAceastaCauza bit NULL
 GO
-ALTER TABLE Parte_Detalii ADD judecat_in_arest bit NULL, sex char(1) NULL, judet_nastere nvarchar(100) NULL
+ALTER TABLE Parte_Detalii ADD judecat_in_arest bit NULL, sex bit NULL, judet_nastere nvarchar(100) NULL
 GO
 ALTER VIEW v_Parte_Parte_Detalii AS
 SELECT p.id_parte, p.id_dosar, p.nume, p.id_tipnumaridentificare, p.numar_identificare, p.ModeOfParticipation, p.ModeOfInfractions,

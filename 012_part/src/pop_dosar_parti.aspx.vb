@@ -90,7 +90,7 @@ Partial Public Class pop_dosar_parti
             image.Height = 9
             For Each adresa As Address In adrese
                 Dim anchor As New HtmlAnchor
-                anchor.HRef = String.Format("dosar_parti.aspx?id_dosar={0}&amp;id_parte={1}&amp;id_adresa={2}", CourtsGridView1.DataKeys(e.Row.RowIndex).Item("id_dosar"), _
+                anchor.HRef = String.Format("dosar_parti.aspx?id_dosar={0}&id_parte={1}&id_adresa={2}", CourtsGridView1.DataKeys(e.Row.RowIndex).Item("id_dosar"), _
                             adresa.Id_parte, adresa.Id_adresa)
                 anchor.Target = "_top"
 
@@ -128,7 +128,7 @@ Partial Public Class pop_dosar_parti
                 Dim isStatistical As Boolean = Boolean.Parse(CStr(CourtsGridView1.DataKeys(e.Row.RowIndex).Item("IsStatistical")))
                 Dim hlStatistical As HtmlAnchor = CType(e.Row.FindControl("hlStatistical"), HtmlAnchor)
                 hlStatistical.Visible = isStatistical
-                hlStatistical.HRef = String.Format("dosar_parte_statistica.aspx?id_dosar={0}&amp;id_parte={1}", CourtsGridView1.DataKeys(e.Row.RowIndex).Item("id_dosar"), CourtsGridView1.DataKeys(e.Row.RowIndex).Item("id_parte"))
+                hlStatistical.HRef = String.Format("dosar_parte_statistica.aspx?id_dosar={0}&id_parte={1}", CourtsGridView1.DataKeys(e.Row.RowIndex).Item("id_dosar"), CourtsGridView1.DataKeys(e.Row.RowIndex).Item("id_parte"))
 
                 If (isStatistical) Then
                     Dim ctrl As ParteController = New ParteController()

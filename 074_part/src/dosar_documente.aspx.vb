@@ -9,7 +9,7 @@ Imports ECRIS.Court.Controls
 Imports System.Collections.Generic
 Imports EcrisControl
 
-Partial Class _contents_dossiers_dosar_documente
+Partial Public Class _contents_dossiers_dosar_documente
     Inherits CommonPage
 
 #Region " Properties "
@@ -355,6 +355,7 @@ Partial Class _contents_dossiers_dosar_documente
                 lblAttachment.Text = Resources.GlobalResources.dosar_document_thereAreNoAttachments_Text
             End If
             Me.phAttachment.Visible = True
+            Me.phAttachment.Controls.Add(New HyperLink With {.Text = "Ataşamente", .NavigateUrl = String.Format("attachments.aspx?did={0}&id_dosar={1}", Me._id_document, Me._id_dosar)})
         End If
 
         Me._documentFluxDataSet = Me._documentFluxExternController.GetFluxByDosarId(Me._id_dosar)
@@ -386,7 +387,7 @@ Partial Class _contents_dossiers_dosar_documente
         Me._tipDocItems = Me.lbTipDocumente.GetSelectedIndices()
 
         Dim count As Integer
-        If Me.lbParti.GetSelectedIndices.Length > 0 Then
+        If Me.lbParti.SelectedIndex >= 0 Then ' Mono's GetSelectedIndices throws on a list without items
             Me._document.Id_parte = String.Empty
             For Each count In Me.lbParti.GetSelectedIndices
                 Me._document.Id_parte += "|" + Me.lbParti.Items(count).Value
@@ -878,7 +879,7 @@ Partial Class _contents_dossiers_dosar_documente
                         End If
 
                     Catch ex As Exception
-                        Me.DisplayError(Me.GetLocalResourceObject("InsertDocError").ToString())
+                        Me.DisplayError(Me.GetLocalResourceObject("InsertDocError").ToString() & ex.ToString())
                     End Try
                 End If
             Else
@@ -1088,7 +1089,7 @@ Partial Class _contents_dossiers_dosar_documente
 
 
                 Catch ex As Exception
-                    Me.DisplayError(Me.GetLocalResourceObject("EditDocError").ToString())
+                    Me.DisplayError(Me.GetLocalResourceObject("EditDocError").ToString() & ex.ToString())
                 End Try
             End If
         Else
@@ -1189,7 +1190,9 @@ Partial Class _contents_dossiers_dosar_documente
 
     Protected Sub btnIncheiere_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnIncheiere.Click
         Me._filterType = Short.Parse(CType(sender, Button).CommandArgument)
-        Me._documentTypeController.Get(Integer.Parse(Me.rblDocument.SelectedValue), Me._filterType)
+        Me.lbTipDocumente.DataSource = Me._documentTypeController.Get(Me.rblDocument.SelectedIndex, Me._filterType)
+        Me.lbTipDocumente.DataBind()
+        Me.PrepareListBox()
 
         Me.pnlExecutionObjects.Visible = False
         Me.chkPrincipal.Visible = False
@@ -1303,7 +1306,7 @@ Partial Class _contents_dossiers_dosar_documente
             End If
 
             Dim documentFluxExternList As List(Of DocumentFluxExtern) = Me._documentFluxExternController.Get(id_document)
-            Dim link As String = "?id_document_flux_extern={0}&amp;id_document={1}&amp;id_dosar={2}"
+            Dim link As String = "?id_document_flux_extern={0}&id_document={1}&id_dosar={2}"
 
             Dim phFlux As PlaceHolder = CType(e.Row.FindControl("phFlux"), PlaceHolder)
             Dim phInst As PlaceHolder = CType(e.Row.FindControl("phInst"), PlaceHolder)
@@ -1441,6 +1444,8 @@ Partial Class _contents_dossiers_dosar_documente
                 Me.BindRegistru()
                 Me.phSendMail.Visible = Me._documentTypeController.IsForMailSending(Me._document.Id_tipdocument, If(Not Me._dossier.Id_tipobiectdosar.HasValue, -1L, Convert.ToInt64(Me._dossier.Id_tipobiectdosar.Value))) AndAlso Me.rblDocument.SelectedValue = "1"
                 Me.phMailHistory.Visible = Me.phSendMail.Visible And Me._documentController.IsHavingMail(Me._document.Id_document)
+                Me.phSendMail.Controls.Add(New HyperLink With {.Text = "Trimite e-mail", .NavigateUrl = String.Format("SendMail.aspx?id_dosar={0}&id_document={1}", Me._id_dosar, Me._id_document)})
+                Me.phMailHistory.Controls.Add(New HyperLink With {.Text = "Istoric e-mail", .NavigateUrl = String.Format("dosar_istoric_mail.aspx?id_dosar={0}&id_document={1}", Me._id_dosar, Me._id_document)})
 
                 If Me._document.RedactorID IsNot Nothing Then
                     Me.ddlRegistru.combo.SelectedValue = Me._document.RedactorID.ToString()

@@ -222,6 +222,7 @@ sealed partial class Engine
     public readonly Settings Settings;
     public NpgsqlDataSource Pg;
     public readonly ConcurrentDictionary<string, string> Names = new();
+    public readonly ConcurrentDictionary<string, bool> Tinyint = new();
     public readonly ConcurrentDictionary<string, TSqlStatement> Parsed = new();
     int nextId;
     public int NextId() => Interlocked.Increment(ref nextId);
@@ -251,9 +252,14 @@ sealed partial class Engine
         LoadNames(conn);
     }
 
-    /// <summary>Reads the declared spellings of column names again when other processes (a load) added some.</summary>
+    /// <summary>Reads the declared spellings of column names, and the tinyint columns, again when other processes (a load) added some.</summary>
     public void LoadNames(NpgsqlConnection conn)
     {
+        if (Convert.ToInt32(new NpgsqlCommand("SELECT count(*) FROM public.tsql_tinyint", conn).ExecuteScalar()) != Tinyint.Count)
+        {
+            using var t = new NpgsqlCommand("SELECT lname FROM public.tsql_tinyint", conn).ExecuteReader();
+            while (t.Read()) Tinyint[t.GetString(0)] = true;
+        }
         if (Convert.ToInt32(new NpgsqlCommand("SELECT count(*) FROM public.tsql_names", conn).ExecuteScalar()) == Names.Count) return;
         using var r = new NpgsqlCommand("SELECT lname, name FROM public.tsql_names", conn).ExecuteReader();
         while (r.Read()) Names[r.GetString(0)] = r.GetString(1);
@@ -375,6 +381,7 @@ sealed partial class Session : IDisposable
             string n = r.GetName(i);
             rs.Names.Add(n == "?column?" ? "" : names != null && names.TryGetValue(n, out var s) ? s : En.Names.TryGetValue(n, out s) ? s : n);
             var t = r.GetFieldType(i);
+            if (t == typeof(short) && En.Tinyint.ContainsKey(n)) t = typeof(byte);
             rs.Types.Add(t == typeof(DateTimeOffset) || t == typeof(DateOnly) ? typeof(DateTime) : t == typeof(TimeOnly) ? typeof(TimeSpan) : t);
         }
         while (r.Read())
@@ -385,6 +392,7 @@ sealed partial class Session : IDisposable
                 object v;
                 try { v = r.IsDBNull(i) ? null : r.GetValue(i); }
                 catch (InvalidCastException) { v = r.GetFieldValue<string>(i); rs.Types[i] = typeof(string); }
+                if (v is short sh && rs.Types[i] == typeof(byte)) v = (byte)sh;
                 row[i] = v switch { DateTimeOffset o => o.LocalDateTime, DateOnly d => d.ToDateTime(TimeOnly.MinValue), TimeOnly t => t.ToTimeSpan(), _ => v };
             }
             rs.Rows.Add(row);

@@ -175,6 +175,13 @@ sealed partial class Session
             Exec($"INSERT INTO public.tsql_names VALUES ({Sql.Lit(n.ToLowerInvariant())}, {Sql.Lit(n)}) ON CONFLICT DO NOTHING");
     }
 
+    void SaveTinyint(IEnumerable<ColumnDefinition> columns)
+    {
+        foreach (var c in columns.Where(c => c.DataType is SqlDataTypeReference d && d.SqlDataTypeOption == SqlDataTypeOption.TinyInt))
+            if (En.Tinyint.TryAdd(c.ColumnIdentifier.Value.ToLowerInvariant(), true))
+                Exec($"INSERT INTO public.tsql_tinyint VALUES ({Sql.Lit(c.ColumnIdentifier.Value.ToLowerInvariant())}) ON CONFLICT DO NOTHING");
+    }
+
     static TsqlError AlreadyExists(string name) => new(2714, 16, 3, $"There is already an object named '{name}' in the database.");
 
     void Ddl(TSqlStatement s, Frame f)
@@ -209,6 +216,7 @@ sealed partial class Session
                 if (temp) { if (f.Depth > 0) f.Temps.Add(table); return; }
                 Catalog(db, name.BaseIdentifier.Value, "U", Sql.Text(ct));
                 SaveNames(names);
+                SaveTinyint(ct.Definition.ColumnDefinitions);
                 return;
             }
             case CreateIndexStatement ci:
@@ -229,6 +237,7 @@ sealed partial class Session
                 var parts = at.Definition.ColumnDefinitions.Select(c => "ADD COLUMN " + tr.Column(c, names)).Concat(at.Definition.TableConstraints.Select(k => "ADD " + tr.Constraint(k)));
                 Exec("ALTER TABLE " + tr.Table(at.SchemaObjectName) + " " + string.Join(", ", parts));
                 SaveNames(names);
+                SaveTinyint(at.Definition.ColumnDefinitions);
                 return;
             }
             case AlterTableDropTableElementStatement ad:

@@ -196,6 +196,8 @@ CREATE TABLE IF NOT EXISTS public.tsql_modules (id serial, db text NOT NULL, nam
   definition text, create_date timestamp NOT NULL DEFAULT public.getdate(), modify_date timestamp NOT NULL DEFAULT public.getdate(), PRIMARY KEY (db, name));
 ALTER TABLE public.tsql_modules ADD COLUMN IF NOT EXISTS oname text;
 CREATE TABLE IF NOT EXISTS public.tsql_names (lname text PRIMARY KEY, name text NOT NULL);
+-- The names of the columns declared tinyint (stored as smallint): results give them as tinyint.
+CREATE TABLE IF NOT EXISTS public.tsql_tinyint (lname text PRIMARY KEY);
 CREATE TABLE IF NOT EXISTS public.tsql_messages (number int PRIMARY KEY, text text NOT NULL);
 CREATE OR REPLACE FUNCTION public.db_id(name text) RETURNS integer LANGUAGE sql STABLE AS
   'SELECT oid::int FROM pg_namespace WHERE nspname = lower(name) AND nspname NOT IN (''public'', ''pg_catalog'', ''information_schema'', ''pg_toast'')';

@@ -114,7 +114,8 @@ Public Class Browser
     Private Function Send(ByVal address As Uri, ByVal body As Byte(), ByVal contentType As String) As String
         Dim request As HttpWebRequest = CType(WebRequest.Create(address), HttpWebRequest)
         request.CookieContainer = cookies
-        request.AllowAutoRedirect = True
+        ' Redirects are followed below, as a browser does: it reads a Location's bytes as UTF-8.
+        request.AllowAutoRedirect = False
         ' As a browser does, the page last read is the referrer of the next request.
         If Url IsNot Nothing Then request.Referer = Url
         request.Timeout = 300000
@@ -133,6 +134,11 @@ Public Class Browser
             ' An error page (500) is read like any other: the tests look at what it says.
             response = CType(ex.Response, HttpWebResponse)
         End Try
+        Dim location As String = response.Headers("Location")
+        If CInt(response.StatusCode) >= 300 AndAlso CInt(response.StatusCode) < 400 AndAlso location IsNot Nothing Then
+            response.Close()
+            Return Send(New Uri(address, Encoding.UTF8.GetString(Encoding.GetEncoding(28591).GetBytes(location))), Nothing, Nothing)
+        End If
         Using ms As New MemoryStream()
             response.GetResponseStream().CopyTo(ms)
             Bytes = ms.ToArray()

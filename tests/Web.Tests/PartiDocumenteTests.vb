@@ -29,10 +29,22 @@ Public Class PartiDocumenteTests
     ' Everything the tests of this group made, by dossier number.
     Private Shared Sub Clean(ByVal numar As Integer)
         Dim d As String = "(SELECT id_dosar FROM Dosar WHERE numar = " & numar & ")"
-        Db.Exec("DELETE FROM Department_Movement WHERE id_dosar IN " & d &
+        Db.Exec("DELETE FROM Adresa_Detalii WHERE id_adresa IN (SELECT id_adresa FROM Adresa WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar IN " & d & "))" &
+                " DELETE FROM Adresa WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar IN " & d & ")" &
+                " DELETE FROM Parte_Cetatenie WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar IN " & d & ")" &
+                " DELETE FROM Parte_Detalii WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar IN " & d & ")" &
+                " DELETE FROM Parte WHERE id_dosar IN " & d &
+                " DELETE FROM Department_Movement WHERE id_dosar IN " & d &
+                " DELETE FROM Dosar_Circuit_Extern WHERE id_dosar IN " & d &
+                " DELETE FROM DocumentReopeningHistory WHERE id_document IN (SELECT id_document FROM Document WHERE id_dosar IN " & d & ")" &
+                " DELETE FROM Sedinta_Dosar_Document WHERE id_dosar IN " & d &
+                " DELETE FROM Sedinta WHERE id_sedinta IN (SELECT id_sedinta FROM Sedinta_Dosar WHERE id_dosar IN " & d & ")" &
+                " DELETE FROM Sedinta_Dosar WHERE id_dosar IN " & d &
                 " DELETE FROM Attachment WHERE DocumentId IN (SELECT id_document FROM Document WHERE id_dosar IN " & d & ")" &
                 " DELETE FROM MailSendingDetail WHERE id_mailsending IN (SELECT id_mailsending FROM MailSending WHERE id_dosar IN " & d & ")" &
-                " DELETE FROM MailSending WHERE id_dosar IN " & d & " DELETE FROM Document WHERE id_dosar IN " & d & " DELETE FROM Dosar WHERE numar = " & numar)
+                " DELETE FROM MailSending WHERE id_dosar IN " & d &
+                " DELETE FROM Document_Flux_Extern WHERE id_document IN (SELECT id_document FROM Document WHERE id_dosar IN " & d & ")" &
+                " DELETE FROM Document WHERE id_dosar IN " & d & " DELETE FROM Dosar WHERE numar = " & numar)
     End Sub
 
     <Fact>
@@ -124,6 +136,274 @@ Public Class PartiDocumenteTests
             Assert.DoesNotContain("avocat@exemplu.ro", b.Html)
         Finally
             Clean(9103)
+        End Try
+    End Sub
+
+    Private Const P As String = "ctl00$ContentPlaceHolder1$"
+
+    <Fact>
+    Public Sub DocumentIsAddedModifiedAndDeleted()
+        ' dosar_documente.aspx (074), reached from the dossier's menu: an incoming document with its
+        ' issuer is added, listed, loaded by its link, given a description, then deleted.
+        Dim d As Long = NewDossier(9104)
+        Try
+            Dim b As Browser = LogIn("admin")
+            b.Get("dosar_documente.aspx?id_dosar=" & d)
+            Assert.Contains("class=""FMenuSel"" href=""dosar_documente.aspx?id_dosar=" & d & """>Documente în dosar</a>", b.Html)
+            b.Post(P & "btnAddDocument", P & "lbTipDocumente", "4", P & "txtNumar", "17", P & "ddlInstitution", "4")
+            Assert.Contains("Documentul a fost adăugat.", b.Html)
+            Dim doc As Long = CLng(Db.Scalar("SELECT id_document FROM Document WHERE id_dosar = " & d))
+            Assert.Equal("17", CStr(Db.Scalar("SELECT numar_full FROM Document WHERE id_document = " & doc)))
+            Assert.Contains(">Judecătoria Exemplu</a>", b.Html)
+            b.Get(WebUtility.HtmlDecode(Regex.Match(b.Html, "href='(dosar_documente\.aspx\?id_dosar=\d+&amp;id_document=\d+)'>Întâmpinare</a>").Groups(1).Value))
+            Assert.Contains("value=""17""", b.Html)
+            Assert.Contains("<a href=""attachments.aspx?did=" & doc & "&amp;id_dosar=" & d & """>Ataşamente</a>", b.Html)
+            b.Post(P & "btnEditDocument", P & "txtDescriere", "depusă la termen")
+            Assert.Contains("Documentul a fost modificat.", b.Html)
+            Assert.Equal("depusă la termen", CStr(Db.Scalar("SELECT descriere FROM Document WHERE id_document = " & doc)))
+            b.Get("dosar_documente.aspx?id_dosar=" & d & "&id_document=" & doc)
+            b.Post(P & "btnDeleteDocument")
+            Assert.Contains("Documentul a fost şters.", b.Html)
+            Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Document WHERE id_dosar = " & d)))
+            Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Document_Flux_Extern WHERE id_document = " & doc)))
+        Finally
+            Clean(9104)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DocumentRulesOfWarrantsAndSolutions()
+        ' A warrant is added only to a penal dossier, where its register numbers it; a solution that
+        ' closes the dossier is added only from the hearings.
+        Dim civil As Long = NewDossier(9105)
+        Dim penal As Long = NewDossier(9106, materie:=2)
+        Try
+            Dim b As Browser = LogIn("admin")
+            b.Get("dosar_documente.aspx?id_dosar=" & civil)
+            b.PostBack(P & "rblDocument$1", "", P & "rblDocument", "1")
+            Assert.Matches("value=""6""[^>]*>\s*Mandat de executare a pedepsei</option>", b.Html)
+            b.Post(P & "btnAddDocument", P & "lbTipDocumente", "6")
+            Assert.Contains("Documentele de tip mandat se adaugă doar în materia penală.", b.Html)
+            b.Post(P & "btnAddDocument", P & "lbTipDocumente", "1")
+            Assert.Contains("Va rugam sa il adaugati din pagina de sedinte pe dosar.", b.Html)
+            Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Document WHERE id_dosar = " & civil)))
+            ' Without a register of the department for penal warrants of the stage, the warrant has no number.
+            b.Get("dosar_documente.aspx?id_dosar=" & penal)
+            b.PostBack(P & "rblDocument$1", "", P & "rblDocument", "1")
+            b.Post(P & "btnAddDocument", P & "lbTipDocumente", "6", P & "txtNumar", "5")
+            Assert.Contains("Documentul de tip mandat a fost adăugat, dar nu are mandat asociat.", b.Html)
+            Dim r As Integer = CInt(Db.Scalar("INSERT INTO L_Redactors (name, departmentid) VALUES (N'Registrul mandatelor 9106', 1) SELECT SCOPE_IDENTITY()"))
+            Db.Exec("INSERT INTO RedactorXSolutionDocument VALUES (" & r & ", 6) INSERT INTO RedactorsJuridicalMatters VALUES (" & r & ", 2) INSERT INTO RedactorXStadiuProcesual VALUES (" & r & ", 1)")
+            b.Get("dosar_documente.aspx?id_dosar=" & penal)
+            b.PostBack(P & "rblDocument$1", "", P & "rblDocument", "1")
+            b.Post(P & "btnAddDocument", P & "lbTipDocumente", "6", P & "txtNumar", "5")
+            b.PostBack(P & "rblDocument$1", "", P & "rblDocument", "1")
+            b.Post(P & "btnAddDocument", P & "lbTipDocumente", "6")
+            Dim numbers As DataTable = Db.Table("SELECT numar_full FROM Document WHERE RedactorID = " & r & " ORDER BY id_document")
+            Assert.Equal({"1/" & Date.Today.Year, "2/" & Date.Today.Year}, numbers.Rows.Cast(Of DataRow)().Select(Function(x) CStr(x(0))).ToArray())
+            Assert.Equal("5", CStr(Db.Scalar("SELECT numar_full FROM Document WHERE id_dosar = " & penal & " AND RedactorID IS NULL")))
+        Finally
+            Db.Exec("DELETE FROM RedactorXSolutionDocument WHERE redactorid IN (SELECT id FROM L_Redactors WHERE name = N'Registrul mandatelor 9106') " &
+                    "DELETE FROM RedactorsJuridicalMatters WHERE reactorid IN (SELECT id FROM L_Redactors WHERE name = N'Registrul mandatelor 9106') " &
+                    "DELETE FROM RedactorXStadiuProcesual WHERE redactorid IN (SELECT id FROM L_Redactors WHERE name = N'Registrul mandatelor 9106') " &
+                    "DELETE FROM L_Redactors WHERE name = N'Registrul mandatelor 9106'")
+            Clean(9105)
+            Clean(9106)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TypeFiltersOfConclusionsAndExecutions()
+        ' The conclusions button (btnIncheiere) narrows the list of types to the conclusions, and
+        ' gives back every type when pressed again.
+        Dim d As Long = NewDossier(9107)
+        Try
+            Dim b As Browser = LogIn("admin")
+            b.Get("dosar_documente.aspx?id_dosar=" & d)
+            Assert.Contains(">Cerere de chemare în judecată</option>", WebUtility.HtmlDecode(b.Html))
+            b.Post(P & "btnIncheiere")
+            Dim html As String = WebUtility.HtmlDecode(b.Html)
+            Assert.Contains(">Încheiere de admitere în principiu</option>", html)
+            Assert.Contains(">Cerere de reexaminare</option>", html)
+            Assert.DoesNotContain(">Cerere de chemare în judecată</option>", html)
+            Assert.Contains("name=""" & P & "btnIncheiere"" value=""Toate""", b.Html)
+            b.Post(P & "btnIncheiere")
+            Assert.Contains(">Cerere de chemare în judecată</option>", WebUtility.HtmlDecode(b.Html))
+            ' The executions button adds their types and the list of the dossier's executions.
+            Assert.DoesNotContain("Adresă de la penitenciar", WebUtility.HtmlDecode(b.Html))
+            b.Post(P & "btnTypeDocument")
+            Assert.Contains(">Adresă de la penitenciar</option>", WebUtility.HtmlDecode(b.Html))
+            Assert.Contains("name=""" & P & "ddlExecutionObjects""", b.Html)
+        Finally
+            Clean(9107)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ClosedSolutionIsSentToTheCourtsOfTheCircuitAndReopened()
+        ' A solution of a hearing, closed from its document, is queued for the court the dossier came
+        ' from and its closing recorded; reopening it with a reason opens it again.
+        Dim d As Long = NewDossier(9108)
+        Dim doc As Long = NewDocument(d, 1)
+        Try
+            Db.Exec("DECLARE @s bigint INSERT INTO Sedinta (data, id_complet, id_departament, ora) VALUES ('2024-03-05', 1, 1, '09:00') SET @s = SCOPE_IDENTITY() " &
+                    "INSERT INTO Sedinta_Dosar (id_sedinta, id_dosar, data_pronuntare) VALUES (@s, " & d & ", '2024-03-05') " &
+                    "INSERT INTO Sedinta_Dosar_Document (id_sedinta, id_dosar, id_document) VALUES (@s, " & d & ", " & doc & ") " &
+                    "UPDATE Document SET tip = 1 WHERE id_document = " & doc & " " &
+                    "INSERT INTO Dosar_Circuit_Extern (id_dosar, id_institutie_sursa, data_intrare) VALUES (" & d & ", 4, '2024-01-10') " &
+                    "UPDATE Institutie SET ECRIS_appserver = '127.0.0.4' WHERE id = 4")
+            Dim before As Integer = CInt(Db.Scalar("SELECT COUNT(*) FROM WebTransactionLog WHERE LogType = 'Output' AND TargetIP = '127.0.0.4'"))
+            Dim b As Browser = LogIn("admin")
+            b.Get("dosar_documente.aspx?id_dosar=" & d & "&id_document=" & doc)
+            b.Post(P & "btnEditDocument", P & "chkInchis", "on")
+            Assert.Contains("Documentul a fost modificat.", b.Html)
+            Assert.Equal(before + 1, CInt(Db.Scalar("SELECT COUNT(*) FROM WebTransactionLog WHERE LogType = 'Output' AND TargetIP = '127.0.0.4'")))
+            Assert.Equal(1, CInt(Db.Scalar("SELECT COUNT(*) FROM DocumentReopeningHistory WHERE id_document = " & doc & " AND is_reopening = 0 AND data_inchidere IS NOT NULL")))
+            b.Get("dosar_documente.aspx?id_dosar=" & d & "&id_document=" & doc)
+            Assert.DoesNotContain(P & "btnEditDocument", b.Html)
+            b.Post(P & "btnReOpen", P & "txtReason", "eroare materială")
+            Assert.Contains("Documentul este redeschis.", b.Html)
+            Assert.False(CBool(Db.Scalar("SELECT inchis FROM Document WHERE id_document = " & doc)))
+            Assert.Equal("eroare materială", CStr(Db.Scalar("SELECT motiv_redeschidere FROM DocumentReopeningHistory WHERE id_document = " & doc & " AND is_reopening = 1")))
+        Finally
+            Db.Exec("UPDATE Institutie SET ECRIS_appserver = NULL WHERE id = 4 DELETE FROM WebTransactionLog WHERE TargetIP = '127.0.0.4'")
+            Clean(9108)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RecipientOfAnOutgoingDocumentIsAddedModifiedAndDeleted()
+        ' The outside flow of an outgoing document (its recipients): added to the loaded document,
+        ' loaded from the list's link, given another number, and deleted.
+        Dim d As Long = NewDossier(9109)
+        Dim doc As Long = NewDocument(d, 5)
+        Try
+            Db.Exec("UPDATE Document SET tip = 1 WHERE id_document = " & doc)
+            Dim b As Browser = LogIn("admin")
+            b.Get("dosar_documente.aspx?id_dosar=" & d & "&id_document=" & doc)
+            b.Post(P & "btnAddIesire", P & "ddlInstitution", "3")
+            Assert.Contains("Documentul ieşit a fost adăugat.", b.Html)
+            Dim link As Match = Regex.Match(b.Html, "Destinatar: <a href=""([^""]*)"">Parchetul de pe lângă Tribunalul Exemplu</a>")
+            Assert.True(link.Success)
+            b.Get("dosar_documente.aspx" & WebUtility.HtmlDecode(link.Groups(1).Value))
+            b.Post(P & "btnEditIesire", P & "emitent", "rbEmitent2", P & "txtSau", "Poliţia Sector 1", P & "ddlInstitution", "0")
+            Assert.Contains("Documentul ieşit a fost modificat.", b.Html)
+            Assert.Equal("Poliţia Sector 1", CStr(Db.Scalar("SELECT institutie FROM v_Document_Flux_Extern_Informatii_Complete WHERE id_document = " & doc)))
+            b.Get("dosar_documente.aspx" & WebUtility.HtmlDecode(Regex.Match(b.Html, "Destinatar: <a href=""([^""]*)"">").Groups(1).Value))
+            b.Post(P & "btnDeleteIesire")
+            Assert.Contains("Documentul ieşit a fost şters.", b.Html)
+            Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Document_Flux_Extern WHERE id_document = " & doc)))
+        Finally
+            Clean(9109)
+        End Try
+    End Sub
+
+    ' A party of the dossier on its side (ordine) with its role, class (009's Classa) and kind of
+    ' person (1 natural, 2 company), its statistical details row and a domicile address; its id.
+    Private Shared Function NewParty(ByVal dosar As Long, ByVal nume As String, ByVal rol As Integer, ByVal ordine As Integer, Optional ByVal clasa As Integer = 4, Optional ByVal tip As Integer = 1) As Long
+        Dim p As Long = CLng(Db.Scalar("INSERT INTO Parte (id_dosar, nume, id_tipcalitateparte, id_tipclass_fond, ordine) VALUES (" & dosar & ", N'" & nume & "', " & rol & ", " & clasa & ", " & ordine & ") SELECT SCOPE_IDENTITY()"))
+        Db.Exec("INSERT INTO Parte_Detalii (id_parte, id_tiporganizatieparte) VALUES (" & p & ", " & tip & ")")
+        NewAddress(p, "Str. Lungă nr. 1", True, 0)
+        Return p
+    End Function
+
+    Private Shared Sub NewAddress(ByVal parte As Long, ByVal adresa As String, ByVal domiciliu As Boolean, ByVal tip As Integer)
+        Db.Exec("DECLARE @a bigint INSERT INTO Adresa (id_parte, adresa, este_domiciliu) VALUES (" & parte & ", N'" & adresa & "', " & If(domiciliu, 1, 0) & ") SET @a = SCOPE_IDENTITY() " &
+                "INSERT INTO Adresa_Detalii (id_adresa, tip_adresa, strada) VALUES (@a, " & tip & ", N'" & adresa & "')")
+    End Sub
+
+    <Fact>
+    Public Sub PartiesOfASideAreListedWithAddressesAndStatisticsAndSearched()
+        ' pop_dosar_parti.aspx (012): the parties of one side of the dossier, each with its address
+        ' links (the domicile marked) and, for the roles that keep statistics, the link to its form;
+        ' the search keeps the parties whose name holds the text.
+        Dim d As Long = NewDossier(9110)
+        Try
+            Dim pop As Long = NewParty(d, "Popescu Ion", 1, 1)
+            NewAddress(pop, "Penitenciarul Jilava", False, 1)
+            Dim ion As Long = NewParty(d, "Ionescu Dan", 1, 1)
+            NewParty(d, "Vasilescu Ana", 2, 2)
+            Db.Exec("UPDATE Parte_Detalii SET IsCompleted = 1 WHERE id_parte = " & ion)
+            Dim b As Browser = LogIn("admin")
+            b.Get("dosar_documente.aspx?id_dosar=" & d)
+            b.Get("pop_dosar_parti.aspx?id_dosar=" & d & "&ordine=1")
+            Assert.Contains("Popescu Ion", b.Html)
+            Assert.Contains("Ionescu Dan", b.Html)
+            Assert.DoesNotContain("Vasilescu Ana", b.Html)
+            Assert.Matches("href=""dosar_parti\.aspx\?id_dosar=" & d & "&amp;id_parte=" & pop & "&amp;id_adresa=\d+"" target=""_top"" style=""font-weight:bold;"">Adresa poştală&nbsp;</a><img src=""[^""]*images/romb_verde\.gif""", b.Html)
+            Assert.Contains(">Penitenciar&nbsp;</a>", b.Html)
+            Assert.Contains("href=""dosar_parte_statistica.aspx?id_dosar=" & d & "&amp;id_parte=" & pop & """", b.Html)
+            Assert.Matches("id_parte=" & pop & """[^>]*><img[^>]*src=""images/red_doc\.gif""", b.Html)
+            Assert.Matches("id_parte=" & ion & """[^>]*><img[^>]*src=""images/green_doc\.gif""", b.Html)
+            b.Get("pop_dosar_parti.aspx?id_dosar=" & d & "&ordine=1&action=c&srch=pesc")
+            Assert.Contains("Popescu Ion", b.Html)
+            Assert.DoesNotContain("Ionescu Dan", b.Html)
+        Finally
+            Clean(9110)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub StatisticalFormOfAnAccusedIsCheckedAndSaved()
+        ' dosar_parte_statistica.aspx (009), from the parties' list: an accused of a penal dossier
+        ' must give every mandatory answer; asking for an interpreter asks for the language too;
+        ' the saved form is completed and not closed, with the chosen citizenship.
+        Dim d As Long = NewDossier(9111, materie:=2)
+        Try
+            Dim parte As Long = NewParty(d, "Popescu Ion", 5, 1, clasa:=1)
+            Dim b As Browser = LogIn("admin")
+            b.Get("dosar_parte_statistica.aspx?id_dosar=" & d & "&id_parte=" & parte)
+            Assert.Contains("Minor la data săvârşirii faptei", b.Html)
+            Assert.DoesNotContain(P & "ddlLimba", b.Html)
+            b.Post(P & "btnModifica")
+            Assert.Contains("Alegeţi sexul.<br />", b.Html)
+            Assert.Contains("Alegeţi antecedentele.<br />", b.Html)
+            Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Parte_Detalii WHERE id_parte = " & parte & " AND IsCompleted = 1")))
+            b.PostBack(P & "rblInterpret$0", "", P & "rblInterpret", "1")
+            Assert.Contains("name=""" & P & "ddlLimba""", b.Html)
+            Dim answers() As String = {P & "rblSex", "1", P & "rblMinor", "0", P & "rblAsistentaJuridica", "0", P & "rblJudecatAltaCauza", "0",
+                P & "rblJudecatCauzaCurenta", "1", P & "ddlOcupatieMandatory", "2", P & "ddlStudiiMandatory", "2", P & "ddlAntecedente", "1", P & "lbCetatenie", "109"}
+            b.Post(P & "btnModifica", answers)
+            Assert.Contains("Alegeţi limba.", b.Html)
+            b.Post(P & "btnModifica", answers.Concat({P & "ddlLimba", "1"}).ToArray())
+            Assert.Contains("Datele statistice ale părţii au fost salvate.", b.Html)
+            Dim r As DataRow = Db.Table("SELECT sex, judecat_in_arest, Interpret, Limba, Professions, StudiesId, id_tipantecedente, IsCompleted, Closed FROM Parte_Detalii WHERE id_parte = " & parte).Rows(0)
+            Assert.Equal({"True", "True", "True", "1", "2", "2", "1", "True", "False"}, r.ItemArray.Select(Function(x) CStr(x)).ToArray())
+            Assert.Equal(109, CInt(Db.Scalar("SELECT id_tipcetatenie FROM Parte_Cetatenie WHERE id_parte = " & parte)))
+            b.Get("pop_dosar_parti.aspx?id_dosar=" & d & "&ordine=1")
+            Assert.Contains("images/green_doc.gif", b.Html)
+        Finally
+            Clean(9111)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub StatisticalPartiesAreListedAndTheirFormClosesTheStatistics()
+        ' StatisticalParte.aspx (010): the dossier's parties that keep statistics (not the
+        ' participants); a party's form, saved, closes its statistics; a company answers for its
+        ' nationality.
+        Dim d As Long = NewDossier(9112)
+        Try
+            Dim reclamant As Long = NewParty(d, "Georgescu Vlad", 1, 1)
+            Dim firma As Long = NewParty(d, "SC Exemplu SRL", 2, 2, clasa:=5, tip:=2)
+            NewParty(d, "Martorescu Ion", 8, 1)
+            Dim b As Browser = LogIn("admin")
+            b.Get("StatisticalParte.aspx?id_dosar=" & d)
+            Assert.Contains(">Georgescu Vlad</a>", b.Html)
+            Assert.Contains(">SC Exemplu SRL</a>", b.Html)
+            Assert.DoesNotContain("Martorescu Ion", b.Html)
+            Assert.DoesNotContain(P & "btnModifica", b.Html)
+            b.Get("StatisticalParte.aspx?id_dosar=" & d & "&id_parte=" & firma)
+            Assert.Contains(">Naţionalitate</span>", b.Html)
+            Assert.DoesNotContain(P & "rblSex", b.Html)
+            b.Get("StatisticalParte.aspx?id_dosar=" & d & "&id_parte=" & reclamant)
+            b.Post(P & "btnModifica", P & "rblSex", "0", P & "rblMinor", "0", P & "rblAsistentaJuridica", "1", P & "rblInterpret", "0")
+            Assert.Contains("Datele statistice ale părţii au fost salvate.", b.Html)
+            Dim r As DataRow = Db.Table("SELECT sex, AssistentaJuridicaDinOficiu, IsCompleted, Closed FROM Parte_Detalii WHERE id_parte = " & reclamant).Rows(0)
+            Assert.Equal({"False", "True", "True", "True"}, r.ItemArray.Select(Function(x) CStr(x)).ToArray())
+            Assert.Equal(2, CInt(Db.Scalar("SELECT id_tipcetatenie FROM Parte_Cetatenie WHERE id_parte = " & reclamant)))
+        Finally
+            Clean(9112)
         End Try
     End Sub
 End Class

@@ -1,0 +1,240 @@
+-- Objects of a dossier's parties (pop_dosar_parti.aspx 012, the statistical form 009/010, the
+-- bulk import 110): the parties' roles that keep statistics, their addresses with the details, the
+-- statistical details of a party and its citizenships, the nomenclatures the form offers, the
+-- search of parties by name, and the procedures that save the details and import parties.
+USE ecris_cdms_2007
+GO
+
+-- The parties of these roles fill a statistical form.
+ALTER TABLE N_TipParteInDosar ADD IsStatistical bit NOT NULL DEFAULT 0
+GO
+ALTER VIEW v_N_TipParteInDosar AS SELECT id, nume, participant, se_citeaza, activ, IsStatistical FROM N_TipParteInDosar
+GO
+
+-- The penitentiary of an address (its other parts are 26_comunicari.sql's).
+ALTER TABLE Adresa_Detalii ADD nume_penitenciar nvarchar(200) NULL
+GO
+CREATE VIEW v_Adresa_Detalii AS
+SELECT id_adresa, tip_adresa, id_tara, localitate, id_institutie_penitenciar, nume_penitenciar, strada, numar, bloc, scara, etaj,
+       apartament, sector, cod_postal
+FROM Adresa_Detalii
+GO
+-- The parties with their addresses, by side of the dossier (ordine), with their role and whether
+-- it keeps statistics.
+ALTER VIEW v_Parte_Adresa_Simplu AS
+SELECT p.id_dosar, p.id_parte, p.nume, a.id_adresa, a.adresa, a.este_domiciliu, a.se_emit_citatii, p.ordine,
+       t.nume AS tipparteindosar, p.completare_tipcalitateparte, ISNULL(t.IsStatistical, 0) AS IsStatistical
+FROM Parte p
+INNER JOIN Adresa a ON a.id_parte = p.id_parte
+LEFT OUTER JOIN N_TipParteInDosar t ON t.id = p.id_tipcalitateparte
+GO
+-- The parties of a dossier whose name holds the searched text; @search is written as the full-text
+-- search of SQL Server takes it ("*text*").
+CREATE FUNCTION dbo.fn_ListaIDParte(@id_dosar bigint, @search nvarchar(200))
+RETURNS TABLE
+AS
+RETURN (SELECT id_parte FROM Parte
+        WHERE id_dosar = @id_dosar AND nume LIKE '%' + REPLACE(REPLACE(@search, '"', ''), '*', '') + '%')
+GO
+
+-- A party's statistical details (sex and arrest are 23_hearings.sql's): its class (id_TipClass),
+-- kind of person (id_tiporganizatieparte 1 natural person, 2 company), record, occupation, birth,
+-- languages, studies, the company's data; IsCompleted once the form was saved, Closed once the
+-- statistics were closed.
+ALTER TABLE Parte_Detalii ADD
+    id_TipClass int NULL,
+    id_tipantecedente int NULL,
+    ocupatie nvarchar(200) NULL,
+    id_tiporganizatieparte int NULL,
+    id_judet_nastere int NULL,
+    id_nationalitate int NULL,
+    stagiu_militar tinyint NULL,
+    ordine int NULL,
+    despagubiri_civile nvarchar(500) NULL,
+    JudecatInArestDays smallint NULL,
+    JudecatInArestMonths smallint NULL,
+    JudecatInArestYears smallint NULL,
+    FiscalCriminalRecord bit NULL,
+    RegistrationNumber varchar(50) NULL,
+    FiscalCode varchar(50) NULL,
+    IBAN varchar(50) NULL,
+    AssistentaJuridicaDinOficiu bit NULL,
+    JudecatInStareDeArestInAceastaCauza bit NULL,
+    Limba int NULL,
+    Interpret bit NULL,
+    Professions int NULL,
+    IsCompleted bit NOT NULL DEFAULT 0,
+    Closed bit NOT NULL DEFAULT 0,
+    StudiesId int NULL,
+    QualityOfAccusedPartyId int NULL,
+    CompanyAntecedente bit NULL
+GO
+CREATE VIEW v_Parte_Detalii AS
+SELECT id_parte, pf_nume, pf_prenume, pf_initiala, nume_tata, nume_mama, data_nastere, loc_nastere, minor, DataEmiteriiMandatulu,
+       DataExpirariiMandatulu, EvdetPrisonerId, id_TipClass, id_tipantecedente, ocupatie, id_tiporganizatieparte, id_judet_nastere, sex,
+       judecat_in_arest, id_nationalitate, stagiu_militar, ordine, despagubiri_civile, JudecatInArestDays, JudecatInArestMonths,
+       JudecatInArestYears, FiscalCriminalRecord, RegistrationNumber, FiscalCode, IBAN, AssistentaJuridicaDinOficiu,
+       JudecatInStareDeArestInAceastaCauza, Limba, Interpret, Professions, IsCompleted, Closed, StudiesId, QualityOfAccusedPartyId,
+       CompanyAntecedente
+FROM Parte_Detalii
+GO
+-- The classes of parties the statistics count (Parte.id_tipclass_fond): 1 accused, 2 injured
+-- party, 3 civil party, 4 plaintiff, 5 defendant.
+CREATE TABLE N_TipClass (id int NOT NULL PRIMARY KEY, nume nvarchar(100) NOT NULL, activ bit NOT NULL DEFAULT 1)
+GO
+CREATE VIEW v_N_TipClass AS SELECT id, nume, activ FROM N_TipClass
+GO
+-- The parties with their details (22_executions.sql, 23_hearings.sql), whether their role keeps
+-- statistics and their statistics' state.
+ALTER VIEW v_Parte_Parte_Detalii AS
+SELECT p.id_parte, p.id_dosar, p.nume, p.id_tipnumaridentificare, p.numar_identificare, p.ModeOfParticipation, p.ModeOfInfractions,
+       d.pf_nume, d.pf_prenume, d.pf_initiala, d.nume_tata, d.nume_mama, d.data_nastere, d.loc_nastere, d.minor,
+       d.DataEmiteriiMandatulu, d.DataExpirariiMandatulu, d.EvdetPrisonerId,
+       p.id_tipcalitateparte, t.nume AS tipcalitateparte, p.completare_tipcalitateparte, p.ordine, p.ordine_in_dosar,
+       p.id_tiporganizatieparte, p.JudecatInStareDeArestInAceastaCauza, d.judecat_in_arest, d.sex, d.judet_nastere,
+       t.nume AS tipparteindosar, p.id_tipclass_fond, c.nume AS tipclassnume, ISNULL(t.IsStatistical, 0) AS IsStatistical,
+       ISNULL(d.IsCompleted, 0) AS IsCompleted, ISNULL(d.Closed, 0) AS Closed
+FROM Parte p
+LEFT OUTER JOIN Parte_Detalii d ON d.id_parte = p.id_parte
+LEFT OUTER JOIN N_TipParteInDosar t ON t.id = p.id_tipcalitateparte
+LEFT OUTER JOIN N_TipClass c ON c.id = p.id_tipclass_fond
+GO
+CREATE TABLE Parte_Cetatenie (id_parte bigint NOT NULL, id_tipcetatenie int NOT NULL)
+GO
+CREATE VIEW v_Parte_Cetatenie AS SELECT id_parte, id_tipcetatenie, id_tipcetatenie AS id_cetatenie FROM Parte_Cetatenie
+GO
+
+-- The nomenclatures of the statistical form.
+CREATE TABLE N_TipCetatenie (id int NOT NULL PRIMARY KEY, nume nvarchar(100) NOT NULL, id_parinte int NULL, activ bit NOT NULL DEFAULT 1)
+GO
+CREATE VIEW v_N_TipCetatenie AS SELECT id, nume, activ, id_parinte FROM N_TipCetatenie
+GO
+CREATE TABLE N_TipAntecedente (id int NOT NULL PRIMARY KEY, nume nvarchar(100) NOT NULL, activ bit NOT NULL DEFAULT 1)
+GO
+CREATE VIEW v_N_TipAntecedente AS SELECT id, nume, activ FROM N_TipAntecedente
+GO
+CREATE TABLE N_Professions (id int NOT NULL PRIMARY KEY, nume nvarchar(100) NOT NULL, activ bit NOT NULL DEFAULT 1)
+GO
+CREATE VIEW v_N_Professions AS SELECT id, nume, activ FROM N_Professions
+GO
+CREATE TABLE N_Languages (id int NOT NULL PRIMARY KEY, nume nvarchar(100) NOT NULL, activ bit NOT NULL DEFAULT 1)
+GO
+CREATE VIEW v_N_Languages AS SELECT id, nume, activ FROM N_Languages
+GO
+CREATE TABLE N_Studii (id int NOT NULL PRIMARY KEY, nume nvarchar(100) NOT NULL, activ bit NOT NULL DEFAULT 1)
+GO
+CREATE VIEW v_N_Studii AS SELECT id, nume, activ FROM N_Studii
+GO
+CREATE TABLE N_QualityOfAccusedParty (id int NOT NULL PRIMARY KEY, nume nvarchar(100) NOT NULL, activ bit NOT NULL DEFAULT 1)
+GO
+CREATE VIEW v_N_QualityOfAccusedParty AS SELECT id, nume, activ FROM N_QualityOfAccusedParty
+GO
+-- The counties with their code and postal region.
+ALTER TABLE N_Judet ADD activ bit NOT NULL DEFAULT 1, prefix varchar(5) NULL, regiune_postala int NULL
+GO
+ALTER VIEW v_N_Judet AS SELECT id, nume, activ, prefix, regiune_postala FROM N_Judet
+GO
+-- The object types whose parties' occupation is asked.
+ALTER TABLE N_TipObiectDosar ADD IsRelatedToProfession bit NOT NULL DEFAULT 0
+GO
+CREATE VIEW v_N_TipObiectDosar_IsRelatedToProfession AS
+SELECT id_tipobiectdosar AS id FROM N_TipObiectDosar WHERE IsRelatedToProfession = 1
+GO
+
+-- Saves a party's statistical details (a row is made when it has none) and its citizenships
+-- (@id_cetatenie: ids joined by commas, "1,5,"). @data_nasterii comes as the date's text.
+-- RETURN 0, 1 when the party does not exist.
+CREATE PROCEDURE Parte_Detalii_Modifica
+    @id_parte bigint,
+    @id_judet_nastere int,
+    @fiul_lui_1 nvarchar(100),
+    @fiul_lui_2 nvarchar(100),
+    @data_nasterii varchar(30),
+    @locul_nasterii nvarchar(100),
+    @minor bit,
+    @sex bit,
+    @ocupatie nvarchar(200),
+    @id_cetatenie varchar(1000),
+    @id_nationalitate int,
+    @id_tipantecedente int,
+    @judecat_arest bit,
+    @stagiu_militar int,
+    @JudecatInArestDays smallint,
+    @JudecatInArestMonths smallint,
+    @JudecatInArestYears smallint,
+    @FiscalCriminalRecord bit,
+    @RegistrationNumber varchar(50),
+    @FiscalCode varchar(50),
+    @IBAN varchar(50),
+    @AssistentaJuridicaDinOficiu bit,
+    @JudecatInStareDeArestInAceastaCauza bit,
+    @Limba int,
+    @Interpret bit,
+    @Professions int,
+    @DataEmiteriiMandatulu datetime,
+    @DataExpirariiMandatulu datetime,
+    @IsCompleted bit,
+    @Closed bit,
+    @StudiesId int,
+    @QualityOfAccusedPartyId int,
+    @CompanyAntecedente bit,
+    @EvdetPrisonerId int
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @rest varchar(1000), @i int
+    IF NOT EXISTS (SELECT 1 FROM Parte WHERE id_parte = @id_parte) RETURN 1
+    IF NOT EXISTS (SELECT 1 FROM Parte_Detalii WHERE id_parte = @id_parte)
+        INSERT INTO Parte_Detalii (id_parte) VALUES (@id_parte)
+    UPDATE Parte_Detalii
+    SET id_judet_nastere = @id_judet_nastere, nume_tata = @fiul_lui_1, nume_mama = @fiul_lui_2,
+        data_nastere = CASE WHEN ISNULL(@data_nasterii, '') = '' THEN NULL ELSE CONVERT(datetime, @data_nasterii) END,
+        loc_nastere = @locul_nasterii, minor = ISNULL(@minor, 0), sex = @sex, ocupatie = @ocupatie, id_nationalitate = @id_nationalitate,
+        id_tipantecedente = @id_tipantecedente, judecat_in_arest = @judecat_arest, stagiu_militar = @stagiu_militar,
+        JudecatInArestDays = @JudecatInArestDays, JudecatInArestMonths = @JudecatInArestMonths, JudecatInArestYears = @JudecatInArestYears,
+        FiscalCriminalRecord = @FiscalCriminalRecord, RegistrationNumber = @RegistrationNumber, FiscalCode = @FiscalCode, IBAN = @IBAN,
+        AssistentaJuridicaDinOficiu = @AssistentaJuridicaDinOficiu, JudecatInStareDeArestInAceastaCauza = @JudecatInStareDeArestInAceastaCauza,
+        Limba = @Limba, Interpret = @Interpret, Professions = @Professions, DataEmiteriiMandatulu = @DataEmiteriiMandatulu,
+        DataExpirariiMandatulu = @DataExpirariiMandatulu, IsCompleted = ISNULL(@IsCompleted, 0), Closed = ISNULL(@Closed, 0),
+        StudiesId = @StudiesId, QualityOfAccusedPartyId = @QualityOfAccusedPartyId, CompanyAntecedente = @CompanyAntecedente,
+        EvdetPrisonerId = @EvdetPrisonerId
+    WHERE id_parte = @id_parte
+    IF ISNULL(@id_cetatenie, '') <> ''
+    BEGIN
+        DELETE FROM Parte_Cetatenie WHERE id_parte = @id_parte
+        SET @rest = @id_cetatenie
+        WHILE CHARINDEX(',', @rest) > 0
+        BEGIN
+            SET @i = CHARINDEX(',', @rest)
+            IF @i > 1 INSERT INTO Parte_Cetatenie (id_parte, id_tipcetatenie) VALUES (@id_parte, CAST(LEFT(@rest, @i - 1) AS int))
+            SET @rest = SUBSTRING(@rest, @i + 1, 1000)
+        END
+        IF @rest <> '' INSERT INTO Parte_Cetatenie (id_parte, id_tipcetatenie) VALUES (@id_parte, CAST(@rest AS int))
+    END
+    RETURN 0
+END
+GO
+
+-- Seed: the roles that keep statistics (the parties, not the participants), the injured and civil
+-- parties of the penal matter, and the nomenclatures of the form (citizenship 2 Romanian and 109
+-- Moldovan first, as the form lists them).
+UPDATE N_TipParteInDosar SET IsStatistical = 1 WHERE participant = 0
+GO
+INSERT INTO N_TipParteInDosar (id, nume, participant, IsStatistical) VALUES (9, N'Parte vătămată', 0, 1), (10, N'Parte civilă', 0, 1)
+GO
+INSERT INTO N_TipCategorieCaz_X_TipParteInDosar (id_TipCategorieCaz, id_TipParteInDosar) VALUES (2, 9), (2, 10)
+GO
+INSERT INTO N_TipClass (id, nume) VALUES (1, N'Inculpat'), (2, N'Parte vătămată'), (3, N'Parte civilă'), (4, N'Reclamant'), (5, N'Pârât')
+GO
+INSERT INTO N_TipCetatenie (id, nume) VALUES (2, N'română'), (109, N'moldovenească'), (3, N'maghiară'), (4, N'bulgară')
+GO
+INSERT INTO N_TipAntecedente (id, nume) VALUES (1, N'fără antecedente'), (2, N'recidivist'), (3, N'cu antecedente')
+GO
+INSERT INTO N_Professions (id, nume) VALUES (1, N'funcţionar'), (2, N'muncitor'), (3, N'medic'), (4, N'fără ocupaţie')
+GO
+INSERT INTO N_Languages (id, nume) VALUES (1, N'maghiară'), (2, N'romani'), (3, N'engleză')
+GO
+INSERT INTO N_Studii (id, nume) VALUES (1, N'primare'), (2, N'medii'), (3, N'superioare')
+GO
+INSERT INTO N_QualityOfAccusedParty (id, nume) VALUES (1, N'funcţionar public'), (2, N'altă calitate')
+GO
