@@ -63,7 +63,7 @@ Public Class RepartizareDosareComplet
         If Not String.IsNullOrEmpty(val_nr_dosar) Then
             ' No wildcards are added, so this is an exact match unless the user types % or _ in
             ' the case number.
-            sb.Append(" and d.numar_national LIKE @nr_dosar")
+            sb.Append(" and d.numar_national LIKE @nr_dosar ")
             parameters.Add(New SqlParameter("@nr_dosar", val_nr_dosar))
         End If
 
@@ -71,7 +71,7 @@ Public Class RepartizareDosareComplet
         ' "0" is the value of the 'Toti judecatorii' row bound in Page_Load, and it means no
         ' filter on the judge.
         If Not String.IsNullOrEmpty(val_id_presedinte) And val_id_presedinte <> "0" Then
-            sb.Append(" and d.judecator_responsabil = @id_presedinte")
+            sb.Append(" and d.judecator_responsabil = @id_presedinte ")
             parameters.Add(New SqlParameter("@id_presedinte", val_id_presedinte))
         End If
 
@@ -79,7 +79,7 @@ Public Class RepartizareDosareComplet
         ' "0" is the value of the placeholder row from CompletBind, and it means no filter on the
         ' panel.
         If Not String.IsNullOrEmpty(val_id_complet) And val_id_complet <> "0" Then
-            sb.Append(" and d.complet_responsabil = @id_complet")
+            sb.Append(" and d.complet_responsabil = @id_complet ")
             parameters.Add(New SqlParameter("@id_complet", val_id_complet))
         End If
 

@@ -24,6 +24,7 @@ Partial Class IstoricRepartizareFaraPrim
 #Region "Declaration"
 
     Protected _PrintMode As Boolean = False
+    Protected WithEvents wcReportExport As Global._controls_wcRaportExport
 
 #End Region
 
@@ -288,6 +289,7 @@ Partial Class IstoricRepartizareFaraPrim
 
             gvPrint.DataSource = MyData
             gvPrint.DataBind()
+            wcReportExport.GenerateReportContentFromGridView(gvPrint)
         Catch tae As Threading.ThreadAbortException
             Throw tae
         Catch ex As Exception

@@ -29,6 +29,7 @@ Public Class IstoricRepartizareFaraPrimComplet
     Protected WithEvents gvPrint As Global.System.Web.UI.WebControls.GridView
     Protected WithEvents pnlPrint As Global.System.Web.UI.WebControls.Panel
     Protected WithEvents form1 As Global.System.Web.UI.HtmlControls.HtmlForm
+    Protected WithEvents wcReportExport As Global._controls_wcRaportExport
 
     Protected _PrintMode As Boolean = False
 
@@ -267,6 +268,7 @@ Public Class IstoricRepartizareFaraPrimComplet
 
             gvPrint.DataSource = Microsoft.ApplicationBlocks.Data.SqlHelper.ExecuteDataset(ConnectionString, CommandType.Text, sbSQL, parametri.ToArray())
             gvPrint.DataBind()
+            wcReportExport.GenerateReportContentFromGridView(gvPrint)
         Catch tex As Threading.ThreadAbortException
             Throw tex
         Catch ex As System.Exception

@@ -11,6 +11,7 @@ Partial Public Class IstoricRepartizareFaraPrimSectii
     Implements System.Web.SessionState.IRequiresSessionState
 
     Protected _PrintMode As Boolean = False 'declarare variable folosite in controale
+    Protected WithEvents wcReportExport As Global._controls_wcRaportExport
 
 #Region "UX GENERATION"
 
@@ -57,7 +58,7 @@ Partial Public Class IstoricRepartizareFaraPrimSectii
         If dpRepartizareDate.isValid And Not dpRepartizareDate.isEmpty Then
             ' The upper bound is one day past dDate, so rows at any time on the last chosen day
             ' are still inside the range; style 103 reads the text as day/month/year.
-            sbSQL.Append(String.Format("AND d.data  between  CONVERT(DATETIME, '{0} 00:00:00.000', 103) AND CONVERT(DATETIME, '{1}', 103)", dpRepartizareDate.sDate, dpRepartizareDate.dDate.AddDays(1).ToString))
+            sbSQL.Append(String.Format("AND d.data  between  CONVERT(DATETIME, '{0} 00:00:00.000', 103) AND CONVERT(DATETIME, '{1}', 103)", dpRepartizareDate.sDate, dpRepartizareDate.dDate.AddDays(1).ToString("dd/MM/yyyy")))
         Else
             ' An invalid or empty date is cleared so the field does not show a filter that was not
             ' applied.
@@ -212,6 +213,7 @@ Partial Public Class IstoricRepartizareFaraPrimSectii
 
             gvPrint.DataSource = SqlHelper.ExecuteDataset(ConnectionString, CommandType.Text, Sql)
             gvPrint.DataBind()
+            wcReportExport.GenerateReportContentFromGridView(gvPrint)
         Catch threadEx As System.Threading.ThreadAbortException
             Throw threadEx
         Catch ex As Exception

@@ -172,6 +172,7 @@ sealed class Sql
             case "date": return "public.todate(" + v + ", " + st + ")::date";
             case "integer": case "bigint": case "smallint": return x is IntegerLiteral ? "(" + v + "::" + pg + ")" : "public.toint(" + v + ")::" + pg;
             case "boolean": return "(" + v + ")::boolean";
+            case "double precision": case "real": return "public.tofloat(" + v + ")::" + pg;
             case "bytea": return x is StringLiteral ? "convert_to(" + v + ", 'UTF8')" : "(" + v + ")::bytea";
             default: return "(" + v + ")::" + pg;
         }

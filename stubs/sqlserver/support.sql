@@ -33,6 +33,10 @@ CREATE OR REPLACE FUNCTION public.isnull(integer, boolean) RETURNS integer LANGU
 CREATE OR REPLACE FUNCTION public.isnull(citext, integer) RETURNS citext LANGUAGE sql IMMUTABLE AS 'SELECT coalesce($1, $2::text::citext)';
 -- A text column with a literal ('') stays text (the literal would otherwise be read as integer).
 CREATE OR REPLACE FUNCTION public.isnull(citext, text) RETURNS citext LANGUAGE sql IMMUTABLE AS 'SELECT coalesce($1, $2::citext)';
+-- A number with a text (ISNULL(complexitate, '')) takes the text converted to the number, '' being 0.
+CREATE OR REPLACE FUNCTION public.isnull(integer, text) RETURNS integer LANGUAGE sql IMMUTABLE AS 'SELECT coalesce($1, CASE WHEN btrim($2) = '''' THEN 0 ELSE btrim($2)::int END)';
+CREATE OR REPLACE FUNCTION public.isnull(bigint, text) RETURNS bigint LANGUAGE sql IMMUTABLE AS 'SELECT coalesce($1, CASE WHEN btrim($2) = '''' THEN 0 ELSE btrim($2)::bigint END)';
+CREATE OR REPLACE FUNCTION public.isnull(numeric, text) RETURNS numeric LANGUAGE sql IMMUTABLE AS 'SELECT coalesce($1, CASE WHEN btrim($2) = '''' THEN 0 ELSE btrim($2)::numeric END)';
 -- SUM keeps the argument's integer type.
 CREATE OR REPLACE FUNCTION public.tsum_i2(integer, smallint) RETURNS integer LANGUAGE sql IMMUTABLE AS 'SELECT CASE WHEN $2 IS NULL THEN $1 ELSE coalesce($1, 0) + $2 END';
 DO $$ DECLARE s text; BEGIN FOREACH s IN ARRAY ARRAY[
@@ -134,6 +138,11 @@ END $$;
 CREATE OR REPLACE FUNCTION public.todate(v timestamp, style int) RETURNS timestamp LANGUAGE sql IMMUTABLE AS 'SELECT v';
 CREATE OR REPLACE FUNCTION public.todate(v date, style int) RETURNS timestamp LANGUAGE sql IMMUTABLE AS 'SELECT v::timestamp';
 CREATE OR REPLACE FUNCTION public.todate(v numeric, style int) RETURNS timestamp LANGUAGE sql IMMUTABLE AS 'SELECT ''1900-01-01''::timestamp + v * interval ''1 day''';
+CREATE OR REPLACE FUNCTION public.todate(v double precision, style int) RETURNS timestamp LANGUAGE sql IMMUTABLE AS 'SELECT ''1900-01-01''::timestamp + v * interval ''1 day''';
+-- CAST/CONVERT to float: a datetime is the days (with their fraction) since 1900-01-01.
+CREATE OR REPLACE FUNCTION public.tofloat(v timestamp) RETURNS double precision LANGUAGE sql IMMUTABLE AS 'SELECT extract(epoch FROM v - ''1900-01-01''::timestamp)::double precision / 86400';
+CREATE OR REPLACE FUNCTION public.tofloat(v double precision) RETURNS double precision LANGUAGE sql IMMUTABLE AS 'SELECT v';
+CREATE OR REPLACE FUNCTION public.tofloat(v text) RETURNS double precision LANGUAGE sql IMMUTABLE AS 'SELECT trim(v)::double precision';
 -- CONVERT/CAST to integers truncates.
 CREATE OR REPLACE FUNCTION public.toint(v text) RETURNS bigint LANGUAGE sql IMMUTABLE AS 'SELECT trunc(trim(v)::numeric)::bigint';
 CREATE OR REPLACE FUNCTION public.toint(v numeric) RETURNS bigint LANGUAGE sql IMMUTABLE AS 'SELECT trunc(v)::bigint';

@@ -228,4 +228,160 @@ Public Class DistributionTests
             Clean("144__/2/2099", "T14 I")
         End Try
     End Sub
+
+    ' Runs the department's automatic distribution as the page does.
+    Private Shared Sub Distribute()
+        Db.Exec("DECLARE @n int, @p bigint, @s bigint, @c int, @m int, @x real EXEC AutomaticDistribution 1, 1, 1, @n OUTPUT, @p OUTPUT, @s OUTPUT, @c OUTPUT, @m OUTPUT, @x OUTPUT")
+    End Sub
+
+    <Fact>
+    Public Sub DossiersAllocatedWithoutAFirstHearingAreSearchedPagedAndPrinted()
+        ' Eleven ordinary dossiers with no hearing in their days are allocated to panels; the list
+        ' (allocated from today on) pages them ten at a time and finds them by number and panel.
+        Dim b As Browser = LogIn("admin")
+        Try
+            For i As Integer = 1 To 11
+                Dossier("145" & i.ToString("00") & "/2/2099", 2, 1)
+            Next
+            Distribute()
+            b.Get("repartizare_dosar_complet.aspx")
+            Assert.Contains("Număr înregistrări: <b>11</b>, afişate: <b>1</b> - <b>10</b>", b.Html)
+            b.PostBack("gvSearchResults", "Page$2")
+            Assert.Contains("afişate: <b>11</b> - <b>11</b>", b.Html)
+            Dim panelId As String = CStr(Db.Scalar("SELECT complet_responsabil FROM Dosar WHERE numar_national = '14503/2/2099'"))
+            b.Post("btnSearch", "nrDosar", "14503/2/2099", "id_complet", panelId)
+            Assert.Matches("<td>14503/2/2099</td><td>\d\d/\d\d/2\d{3}</td><td>Fond</td><td>pretenţii</td><td>[^<]+</td><td>[^<]*</td><td>" & Date.Today.AddDays(10).ToString("dd\/MM\/yyyy") & "</td>", b.Html)
+            Assert.DoesNotContain("14504/2/2099", b.Html)
+            b.Post("btnPrint")
+            Assert.DoesNotContain("name=""btnSearch""", b.Html)
+            Assert.Contains("<td>14503/2/2099</td>", b.Html)
+        Finally
+            Clean("145__/2/2099", "T14 F")
+        End Try
+    End Sub
+
+    ' A dossier of the complexity allocated to the panel without a first hearing (as the
+    ' distribution does), minutes ago, its first hearing recommended in ten days.
+    Private Shared Function Allocated(ByVal number As String, ByVal panelId As Long, ByVal complexity As Integer, ByVal minutesAgo As Integer) As Long
+        Dim d As Long = Dossier(number, 2, complexity)
+        Dim at As String = "DATEADD(minute, -" & minutesAgo & ", GETDATE())"
+        Db.Exec("INSERT INTO DosareAlocateComplet (DosarId, CompletId, RecommendedDate, data) VALUES (" & d & ", " & panelId & ", DATEADD(day, 10, GETDATE()), " & at & ") " &
+                "INSERT INTO DosareAlocateCompletIstoric (id_dosar, numar_national, numar_dosar, id_departament, id_complet, nume_complet, id_personal, data) " &
+                "SELECT id_dosar, numar_national, numar_chr, 1, " & panelId & ", (SELECT nume FROM Complet WHERE id_complet = " & panelId & "), 1, " & at & " FROM Dosar WHERE id_dosar = " & d & " " &
+                "UPDATE Dosar SET complet_responsabil = " & panelId & ", tip_repartizare = 1, data_repartizare = " & at & " WHERE id_dosar = " & d)
+        Return d
+    End Function
+
+    <Fact>
+    Public Sub HistoryOfAllocationsShowsTheHearingScoreAndExports()
+        ' Two dossiers allocated to one panel: the second's score counts the first's complexity.
+        ' The preliminary acts filter keeps the dossiers whose acts are done.
+        Dim b As Browser = LogIn("admin")
+        Try
+            Dim c As Long = Panel("T14 H", 100)
+            Allocated("14601/2/2099", c, 3, 2)
+            Dim d2 As Long = Allocated("14602/2/2099", c, 4, 1)
+            Db.Exec("UPDATE Dosar SET acte_prealabile_finalizate = 1 WHERE id_dosar = " & d2)
+            b.Get("istoric_repartizare_faraprim.aspx")
+            b.Post("btnFilter", "ddlDepartement", "1", "txbNumarNational", "14602/2/2099")
+            Assert.Matches("<td>14602/2/2099</td><td>14602/2/2099</td><td>\d\d/\d\d/\d{4}</td><td>T14 H</td><td>Administrator Sistem</td>(<td>[^<]*</td>){2}<td>4</td><td>" & Date.Today.AddDays(10).ToString("dd\/MM\/yyyy") & "</td><td>7</td><td>A</td>", b.Html)
+            b.Post("btnFilter", "ddlDepartement", "1", "txbNumarNational", "", "acte_prealabile", "on")
+            Assert.Contains("<td>14602/2/2099</td>", b.Html)
+            Assert.DoesNotContain("<td>14601/2/2099</td>", b.Html)
+            b.Post("btnPrint")
+            Assert.Contains("<td>14602/2/2099</td>", b.Html)
+            b.Post("btnBack")
+            b.Post("wcReportExport$btnSubmit", "OutputType", "radioDOC")
+            Assert.Contains("filename=istoric_repartizare_faraprim.doc", b.Headers("Content-Disposition"))
+            Assert.Contains("<td>14602/2/2099</td>", b.Html)
+        Finally
+            Clean("146__/2/2099", "T14 H")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub HistoryOfAllocationsByPanelFiltersPrintsAndExports()
+        ' The panels listed are those that got dossiers on the chosen days; one chosen, its
+        ' allocations are listed, printed and exported.
+        Dim b As Browser = LogIn("admin")
+        Try
+            Dim c1 As Long = Panel("T14 P1", 100), c2 As Long = Panel("T14 P2", 100)
+            Allocated("14701/2/2099", c1, 2, 1)
+            Allocated("14702/2/2099", c2, 5, 1)
+            b.Get("istoric_repartizare_faraprim_complet.aspx")
+            Assert.Contains(">T14 P1</option>", b.Html)
+            b.Post("btnFilter", "ddlComplet", CStr(c2))
+            Assert.Matches("<td>14702/2/2099</td><td>14702/2/2099</td><td>\d\d/\d\d/\d{4}</td><td>T14 P2</td>(<td>[^<]*</td>){2}<td>5</td><td>" & Date.Today.AddDays(10).ToString("dd\/MM\/yyyy") & "</td><td>5</td><td>A</td>", b.Html)
+            Assert.DoesNotContain("<td>14701/2/2099</td>", b.Html)
+            b.Post("btnPrint")
+            Assert.Contains("<td>14702/2/2099</td>", b.Html)
+            b.Post("btnBack")
+            Dim lastYear As String() = {"dpRepartizareDateFrom$date_a", CStr(Date.Today.Year - 1), "dpRepartizareDateTo$date_a", CStr(Date.Today.Year - 1)}
+            b.Post("btnAlege", lastYear)
+            Assert.DoesNotContain(">T14 P1</option>", b.Html)
+            b.Post("btnReset")
+            Assert.Contains("value=""" & Date.Today.Year & """ name=""dpRepartizareDateTo$date_a""", b.Html)
+            b.Post("btnFilter", "ddlComplet", "0")
+            b.Post("wcReportExport$btnSubmit", "OutputType", "radioHTM")
+            Assert.Contains("filename=istoric_repartizare_faraprim_complet.htm", b.Headers("Content-Disposition"))
+            Assert.Contains("<td>14701/2/2099</td>", b.Html)
+        Finally
+            Clean("147__/2/2099", "T14 P_")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub HistoryOfAllocationsByDepartmentFiltersPrintsAndExports()
+        ' The departments chosen and the day of the allocation (up to the next day) filter the list.
+        Dim b As Browser = LogIn("admin")
+        Try
+            Allocated("14801/2/2099", Panel("T14 S", 100), 2, 1)
+            b.Get("IstoricRepartizareFaraPrimSectii.aspx")
+            Dim today As String() = {"selDepartament", "1", "dpRepartizareDate$date_z", CStr(Date.Today.Day), "dpRepartizareDate$date_l", CStr(Date.Today.Month), "dpRepartizareDate$date_a", CStr(Date.Today.Year)}
+            b.Post("btnFilter", today)
+            Assert.Contains("<td>14801/2/2099</td><td>14801/2/2099</td><td>Secţia I civilă</td>", b.Html)
+            b.Post("btnFilter", "selDepartament", "2")
+            Assert.DoesNotContain("<td>14801/2/2099</td>", b.Html)
+            b.Post("btnFilter", today)
+            b.Post("btnPrint")
+            Assert.Contains("<td>14801/2/2099</td>", b.Html)
+            b.Post("btnBack")
+            b.Post("wcReportExport$btnSubmit", "OutputType", "radioXLS")
+            Assert.Contains("filename=istoric_repartizare_faraprim_sectii.xls", b.Headers("Content-Disposition"))
+            Assert.Contains("<td>14801/2/2099</td>", b.Html)
+        Finally
+            Clean("148__/2/2099", "T14 S")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DailySituationShowsTheNewAndOngoingDossiersOfEachHearing()
+        ' Today a new dossier was distributed to a hearing, and an ongoing one (heard before) moved
+        ' to it by hand from its next hearing: the day's situation of the panel shows both, under their
+        ' headers; it opens from its form, sends back to it a wrong range and exports to Word.
+        Dim b As Browser = LogIn("admin")
+        Try
+            Dim c As Long = Panel("T14 Z", 100)
+            Dim s0 As Long = Hearing(c, -20), s1 As Long = Hearing(c, -10), s As Long = Hearing(c, 5)
+            Dim d1 As Long = Dossier("14901/2/2099", 1, 1), d2 As Long = Dossier("14902/2/2099", 1, 1)
+            Db.Exec("DECLARE @r varchar(100) EXEC DistributeDossier " & d1 & ", " & s & ", 1, 1 " &
+                    "INSERT INTO Sedinta_Dosar (id_sedinta, id_dosar, data_inregistrare) VALUES (" & s0 & ", " & d2 & ", DATEADD(day, -30, GETDATE())), (" & s1 & ", " & d2 & ", DATEADD(day, -20, GETDATE())) " &
+                    "EXEC Sedinta_Dosar_Complet_Modifica " & s1 & ", " & d2 & ", '" & Date.Today.AddDays(5).ToString("dd\/MM\/yyyy") & "', '09:00', " & c & ", 1, 1, 'T14', @r OUTPUT")
+            b.Get("situatie_repartizare_zilnica_show.aspx")
+            Assert.EndsWith("/situatie_repartizare_zilnica.aspx", b.Url)
+            Assert.Contains(">T14 Z</option>", b.Html)
+            Dim t As Date = Date.Today
+            Dim range As String = "?dt_z=" & t.Day & "&dt_l=" & t.Month & "&dt_a=" & t.Year & "&dtTo_z=" & t.Day & "&dtTo_l=" & t.Month & "&dtTo_a=" & t.Year & "&id_complet=" & c
+            b.Get("situatie_repartizare_zilnica_show.aspx" & range)
+            Assert.Matches("Dosare înregistrate la " & t.ToString("dd\/MM\/yyyy") & "[\s\S]*" & t.AddDays(5).ToString("dd\/MM\/yyyy") & "</td><td>T14 Z</td>", b.Html)
+            Assert.Matches("<b>Dosare nou intrate</b><br />14901/2/2099 Fond automat: True modificat: False<br />\s*<br /><b>Dosare aflate pe rol</b><br />14902/2/2099 Fond automat: True modificat: True", b.Html)
+            b.PostBack("lbWordExport", "")
+            Assert.Contains("filename=a.doc", b.Headers("Content-Disposition"))
+            Assert.Contains("14902/2/2099", b.Html)
+            b.Get("situatie_repartizare_zilnica_show.aspx" & range.Replace("dt_a=" & t.Year, "dt_a=" & (t.Year + 1)))
+            Assert.EndsWith("/situatie_repartizare_zilnica.aspx", b.Url)
+        Finally
+            Clean("149__/2/2099", "T14 Z")
+        End Try
+    End Sub
 End Class
