@@ -40,7 +40,7 @@ GO
 
 -- Moves the dossier to @id_departament_destinatie and records the move. RETURN 0 on success,
 -- 1 when the dossier does not exist, 2 when it is not in @id_departament_sursa, 3 when the
--- destination is the source or no department.
+-- destination is the source or no department (@id_department_movement 0 then).
 CREATE PROCEDURE MoveDossierToAnotherDepartment
     @id_dosar bigint,
     @numar_national varchar(25),
@@ -54,6 +54,7 @@ CREATE PROCEDURE MoveDossierToAnotherDepartment
 AS
 BEGIN
     SET NOCOUNT ON
+    SET @id_department_movement = 0
     IF NOT EXISTS (SELECT 1 FROM Dosar WHERE id_dosar = @id_dosar) RETURN 1
     IF NOT EXISTS (SELECT 1 FROM Dosar WHERE id_dosar = @id_dosar AND id_departament = @id_departament_sursa) RETURN 2
     IF @id_departament_destinatie = @id_departament_sursa

@@ -153,7 +153,7 @@ Partial Class DepartamentMovements
             id_departamentDestination = params(4).Value
         End If
 
-        Dim id_movement As Long = params(8).Value
+        Dim id_movement As Long = params(9).Value
 
         Dim department_destination_name As Object = GetSomethingFromSomething("nume", "v_departament", "id_departament = " & id_departamentDestination)
 

@@ -406,4 +406,31 @@ Public Class PartiDocumenteTests
             Clean(9112)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub DossierIsMovedToAnotherDepartment()
+        ' departament_movements.aspx (111): a dossier moves to another department, not to its own
+        ' nor while it is being transferred to another court; the move is logged and shown in the
+        ' movements log it leads to.
+        Dim d As Long = NewDossier(9113)
+        Try
+            Dim b As Browser = LogIn("admin")
+            b.Get("departament_movements.aspx?id_dosar=" & d)
+            Dim combo As String = P & "WcComboDepartaments$DropDownList1"
+            b.Post(P & "btnAdauga", combo, "1")
+            Assert.Contains("Selectaţi secţia destinaţie.", b.Html)
+            Db.Exec("UPDATE Dosar SET TransferStatusID = 1 WHERE id_dosar = " & d)
+            b.Post(P & "btnAdauga", combo, "2")
+            Assert.Contains("Dosarul a fost transferat, mutarea nu este permisă.", b.Html)
+            Db.Exec("UPDATE Dosar SET TransferStatusID = 0 WHERE id_dosar = " & d)
+            b.Post(P & "btnAdauga", combo, "2", P & "txtNote", "la cererea preşedintelui")
+            Assert.EndsWith("/dosar_movements.aspx", b.Url)
+            Assert.Equal(2, CInt(Db.Scalar("SELECT id_departament FROM Dosar WHERE id_dosar = " & d)))
+            Assert.Equal("la cererea preşedintelui", CStr(Db.Scalar("SELECT note FROM Department_Movement WHERE id_dosar = " & d & " AND id_departament_sursa = 1 AND id_departament_destinatie = 2")))
+            b.Post(P & "btnFiltreaza", P & "txtNumarNational", NationalNumber(d))
+            Assert.Contains("<td>Secţia I civilă</td><td>Tribunalul Exemplu</td><td>Secţia penală</td>", b.Html)
+        Finally
+            Clean(9113)
+        End Try
+    End Sub
 End Class
