@@ -141,6 +141,39 @@ Public Class DistributionTests
     End Sub
 
     <Fact>
+    Public Sub DistributionLeavesOutExcludedDaysAndDossiersWithoutComplexity()
+        ' The hearing in three days falls on an excluded day: the dossier goes to the one in four
+        ' days. A dossier with no complexity waits, with the reason in the list.
+        Dim b As Browser = LogIn("admin")
+        Try
+            Dim c As Long = Panel("T14 E", 10)
+            Hearing(c, 3)
+            Dim s As Long = Hearing(c, 4)
+            Db.Exec("INSERT INTO ExcludedDistributionDays (ExcludedDay, Reason) VALUES (CONVERT(datetime, CONVERT(varchar(10), DATEADD(day, 3, GETDATE()), 120), 120), 'T14 zi')")
+            Dim d As Long = Dossier("14211/2/2099", 1, 2), d2 As Long = Dossier("14212/2/2099", 1, 2)
+            Db.Exec("UPDATE Dosar SET complexitate = NULL WHERE id_dosar = " & d2)
+            b.Get("repartizare_dosare.aspx")
+            b.Post("btnRepartizare")
+            Assert.Contains("S-a repartizat un dosar.", b.Html)
+            Assert.Equal(s, CLng(Db.Scalar("SELECT id_sedinta FROM Sedinta_Dosar WHERE id_dosar = " & d)))
+            Assert.Contains("Dosare de repartizat: <b>1</b>", b.Html)
+            Assert.Contains("<td>Dosarul nu are termen de distribuire sau complexitate.</td>", b.Html)
+        Finally
+            Db.Exec("DELETE FROM ExcludedDistributionDays WHERE Reason = 'T14 zi'")
+            Clean("1421_/2/2099", "T14 E")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DistributionNeedsTheRightToAdd()
+        ' The clerk, who may not add on the page, sees the pending dossiers but cannot run it.
+        Dim b As Browser = LogIn("grefier")
+        Assert.Contains("Dosare de repartizat:", b.Get("repartizare_dosare.aspx"))
+        Assert.Matches("<input[^>]*name=""btnRepartizare""[^>]*disabled=""disabled""", b.Html)
+        Assert.DoesNotMatch("<input[^>]*name=""btnRepartizare""[^>]*disabled", LogIn("admin").Get("repartizare_dosare.aspx"))
+    End Sub
+
+    <Fact>
     Public Sub ClerkModifiesDeletesAndSendsAManualAssignment()
         ' A dossier put on a hearing by hand is listed, found, loaded, moved to another panel's
         ' day (its hearing is made), taken off it, and sent to another department; the reason is
