@@ -167,7 +167,7 @@ SELECT d.id_dosar, d.numar, d.numar_chr, d.numar_national, d.data, d.id_departam
        d.id_tipcategoriecaz, d.id_tipstadiuprocesual, s.nume AS tipstadiuprocesual, s.nume AS tipstadiuprocesualobiectdosar,
        d.id_tipobiectdosar, o.denumire AS tipobiectdosar, d.obiect, d.obiectdosar, d.minori_arestati, d.texte_lege,
        d.continut_sesizare, d.cuvinte_cheie, d.id_tipdecizie_finala, d.data_solutionare, d.automat, d.confidential,
-       d.creator, d.DossierIsVisible, d.data_initiala
+       d.creator, d.DossierIsVisible, d.data_initiala, d.complet_responsabil, d.judecator_responsabil, d.alte_persoane_alertabile
 FROM Dosar d
 INNER JOIN Departament dep ON dep.id_departament = d.id_departament
 LEFT OUTER JOIN N_TipStadiuProcesual s ON s.id = d.id_tipstadiuprocesual
@@ -637,6 +637,144 @@ BEGIN
     UPDATE Dosar SET ArchivingDate = NULL WHERE id_dosar = @id_dosar
     RETURN 0
 END
+GO
+
+-- The dossiers associated with a dossier (both ways), or identical to it (@include_me 1: itself
+-- too), as the associated dossiers' page lists them.
+CREATE PROCEDURE GetAssociatedDossiers
+    @numar_national varchar(25),
+    @include_me int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT d.id_dosar, d.numar_national, d.data, d.DepartamentNume, d.tipstadiuprocesual, d.tipobiectdosar, d.obiectdosar
+    FROM v_Dosar_Creare d
+    WHERE d.numar_national IN (SELECT ParentNumarNational FROM Dosar_Associated WHERE numar_national = @numar_national AND Identical = 0
+                               UNION SELECT numar_national FROM Dosar_Associated WHERE ParentNumarNational = @numar_national AND Identical = 0)
+       OR (@include_me = 1 AND d.numar_national = @numar_national)
+    ORDER BY d.data DESC
+END
+GO
+CREATE PROCEDURE GetAssociatedIdenticalDossiers
+    @numar_national varchar(25),
+    @include_me int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT d.id_dosar, d.numar_national, d.data, d.DepartamentNume, d.tipstadiuprocesual, d.tipobiectdosar, d.obiectdosar
+    FROM v_Dosar_Creare d
+    WHERE d.numar_national IN (SELECT ParentNumarNational FROM Dosar_Associated WHERE numar_national = @numar_national AND Identical = 1
+                               UNION SELECT numar_national FROM Dosar_Associated WHERE ParentNumarNational = @numar_national AND Identical = 1)
+       OR (@include_me = 1 AND d.numar_national = @numar_national)
+    ORDER BY d.data DESC
+END
+GO
+-- A dossier that came from another court under the national number of a dossier of this court
+-- (its source dossier, Dosar_Inclus.numar, is that number) is associated with it. RETURN 0.
+CREATE PROCEDURE UpdateAssociatedIdenticalTableWithTransferedDossiers
+AS
+BEGIN
+    SET NOCOUNT ON
+    INSERT INTO Dosar_Associated (numar_national, ParentNumarNational)
+    SELECT DISTINCT d.numar_national, s.numar_national
+    FROM Dosar_Inclus i
+    INNER JOIN Dosar d ON d.id_dosar = i.id_dosar
+    INNER JOIN Dosar s ON s.numar_national = i.numar AND s.id_dosar <> d.id_dosar
+    WHERE NOT EXISTS (SELECT 1 FROM Dosar_Associated a WHERE a.numar_national = d.numar_national AND a.ParentNumarNational = s.numar_national)
+    RETURN 0
+END
+GO
+
+-- Relations of a dossier with other dossiers or works (tip_sursa / tip_destinatie 0: a dossier by
+-- its national number, with its id; 1: a work by its number), the relation's text and way.
+CREATE TABLE N_WaysOfRelatingDossiers (id int NOT NULL PRIMARY KEY, nume nvarchar(200) NOT NULL, activ bit NOT NULL DEFAULT 1)
+GO
+CREATE VIEW v_N_WaysOfRelatingDossiers AS SELECT id, nume, activ FROM N_WaysOfRelatingDossiers
+GO
+CREATE TABLE Relatie (
+    id_relatie bigint IDENTITY(1,1) PRIMARY KEY,
+    id_sursa bigint NULL,
+    numar_sursa varchar(50) NOT NULL,
+    tip_sursa int NOT NULL,
+    id_destinatie bigint NULL,
+    numar_destinatie varchar(50) NOT NULL,
+    tip_destinatie int NOT NULL,
+    tiprelatie nvarchar(200) NULL,
+    WayOfRelatingDossiers int NULL
+)
+GO
+CREATE VIEW v_Relatie AS
+SELECT r.id_relatie, r.id_sursa, r.numar_sursa, r.tip_sursa, r.id_destinatie, r.numar_destinatie, r.tip_destinatie, r.tiprelatie,
+       r.WayOfRelatingDossiers, w.nume AS WayOfRelatingDossiersName
+FROM Relatie r LEFT OUTER JOIN N_WaysOfRelatingDossiers w ON w.id = r.WayOfRelatingDossiers
+GO
+-- Adds a relation (@id_relatie NULL) or modifies one. A dossier destination must exist (its id is
+-- kept); a dossier is not related to itself. RETURN 0; 1 when refused.
+CREATE PROCEDURE Relatie_Adauga
+    @id_sursa bigint,
+    @numar_sursa varchar(50),
+    @tip_sursa int,
+    @numar_destinatie varchar(50),
+    @tip_destinatie int,
+    @tiprelatie nvarchar(200),
+    @WayOfRelatingDossiers int = NULL,
+    @id_relatie bigint = NULL
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @id_destinatie bigint
+    IF @tip_destinatie = 0
+    BEGIN
+        SELECT @id_destinatie = id_dosar FROM Dosar WHERE numar_national = @numar_destinatie
+        IF @id_destinatie IS NULL
+        BEGIN
+            RAISERROR (N'EROARE LA PROCESAREA DATELOR, <br />Detalii: În baza de date nu există dosarul / lucrarea cu numărul specificat de dvs.', 16, 1)
+            RETURN 1
+        END
+        IF @id_destinatie = @id_sursa RETURN 1
+    END
+    IF @id_relatie IS NULL
+        INSERT INTO Relatie (id_sursa, numar_sursa, tip_sursa, id_destinatie, numar_destinatie, tip_destinatie, tiprelatie, WayOfRelatingDossiers)
+        VALUES (@id_sursa, @numar_sursa, @tip_sursa, @id_destinatie, @numar_destinatie, @tip_destinatie, @tiprelatie, @WayOfRelatingDossiers)
+    ELSE
+    BEGIN
+        UPDATE Relatie SET id_destinatie = @id_destinatie, numar_destinatie = @numar_destinatie, tip_destinatie = @tip_destinatie,
+            tiprelatie = @tiprelatie, WayOfRelatingDossiers = @WayOfRelatingDossiers
+        WHERE id_relatie = @id_relatie AND id_sursa = @id_sursa
+        IF @@ROWCOUNT = 0 RETURN 1
+    END
+    RETURN 0
+END
+GO
+-- RETURN 0; 1 when the relation does not exist.
+CREATE PROCEDURE Relatie_Sterge
+    @id_relatie bigint
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM Relatie WHERE id_relatie = @id_relatie
+    IF @@ROWCOUNT = 0 RETURN 1
+    RETURN 0
+END
+GO
+
+-- Gives the dossiers (their ids in @ids_dosar as .12.34.) a responsible judge (0: left as it is)
+-- and the persons to alert (|3|7|; '': left as they are). RETURN 0.
+CREATE PROCEDURE Dosar_Asociaza_Responsabil
+    @ids_dosar varchar(8000),
+    @alte_persoane_alertabile varchar(1000),
+    @judecator_responsabil int
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE Dosar SET judecator_responsabil = CASE WHEN ISNULL(@judecator_responsabil, 0) > 0 THEN @judecator_responsabil ELSE judecator_responsabil END,
+        alte_persoane_alertabile = CASE WHEN ISNULL(@alte_persoane_alertabile, '') <> '' THEN @alte_persoane_alertabile ELSE alte_persoane_alertabile END
+    WHERE CHARINDEX('.' + CAST(id_dosar AS varchar(20)) + '.', @ids_dosar) > 0
+    RETURN 0
+END
+GO
+
+INSERT INTO N_WaysOfRelatingDossiers (id, nume) VALUES (1, N'Conexare'), (2, N'Disjungere'), (3, N'Strămutare')
 GO
 
 -- The archive database (ConnectionStringArchive, appSetting DBArchiveName): the archived dossiers

@@ -39,6 +39,7 @@ Partial Public Class dosar_asociere_responsabil
         ' Filter fields are reloaded from the request on every load, before any event handler
         ' builds SQL from them.
         LoadParams()
+        phFiltru.SetRenderMethodDelegate(AddressOf ScrieFiltru)
 
         '-------Acces Butoane
         btnAssign.Visible = ControlVisibility(Me.GetCurrentPageName, "M")
@@ -459,5 +460,31 @@ Partial Public Class dosar_asociere_responsabil
 
         Return sql
     End Function
+
+    Protected WithEvents phFiltru As Global.System.Web.UI.WebControls.PlaceHolder
+
+    ' The search filter, written at phFiltru as the lost markup wrote it inline (the lists write into
+    ' the response).
+    Private Sub ScrieFiltru(ByVal w As HtmlTextWriter, ByVal container As Control)
+        Dim camp = Function(name As String, value As Object) "<input type=""text"" name=""" & name & """ value=""" & Inloc(value) & """ size=""4"" />"
+        Dim data = Function(name As String, z As Object, l As Object, a As Object) camp(name & "_ziua", z) & "/" & camp(name & "_luna", l) & "/" & camp(name & "_anul", a)
+        w.Write("<table><tr><td>Număr unic</td><td>" & camp("numar_unic", numar_unic) & "</td></tr>")
+        w.Write("<tr><td>Data dosarului</td><td>de la " & data("data_dosar_start", data_dosar_start_ziua, data_dosar_start_luna, data_dosar_start_anul) &
+                " până la " & data("data_dosar_end", data_dosar_end_ziua, data_dosar_end_luna, data_dosar_end_anul) & "</td></tr><tr><td>Stadiu procesual</td><td>")
+        combo.FillCombo("id_stadiu_procesual", "SELECT id, nume FROM v_N_TipStadiuProcesual ORDER BY nume", id_stadiu_procesual)
+        w.Write("</td></tr><tr><td>Materie</td><td>")
+        combo.FillCombo("id_categorie_caz", "SELECT id, nume FROM v_N_TipCategorieCaz ORDER BY nume", id_categorie_caz)
+        w.Write("</td></tr><tr><td>Complet</td><td>")
+        combo_activ.FillCombo("id_complet", str_sql_complet(), id_complet)
+        w.Write("</td></tr><tr><td>Judecător responsabil</td><td>")
+        combo.FillCombo("id_responsabil_filter", str_sql_responsabil(), id_responsabil_filter)
+        w.Write("</td></tr><tr><td>Persoană de alertat</td><td>")
+        combo.FillCombo("id_pers_alertabila_filter", str_sql_pers_alertabila(), id_pers_alertabila_filter)
+        w.Write("</td></tr><tr><td>Dosare</td><td>")
+        For Each r In {New String() {"-1", "toate"}, New String() {"1", "fără judecător responsabil"}, New String() {"2", "cu judecător responsabil"}}
+            w.Write("<input type=""radio"" name=""responsabil_selectat"" value=""" & r(0) & """" & IIf(CStr(responsabil_selectat) = r(0), " checked", "") & " />" & r(1))
+        Next
+        w.Write("</td></tr></table>")
+    End Sub
 
 End Class

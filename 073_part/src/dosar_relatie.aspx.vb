@@ -8,6 +8,8 @@ Partial Class DosarRelatie
 
     Protected _id_dosar As Long
     Protected _id_relatie As Integer
+    ' The relation shown in the form, kept as the lost markup kept it, in a raw field.
+    Protected WithEvents phIdRelatie As Global.System.Web.UI.WebControls.PlaceHolder
 
     Protected Sub Page_PreRender(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.PreRender
         rblTipDestinatie.Items(0).Attributes.Add("onclick", "Afiseaza_Titlu('Număr unic dosar');")
@@ -15,6 +17,7 @@ Partial Class DosarRelatie
     End Sub
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        phIdRelatie.SetRenderMethodDelegate(Sub(w As HtmlTextWriter, c As Control) w.Write("<input type=""hidden"" name=""id_relatie"" value=""" & _id_relatie & """ />"))
         Try
             If Request.QueryString("id_dosar") IsNot Nothing Then
                 _id_dosar = Convert.ToInt64(Request.QueryString("id_dosar"))

@@ -3,7 +3,8 @@ Imports System.Text.RegularExpressions
 Imports Xunit
 
 ' The dossier's pages (issue 9), as a user runs them over HTTP: the creation (054), the search (005),
-' the general data (008).
+' the general data (008), the associated (053), related (073) dossiers, the versions (080), the
+' responsible judge (050).
 ' Every dossier a test makes has the completion of object "T9 ..." and is removed after.
 Public Class DosarTests
 
@@ -16,10 +17,10 @@ Public Class DosarTests
 
     ' Registers a dossier as the procedure the creation page calls; returns its id.
     Friend Shared Function Dosar(ByVal obiect As String, Optional ByVal departament As Integer = 1, Optional ByVal data As String = Nothing,
-                                 Optional ByVal tipobiect As Integer = 1, Optional ByVal numar As String = Nothing) As Long
+                                 Optional ByVal tipobiect As Integer = 1, Optional ByVal numar As String = Nothing, Optional ByVal categorie As Integer = 1) As Long
         Return CLng(Db.Scalar("DECLARE @id bigint, @nr varchar(25), @dep int SET @dep = " & departament & " " &
             "EXEC Dosar_Adauga @id_departament = @dep OUTPUT, @data_dosar = '" & If(data, Date.Today.ToString("dd/MM/yyyy")) & "', " &
-            "@id_tipcategoriecaz = 1, @Id_StadiuProcesual = 1, @id_tipobiect = " & tipobiect & ", @obiectdosar = N'" & obiect & "', " &
+            "@id_tipcategoriecaz = " & categorie & ", @Id_StadiuProcesual = 1, @id_tipobiect = " & tipobiect & ", @obiectdosar = N'" & obiect & "', " &
             "@id_user = 1, @id_dosar = @id OUTPUT, @numar_unic_caz_out = @nr OUTPUT, @numar_unic_caz = " & If(numar Is Nothing, "NULL", "'" & numar & "'") & " SELECT @id"))
     End Function
 
@@ -34,7 +35,7 @@ Public Class DosarTests
                 "DELETE FROM Dosar_Associated WHERE numar_national IN (SELECT numar_national FROM Dosar WHERE obiectdosar LIKE N'T9%') " &
                 "DELETE FROM SecondaryObjectsDeletionLog WHERE DossierId IN " & ids & " " &
                 "DELETE FROM Version_History WHERE id_dosar_src IN " & ids & " OR id_dosar_dst IN " & ids & " " &
-                "DELETE FROM Sedinta_Dosar WHERE id_dosar IN " & ids & " " &
+                "DELETE FROM Sedinta_Dosar WHERE id_dosar IN " & ids & " DELETE FROM Relatie WHERE id_sursa IN " & ids & " " &
                 "DELETE FROM Dosar_Registru_Unic WHERE id_dosar IS NULL AND CAST(numar_national AS varchar(10)) + '/2/' + CAST(an AS varchar(4)) IN (SELECT numar_national FROM Dosar_Sters WHERE motiv LIKE N'T9%') " &
                 "DELETE FROM Dosar_Sters WHERE motiv LIKE N'T9%' " &
                 "DELETE FROM ecris_cdms_arhiva.dbo.Arhiva_Dosar_Obiect WHERE id_dosar IN " & arhiva & " " &
@@ -254,6 +255,100 @@ Public Class DosarTests
         Finally
             Db.Exec("UPDATE N_TipObiectDosar SET activ = 1 WHERE id_tipobiectdosar IN (1, 3, 5)")
             Sterge()
+        End Try
+    End Sub
+    <Fact>
+    Public Sub AssociatedAndIdenticalDossiersAreListed()
+        Try
+            Dim unu As Long = Dosar("T9 asociat unu"), doi As Long = Dosar("T9 asociat doi"), trei As Long = Dosar("T9 asociat trei")
+            Dim n = Function(id As Long) CStr(Db.Scalar("SELECT numar_national FROM Dosar WHERE id_dosar = " & id))
+            Dim b As Browser = LogIn("admin")
+            Assert.Contains("Nu există inregistrări", b.Get("associateddossier.aspx?id_dosar=" & unu))
+            ' The dossier the second came from at another court is the first; the third is identical.
+            Db.Exec("INSERT INTO Dosar_Inclus (id_dosar, numar) VALUES (" & doi & ", '" & n(unu) & "') " &
+                    "INSERT INTO Dosar_Associated (numar_national, ParentNumarNational, Identical) VALUES ('" & n(trei) & "', '" & n(unu) & "', 1)")
+            b.Get("associateddossier.aspx?id_dosar=" & unu)
+            Dim tabel = Function(grid As String) Regex.Match(b.Html, "id=""" & grid & """[\s\S]*?</table>").Value
+            Assert.Contains(">" & n(doi) & "</a>", tabel("CourtsGridView1"))
+            Assert.DoesNotContain(">" & n(trei) & "</a>", tabel("CourtsGridView1"))
+            Assert.Contains(">" & n(trei) & "</a>", tabel("CourtsGridView2"))
+            Assert.Contains(">" & n(unu) & "</a>", b.Get("associateddossier.aspx?id_dosar=" & doi))
+        Finally
+            Sterge()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RelationsAreAddedModifiedAndDeleted()
+        Try
+            Dim unu As Long = Dosar("T9 relatie unu"), doi As Long = Dosar("T9 relatie doi")
+            Dim nr As String = CStr(Db.Scalar("SELECT numar_national FROM Dosar WHERE id_dosar = " & doi))
+            Dim b As Browser = LogIn("admin")
+            b.Get("dosar_relatie.aspx?id_dosar=" & unu)
+            b.Post("btnAdd", "txbNumarDestinatie", "1/1/1900", "txbTipRelatie", "conexare")
+            Assert.Contains("Detalii: În baza de date nu există dosarul / lucrarea cu numărul specificat de dvs.", b.Html)
+            b.Post("btnAdd", "txbNumarDestinatie", nr, "txbTipRelatie", "conexare", "WcComboWaysOfRelatingDossiers$DropDownList1", "1")
+            Assert.Contains("dosar_relatie.aspx?id_dosar=" & unu & "&msg=", b.Url)
+            Assert.Equal(doi & ":conexare:1", Randuri("SELECT id_destinatie, tiprelatie, WayOfRelatingDossiers FROM Relatie WHERE id_sursa = " & unu))
+            ' The other dossier lists it too; shown from the list, it is modified, then deleted.
+            Assert.Contains(">conexare</td>", b.Get("dosar_relatie.aspx?id_dosar=" & doi))
+            b.Get("dosar_relatie.aspx?id_dosar=" & unu)
+            b.PostBack(Regex.Match(b.Html, "__doPostBack\(&#39;(gvDosarRelatie[^&]*)&#39;").Groups(1).Value, "")
+            Assert.Contains("value=""" & nr & """", b.Html)
+            b.Post("btnModify", "txbTipRelatie", "disjungere", "rblTipDestinatie", "1")
+            Assert.Equal(":disjungere:1", Randuri("SELECT id_destinatie, tiprelatie, tip_destinatie FROM Relatie WHERE id_sursa = " & unu))
+            Assert.Contains(">disjungere</td>", b.Html)
+            b.PostBack(Regex.Match(b.Html, "__doPostBack\(&#39;(gvDosarRelatie[^&]*)&#39;").Groups(1).Value, "")
+            b.Post("btnDelete")
+            Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Relatie WHERE id_sursa = " & unu)))
+        Finally
+            Sterge()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub VersionsOfADossierAreListed()
+        Try
+            Dim prima As Long = Dosar("T9 versiune unu"), aDoua As Long = Dosar("T9 versiune doi")
+            Dim nr As String = CStr(Db.Scalar("SELECT numar_national FROM Dosar WHERE id_dosar = " & prima))
+            Db.Exec("INSERT INTO Version_History (national_no_firstversion, id_dosar_src, id_dosar_dst, numar_national, DateOfMovement, TypeOfMovement, id_departament_sursa, id_departament_destinatie) " &
+                    "VALUES ('" & nr & "', " & prima & ", " & aDoua & ", '" & nr & "', '20250304', N'reinregistrare', 1, 2)")
+            Dim b As Browser = LogIn("admin")
+            Dim html As String = b.Get("dosar_versions.aspx?id_dosar=" & aDoua)
+            Assert.Contains("<td>04/03/2025</td><td>reinregistrare</td><td>&nbsp;</td><td>Secţia I civilă</td><td>Secţia penală</td>", html)
+            Assert.Contains("dosar_info_generale.aspx?id_dosar=" & aDoua & """>" & nr & "</a>", b.Get("dosar_versions.aspx?id_dosar=" & prima))
+        Finally
+            Sterge()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ResponsibleJudgeAndPersonsToAlertAreAssigned()
+        Try
+            Db.Exec("INSERT INTO Personal (nume, prenume, id_departament, utilizator, parola, id_functie, activ) VALUES (N'Judecător', N'T9', 1, 't9judecator', 'x', 2, 1) " &
+                    "INSERT INTO local_personal_cfg (id_personal, id_departament, model) SELECT id_personal, 1, 0 FROM Personal WHERE utilizator = 't9judecator'")
+            Dim judecator As String = CStr(Db.Scalar("SELECT id_personal FROM Personal WHERE utilizator = 't9judecator'"))
+            Dim unu As Long = Dosar("T9 responsabil unu", categorie:=2, tipobiect:=2), doi As Long = Dosar("T9 responsabil doi", categorie:=2, tipobiect:=2)
+            Db.Exec("UPDATE Dosar SET complet_responsabil = 1 WHERE id_dosar IN (" & unu & ", " & doi & ")")
+            Dim b As Browser = LogIn("admin")
+            b.Get("dosar_asociere_responsabil.aspx")
+            b.Post("btnSearch", "numar_unic", "", "lstAltePersAlertabile", Nothing)
+            Dim rand As Match = Regex.Match(b.Html, "name='(chk_dosar_\d+)' value='" & unu & "'")
+            Assert.True(rand.Success)
+            Assert.Contains("value='" & doi & "'", b.Html)
+            b.Post("btnAssign", "lstAltePersAlertabile", Nothing)
+            Assert.Contains("Selectati persoana responsabila si / sau persoanele alertabile", b.Html)
+            b.Post("btnAssign", "id_presedinte", judecator, "lstAltePersAlertabile", "1", rand.Groups(1).Value, CStr(unu))
+            Assert.Contains("Asocierea persoanelor la dosare s-a realizat cu succes!", b.Html)
+            Assert.Equal(judecator & ":|1|", Randuri("SELECT judecator_responsabil, alte_persoane_alertabile FROM Dosar WHERE id_dosar = " & unu))
+            Assert.Equal(":", Randuri("SELECT judecator_responsabil, alte_persoane_alertabile FROM Dosar WHERE id_dosar = " & doi))
+            ' The dossiers with a responsible judge, found by the judge.
+            b.Post("btnSearch", "responsabil_selectat", "2", "id_responsabil_filter", judecator, "lstAltePersAlertabile", Nothing)
+            Assert.Contains("value='" & unu & "'", b.Html)
+            Assert.DoesNotContain("value='" & doi & "'", b.Html)
+        Finally
+            Sterge()
+            Db.Exec("DELETE FROM local_personal_cfg WHERE id_personal IN (SELECT id_personal FROM Personal WHERE utilizator = 't9judecator') DELETE FROM Personal WHERE utilizator = 't9judecator'")
         End Try
     End Sub
 End Class
