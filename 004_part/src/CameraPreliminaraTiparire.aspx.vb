@@ -5,7 +5,7 @@ Imports Microsoft.ApplicationBlocks.Data
 Imports System.Data.SqlClient
 Imports System.Web.UI.WebControls
 
-Partial Class dosar_camerapreliminara_tiparire
+Partial Public Class dosar_camerapreliminara_tiparire
     Inherits PageBase
 
     Protected WithEvents comunicari As System.Web.UI.WebControls.Repeater
@@ -127,7 +127,7 @@ Partial Class dosar_camerapreliminara_tiparire
                 adresa_complet_text = adresa_aux & " locul de desfăşurare a activităţii a"
             ElseIf (tip = 10) Then
                 complement_adresa = "Căpitănia Portului " & detalii_locatie & ", "
-                domiciliu = " aflat în <b>Penitenciar " & detalii_locatie & ", " & adresa_aux
+                domiciliu = " aflat în <b>Căpitănia Portului " & detalii_locatie & ", " & adresa_aux
                 adresa_complet_text = " Căpitănia Portului " & detalii_locatie & ", " & adresa_aux & " adresa a "
             ElseIf (tip = 11) Then
                 domiciliu = " având Domiciliu / Reşedinţă în străinătate în <b>" & adresa_aux
@@ -138,6 +138,7 @@ Partial Class dosar_camerapreliminara_tiparire
                 adresa_complet_text = adresa_aux & " domiciliu al "
             End If
             CType(e.Item.FindControl("domiciliuUpdated"), Label).Text = domiciliu
+            CType(e.Item.FindControl("phAntet"), PlaceHolder).SetRenderMethodDelegate(AddressOf ScrieAntet)
 
             CType(e.Item.FindControl("adresaNumitului"), Label).Text = adresa_complet_text
             CType(e.Item.FindControl("adresaNumitului2"), Label).Text = adresa_complet_text
@@ -199,6 +200,12 @@ Partial Class dosar_camerapreliminara_tiparire
     ''' &lt;b&gt; markup that must reach the label unencoded. Nothing and DBNull become an empty
     ''' string.
     ''' </summary>
+    ' The court's heading of each form, as the markup wrote it inline.
+    Private Sub ScrieAntet(ByVal w As HtmlTextWriter, ByVal container As Control)
+        w.Write("<p>" & EncodeText(Session("nume_institutie")) & "<br />" & EncodeText(adresa_inst) & ", " & EncodeText(localitate_inst) & ", cod poştal " & EncodeText(cod_postal) & "</p>")
+        w.Write("<p>Dosar nr. <b>" & EncodeText(nrDosar) & "</b> (" & EncodeText(numar_vechi) & "), complet " & EncodeText(nume_complet_jud) & ", " & EncodeText(categorie) & ", " & EncodeText(stadiu_procesual) & ", obiect: " & EncodeText(obiect) & "</p>")
+    End Sub
+
     Private Function EncodeText(ByVal value As Object) As String
         If value Is Nothing OrElse TypeOf value Is DBNull Then
             Return ""

@@ -266,6 +266,7 @@ Partial Public Class dosar_comunicarep_tiparire
             CType(e.Item.FindControl("adresa2"), Label).Text = adresaDestinatar
             CType(e.Item.FindControl("lblDestinatarFiltru"), Label).Text = adresaDestinatar
             CType(e.Item.FindControl("domiciliuUpdated"), Label).Text = domiciliu
+            CType(e.Item.FindControl("phAntet"), PlaceHolder).SetRenderMethodDelegate(AddressOf ScrieAntet)
             CType(e.Item.FindControl("acteProcedura"), Label).Text = acte.ToString
             CType(e.Item.FindControl("acteProcedura2"), Label).Text = acte.ToString
             CType(e.Item.FindControl("acteProcedura3"), Label).Text = acte.ToString
@@ -593,6 +594,13 @@ Partial Public Class dosar_comunicarep_tiparire
     ''' Convert.ToString gives "" for Nothing and DBNull, so missing columns print as empty text
     ''' rather than failing.
     ''' </summary>
+    ' The court's heading of each form and the postage stamp, as the markup wrote them inline.
+    Private Sub ScrieAntet(ByVal w As HtmlTextWriter, ByVal container As Control)
+        w.Write("<p>" & EncodeText(Session("nume_institutie")) & ", " & EncodeText(Session("nume_dep")) & "<br />" & EncodeText(adresa_inst) & ", " & EncodeText(localitate_inst) & ", cod poştal " & EncodeText(cod_postal) & "</p>")
+        w.Write("<p>" & EncodeText(If(timbru_postal, timbru_postal_citatie_rand_1 & " " & timbru_postal_citatie_rand_2 & " " & timbru_postal_citatie_rand_3)) & "</p>")
+        w.Write("<p>Dosar nr. <b>" & EncodeText(nrDosar) & "</b>, complet " & EncodeText(nume_complet_jud) & ", " & EncodeText(categorie) & ", " & EncodeText(stadiu_procesual) & ", obiect: " & EncodeText(obiect) & "</p>")
+    End Sub
+
     Private Function EncodeText(ByVal value As Object) As String
         Return Server.HtmlEncode(Convert.ToString(value))
     End Function

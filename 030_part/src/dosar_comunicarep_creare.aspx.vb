@@ -215,7 +215,7 @@ Public Class dosar_comunicarep_creare
                 Dim dataEmitereComunicare As Date = parseDateFromTextBox(DirectCast(item.FindControl("dataEmitere"), TextBox))
                 Dim dataComunicare As Date = DirectCast(item.FindControl("dataComunicare"), _controls_wcDateInput).Value
                 Dim dataRestituire As Date = DirectCast(item.FindControl("dataRestituire"), _controls_wcDateInput).Value
-                Dim dataTermen As Date = Nothing
+                Dim dataTermen As Date = DirectCast(item.FindControl("dataTermen"), _controls_wcDateInput).Value
                 Dim dataObligIndeplinite As Date = DirectCast(item.FindControl("dataObligIndeplinite"), _controls_wcDateInput).Value
                 Dim dataObligNeindeplinite As Date = DirectCast(item.FindControl("dataObligNeindeplinite"), _controls_wcDateInput).Value
                 Dim dataEmitereComunicareParat As Date = parseDateFromTextBox(DirectCast(item.FindControl("dataEmitereParat"), TextBox))
@@ -224,14 +224,14 @@ Public Class dosar_comunicarep_creare
                 writeCmd = writeCmd Or comunicareParat
                 Dim dataComunicareParat As Date = DirectCast(item.FindControl("dataComParat"), _controls_wcDateInput).Value
                 Dim dataRestituireParat As Date = DirectCast(item.FindControl("dataRestParat"), _controls_wcDateInput).Value
-                Dim dataTermenParat As Date = Nothing
+                Dim dataTermenParat As Date = DirectCast(item.FindControl("dataTermenParat"), _controls_wcDateInput).Value
                 Dim nedepusParat As Date = DirectCast(item.FindControl("dataNeDepunereParat"), _controls_wcDateInput).Value
                 Dim depusParat As Date = DirectCast(item.FindControl("dataDepunereParat"), _controls_wcDateInput).Value
                 Dim comunicareReclamant As Boolean = DirectCast(item.FindControl("comunicareReclamant"), CheckBox).Checked
                 writeCmd = writeCmd Or comunicareReclamant
                 Dim dataComunicareReclamant As Date = DirectCast(item.FindControl("dataComRec"), _controls_wcDateInput).Value
                 Dim dataRestituireReclamant As Date = DirectCast(item.FindControl("dataRestRec"), _controls_wcDateInput).Value
-                Dim dataTermenReclamant As Date = Nothing
+                Dim dataTermenReclamant As Date = DirectCast(item.FindControl("dataTermenRec"), _controls_wcDateInput).Value
                 Dim nedepusReclamant As Date = DirectCast(item.FindControl("dataNeDepunereRec"), _controls_wcDateInput).Value
                 Dim depusReclamant As Date = DirectCast(item.FindControl("dataDepunereRec"), _controls_wcDateInput).Value
                 Dim chkCitare As Boolean = DirectCast(item.FindControl("chkCitare"), CheckBox).Checked
@@ -445,7 +445,6 @@ Public Class dosar_comunicarep_creare
                     End If
                     cmd.Param("dataComunicare") = DatePrel(dataComunicare)
                     cmd.Param("dataRestituire") = DatePrel(dataRestituire)
-                    ' dataTermen is always Nothing here, so this parameter is always sent as null.
                     cmd.Param("termenComunicare") = DatePrel(dataTermen)
                     cmd.Param("indeplinireObligatii") = DatePrel(dataObligIndeplinite)
                     cmd.Param("neindeplinireObligatii") = DatePrel(dataObligNeindeplinite)

@@ -37,6 +37,10 @@ Public Class ComunicariTests
     End Function
 
     Private Shared Sub DropDossiers()
+        For Each folder As String In IO.Directory.GetDirectories(IO.Path.GetTempPath(), "i15ixridex*")
+            IO.Directory.Delete(folder, True)
+        Next
+        Db.Exec("DELETE FROM Parte_Detalii WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar IN (SELECT id_dosar FROM Dosar WHERE numar BETWEEN 1500 AND 1599))")
         Db.Exec("DELETE FROM Adresa_Detalii WHERE id_adresa IN (SELECT id_adresa FROM Adresa WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar IN (SELECT id_dosar FROM Dosar WHERE numar BETWEEN 1500 AND 1599)) OR id_participant IN (SELECT id_participant FROM Participant WHERE id_dosar IN (SELECT id_dosar FROM Dosar WHERE numar BETWEEN 1500 AND 1599))) " &
                 "DELETE FROM Adresa WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar IN (SELECT id_dosar FROM Dosar WHERE numar BETWEEN 1500 AND 1599)) OR id_participant IN (SELECT id_participant FROM Participant WHERE id_dosar IN (SELECT id_dosar FROM Dosar WHERE numar BETWEEN 1500 AND 1599)) " &
                 "DELETE FROM Participant WHERE id_dosar IN (SELECT id_dosar FROM Dosar WHERE numar BETWEEN 1500 AND 1599) " &
@@ -294,12 +298,14 @@ Public Class ComunicariTests
             Assert.Equal(25, CInt(row("nrZileParat")))
             Assert.Contains("images/check.gif", b.Html)
             ' Saved again, the same communication changes.
-            b.Post("submitButton", "actiune", "modifica", "partiRepeater$ctl01$txtZileParat", "30")
-            Dim rows As Data.DataTable = Db.Table("SELECT id_comunicare_prealabila, nrZileParat, id_versiune FROM ComunicarePrealabila WHERE id_dosar = " & d)
+            b.Post("submitButton", "actiune", "modifica", "partiRepeater$ctl01$txtZileParat", "30",
+                   "partiRepeater$ctl01$dataTermenParat$date_z", "27", "partiRepeater$ctl01$dataTermenParat$date_l", "03", "partiRepeater$ctl01$dataTermenParat$date_a", "2026")
+            Dim rows As Data.DataTable = Db.Table("SELECT id_comunicare_prealabila, nrZileParat, id_versiune, termenParat FROM ComunicarePrealabila WHERE id_dosar = " & d)
             Assert.Equal(1, rows.Rows.Count)
             Assert.Equal(row("id_comunicare_prealabila"), rows.Rows(0)("id_comunicare_prealabila"))
             Assert.Equal(row("id_versiune"), rows.Rows(0)("id_versiune"))
             Assert.Equal(30, CInt(rows.Rows(0)("nrZileParat")))
+            Assert.Equal(New Date(2026, 3, 27), CDate(rows.Rows(0)("termenParat")))
             ' "Comunicare nouă" clears the row; saved, it replaces the old communication.
             b.Post("partiRepeater$ctl01$btnComunicareNoua", "actiune", "noua")
             Assert.False(Checked(b.Html, "partiRepeater$ctl01$comunicareParat"))
@@ -425,6 +431,57 @@ Public Class ComunicariTests
             b.Post("btnSendToBPI")
             Assert.Contains("Cererea a fost transmisă cu succes la BPI.", b.Html)
             Assert.Equal(1, CInt(Db.Scalar("SELECT COUNT(*) FROM BPI_CererePublicare WHERE IdDosar = " & d & " AND TipCerere = 1")))
+        Finally
+            DropDossiers()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PreliminaryChamberFormsArePrinted()
+        DropDossiers()
+        Try
+            Dim d As Long = NewDossier(1531, 1, 2)
+            Dim p As Long = NewParty(d, "Vasile Mihai", 5, 1, "Constanţa")
+            ' The defendant is aboard a ship: his address is the harbour master's office.
+            Db.Exec("UPDATE Adresa_Detalii SET tip_locatie_adresa = 10, tip_locatie_detalii = N'Constanţa' WHERE id_adresa IN (SELECT id_adresa FROM Adresa WHERE id_parte = " & p & ") " &
+                    "INSERT INTO Parte_Detalii (id_parte, sex, nume_tata, nume_mama) VALUES (" & p & ", '1', N'Ion', N'Ana') " &
+                    "INSERT INTO CameraPreliminara (id_dosar, tipcomunicare, id_parte, id_adresa, comunicareRechizitoriu, dataComunicareRechizitoriu, termenFormulareCereri) " &
+                    "SELECT " & d & ", 1, id_parte, id_adresa, 1, '20260303', 20 FROM Adresa WHERE id_parte = " & p)
+            Dim html As String = WebUtility.HtmlDecode(LogIn("admin").Get("CameraPreliminaraTiparire.aspx?id_dosar=" & d & "&NrPageStart=1&NrPageEnd=10&format=0"))
+            Assert.Matches("Dosar nr. <b>1531/\d+/2026</b>", html)
+            Assert.Contains(" aflat în <b>Căpitănia Portului Constanţa, Constanţa, str. Lungă nr. 1", html)
+            Assert.Contains("Vi se comunică rechizitoriul la data de 03.03.2026.", html)
+            Assert.Contains("Termen de formulare a cererilor şi excepţiilor: 20 zile", html)
+            Assert.Matches("S\.A\. [^,]*, nr. comunicare: 1 din 1", html)
+        Finally
+            DropDossiers()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PriorCommunicationFormsArePrinted()
+        DropDossiers()
+        Try
+            Dim d As Long = NewDossier(1522)
+            Dim reclamant As Long = NewParty(d, "Popescu Ion", 1, 1, "Cluj-Napoca")
+            Dim parat As Long = NewParty(d, "Ionescu Dan", 2, 2, "Turda")
+            Dim avocat As Long = CLng(Db.Scalar("INSERT INTO Participant (id_dosar, id_parte, nume, id_tipparticipant) VALUES (" & d & ", " & parat & ", N'Av. Marin', 7) SELECT SCOPE_IDENTITY()"))
+            Dim v As Long = CLng(Db.Scalar("INSERT INTO ComunicarePrealabilaVersiune (id_dosar) VALUES (" & d & ") SELECT SCOPE_IDENTITY()"))
+            ' The claimant files 2 copies of the claim; the defendant's lawyer gets the claim and the documents, at the court.
+            Db.Exec("INSERT INTO ComunicarePrealabila (id_dosar, id_versiune, tipcomunicare, id_parte, id_adresa, depuneActe, nrExemplare, cerereChemare, dataEmitereComunicare) " &
+                    "SELECT " & d & ", " & v & ", 1, id_parte, id_adresa, 1, 2, 1, '20260302' FROM Adresa WHERE id_parte = " & reclamant & " " &
+                    "INSERT INTO ComunicarePrealabila (id_dosar, id_versiune, tipcomunicare, id_parte, id_participant, id_adresa, comunicareParat, dataEmitereParat, val_ActeTrimitere, val_LocatiePrezentare) " &
+                    "SELECT " & d & ", " & v & ", 1, id_parte, " & avocat & ", id_adresa, 1, '20260302', '9,14', '1' FROM Adresa WHERE id_parte = " & parat)
+            Dim html As String = WebUtility.HtmlDecode(LogIn("admin").Get("comunicarep_tiparire.aspx?id_dosar=" & d & "&id_versiune=" & v & "&NrPageStart=1&NrPageEnd=10&format=1"))
+            Assert.Matches("Dosar nr. <b>1522/\d+/2026</b>", html)
+            Assert.Contains("PORTO PLĂTIT conform contractului cu Poşta Română", html)
+            Assert.Contains("Vă depuneţi în 2 exemplare: <span id=", html)
+            Assert.Contains(">cererea de chemare în judecată, </span>", html)
+            Assert.DoesNotContain(">înscrisurile, </span>", html)
+            Assert.Contains("<b>Avocat</b> al Ionescu Dan cu calitatea de Pârât", html)
+            Assert.Contains("cerere principală, înscrisuri, ", html)
+            Assert.Contains("sediul Primăriei", html)
+            Assert.Matches("nr. comunicare: 2 din 2", html)
         Finally
             DropDossiers()
         End Try
