@@ -170,6 +170,9 @@ Public Class ComunicariTests
         Dim html As String = b.Post("btnCauta", "txtDenumire", "", "txtCUI", "2000015")
         Assert.Contains("<td>BETA AGRO SRL</td>", html)
         Assert.DoesNotContain("ALFA", html)
+        html = b.Post("btnCauta", "txtCUI", "", "txtJ", "J22/4410/2010")
+        Assert.Contains("<td>GAMA MOBILA SRL</td>", html)
+        Assert.DoesNotContain("BETA", html)
     End Sub
 
     ' A hearing of the dossier by panel C1 of the first department with the administrator in it; returns its id.
@@ -377,6 +380,9 @@ Public Class ComunicariTests
             b.Get("ixridex/IxridexComunicare.aspx?id_dosar=" & d & "&id_sedinta=" & s)
             Assert.Contains("<b>ALFA CONSTRUCT SRL</b>, Debitor, Cluj-Napoca, str. Lungă nr. 1", b.Html)
             Assert.Matches("Dosar nr. 1540/\d+/2026", b.Html)
+            ' The court and its section, as the bulletin receives them.
+            Dim court As Data.DataRow = Db.Table("SELECT i.nume, d.nume AS sectie FROM Institutie i, Departament d WHERE i.curenta = 1 AND d.id_departament = 1").Rows(0)
+            Assert.Contains(court("nume").ToString() & "<br />" & court("sectie").ToString() & "<br />", WebUtility.HtmlDecode(b.Html))
             b.Post("btnSendToBPI")
             Assert.Contains("Cererea a fost transmisă cu succes la BPI.", b.Html)
             Dim g As Guid = CType(Db.Scalar("SELECT IdMesaj FROM BPI_CererePublicare WHERE IdDosar = " & d & " AND TipCerere = 2"), Guid)
