@@ -342,6 +342,8 @@ Public Class DosarStatisticalExecutions
                         ' we need to check automatically
                         item.Checked = True
                     End If
+                    ' Mono's Add does not take the node from its former parent as .NET's does
+                    _node.ChildNodes.Remove(item)
                     uxAttributesTreeView.Nodes.Add(item)
                 End While
 
