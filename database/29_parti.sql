@@ -1,7 +1,8 @@
 -- Objects of a dossier's parties (pop_dosar_parti.aspx 012, the statistical form 009/010, the
 -- bulk import 110): the parties' roles that keep statistics, their addresses with the details, the
 -- statistical details of a party and its citizenships, the nomenclatures the form offers, the
--- search of parties by name, and the procedures that save the details and import parties.
+-- search of parties by name, the procedures that save the details and import parties; and the
+-- components (joined dossiers) of a dossier (dosar_componente.aspx 006).
 USE ecris_cdms_2007
 GO
 
@@ -237,4 +238,85 @@ GO
 INSERT INTO N_Studii (id, nume) VALUES (1, N'primare'), (2, N'medii'), (3, N'superioare')
 GO
 INSERT INTO N_QualityOfAccusedParty (id, nume) VALUES (1, N'funcţionar public'), (2, N'altă calitate')
+GO
+
+-- The components (joined dossiers) of a dossier as dosar_componente.aspx (006) lists and loads
+-- them (Dosar_Inclus, 25_dosar.sql), with the names of their court, stage and decision.
+CREATE VIEW v_Dosar_Inclus_Informatii_Complete AS
+SELECT c.id_dosar_inclus, c.id_dosar_inclus AS id, c.id_dosar, c.numar, c.data, c.id_institutie, i.nume AS institutie, c.sectia,
+       c.id_tipstadiuprocesual, s.nume AS tipstadiuprocesual, c.id_tip_decizie, t.calea_completa AS tipdecizie, c.numar_decizie,
+       c.data_decizie, c.nr_volume, c.numar_ordonata, c.data_ordonata
+FROM Dosar_Inclus c
+LEFT OUTER JOIN Institutie i ON i.id = c.id_institutie
+LEFT OUTER JOIN N_TipStadiuProcesual s ON s.id = c.id_tipstadiuprocesual
+LEFT OUTER JOIN N_TipDecizie t ON t.id = c.id_tip_decizie
+GO
+-- Adds a component to the dossier @id_dosar_parinte; dates come as dd/mm/yyyy. RETURN 0, -2 when
+-- the component is dated after its dossier (added all the same), 1 when the dossier does not
+-- exist.
+CREATE PROCEDURE Dosar_Inclus_Adauga
+    @id_dosar_parinte bigint,
+    @numar varchar(50),
+    @data varchar(10),
+    @id_institutie int,
+    @id_tip_decizie int,
+    @numar_decizie varchar(15),
+    @data_decizie varchar(10),
+    @id_tipstadiuprocesual int,
+    @id_comp bigint OUTPUT,
+    @sectia_DC varchar(50),
+    @nr_volume int,
+    @numar_ordonata varchar(20),
+    @data_ordonata datetime
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF NOT EXISTS (SELECT 1 FROM Dosar WHERE id_dosar = @id_dosar_parinte) RETURN 1
+    INSERT INTO Dosar_Inclus (id_dosar, numar, data, id_institutie, sectia, id_tipstadiuprocesual, id_tip_decizie, numar_decizie, data_decizie, nr_volume, numar_ordonata, data_ordonata)
+    VALUES (@id_dosar_parinte, @numar, CONVERT(datetime, NULLIF(@data, ''), 103), NULLIF(@id_institutie, 0), @sectia_DC, @id_tipstadiuprocesual, @id_tip_decizie,
+            @numar_decizie, CONVERT(datetime, NULLIF(@data_decizie, ''), 103), @nr_volume, @numar_ordonata, @data_ordonata)
+    SET @id_comp = SCOPE_IDENTITY()
+    IF EXISTS (SELECT 1 FROM Dosar WHERE id_dosar = @id_dosar_parinte AND data < CONVERT(datetime, NULLIF(@data, ''), 103)) RETURN -2
+    RETURN 0
+END
+GO
+-- Modifies a component. RETURN 0, -2 when it is dated after its dossier (modified all the same),
+-- 1 when it does not exist.
+CREATE PROCEDURE Dosar_Inclus_Modifica
+    @id_comp bigint,
+    @numar varchar(50),
+    @data varchar(10),
+    @id_institutie int,
+    @id_tip_decizie int,
+    @numar_decizie varchar(15),
+    @data_decizie varchar(10),
+    @id_tipstadiuprocesual int,
+    @id_co int OUTPUT,
+    @sectia_DC varchar(50),
+    @nr_volume int,
+    @numar_ordonata varchar(20),
+    @data_ordonata datetime
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF NOT EXISTS (SELECT 1 FROM Dosar_Inclus WHERE id_dosar_inclus = @id_comp) RETURN 1
+    UPDATE Dosar_Inclus
+    SET numar = @numar, data = CONVERT(datetime, NULLIF(@data, ''), 103), id_institutie = NULLIF(@id_institutie, 0), sectia = @sectia_DC,
+        id_tipstadiuprocesual = @id_tipstadiuprocesual, id_tip_decizie = @id_tip_decizie, numar_decizie = @numar_decizie,
+        data_decizie = CONVERT(datetime, NULLIF(@data_decizie, ''), 103), nr_volume = @nr_volume, numar_ordonata = @numar_ordonata,
+        data_ordonata = @data_ordonata
+    WHERE id_dosar_inclus = @id_comp
+    SET @id_co = @id_comp
+    IF EXISTS (SELECT 1 FROM Dosar_Inclus c INNER JOIN Dosar d ON d.id_dosar = c.id_dosar WHERE c.id_dosar_inclus = @id_comp AND d.data < c.data) RETURN -2
+    RETURN 0
+END
+GO
+CREATE PROCEDURE Dosar_Inclus_Sterge
+    @id_comp bigint
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM Dosar_Inclus WHERE id_dosar_inclus = @id_comp
+    RETURN 0
+END
 GO

@@ -6,6 +6,54 @@ Partial Public Class DosarComponente
     Inherits PageBase
 
     Protected WithEvents uxMainMenu As _controls_TopMenu
+    Protected WithEvents phCampuri As System.Web.UI.WebControls.PlaceHolder
+
+    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        phCampuri.SetRenderMethodDelegate(AddressOf ScrieCampuri)
+    End Sub
+
+    ' What the lost markup ran inline, at phCampuri: the security check and the header (its script
+    ' names this page to the list's frame), the form's fields read,
+    ' the action asked (add, modify, delete, forward to the solutions, load from the list), the
+    ' form written and the list of the dossier's components (creaza_tabel.aspx).
+    Private Sub ScrieCampuri(ByVal w As HtmlTextWriter, ByVal container As Control)
+        libSecurity_load()
+        libSecurity_check()
+        libHeader()
+        id_comp = GetParamValue("id_comp") : If id_comp = "" Then id_comp = "0"
+        numar = GetParamValue("numar") : id_institutie = GetParamValue("id_institutie") : id_tip_decizie = GetParamValue("id_tip_decizie")
+        numar_decizie = GetParamValue("numar_decizie") : numar_ordonata = GetParamValue("numar_ordonata") : numar_volume = GetParamValue("numar_volume")
+        id_tipstadiuprocesual = GetParamValue("id_tipstadiuprocesual") : sectia_DC = GetParamValue("sectia_DC")
+        data_componenta = New CEditDate(Me) : data_componenta.ReadParamValue("data")
+        data_decizie_componenta = New CEditDate(Me) : data_decizie_componenta.ReadParamValue("data_decizie")
+        data_ordonata_componenta = New CEditDate(Me) : data_ordonata_componenta.ReadParamValue("data_ordonata")
+        data_decizie_ziua = data_decizie_componenta.Zi : data_decizie_luna = data_decizie_componenta.Luna : data_decizie_anul = data_decizie_componenta.An
+        data_ordonata_ziua = data_ordonata_componenta.Zi : data_ordonata_luna = data_ordonata_componenta.Luna : data_ordonata_anul = data_ordonata_componenta.An
+        IfAddWithNoError() : IfModify() : IfDelete() : IfUpdate() : IfListSelection()
+        Dim camp = Sub(titlu As String, name As String, value As Object)
+                       w.Write("<tr><td>" & titlu & "</td><td><input type=""text"" name=""" & name & """ value=""" & Inloc(value) & """ /></td></tr>")
+                   End Sub
+        cb = New CCombo(Me)
+        w.Write("<input type=""hidden"" name=""id_dosar"" value=""" & id_dosar & """ /><input type=""hidden"" name=""actiune"" /><input type=""hidden"" name=""id_comp"" value=""" & id_comp & """ /><table>")
+        camp("Număr dosar", "numar", numar)
+        w.Write("<tr><td>Data</td><td>") : data_componenta.Write("data") : w.Write("</td></tr><tr><td>Instituţia</td><td>")
+        cb.FillCombo("id_institutie", "SELECT id, nume FROM v_N_Institutie_InstantaParchetOrganCercetare WHERE activ = 1 ORDER BY nume", id_institutie)
+        w.Write("</td></tr>") : camp("Secţia la sursă", "sectia_DC", sectia_DC)
+        w.Write("<tr><td>Stadiul procesual</td><td>")
+        cb.FillCombo("id_tipstadiuprocesual", "SELECT id, nume FROM v_N_TipStadiuProcesual WHERE activ = 1 ORDER BY nume", id_tipstadiuprocesual)
+        w.Write("</td></tr><tr><td>Decizia</td><td>")
+        cb.FillCombo("id_tip_decizie", "SELECT id, calea_completa FROM v_N_TipDecizie WHERE activ = 1 ORDER BY calea_completa", id_tip_decizie)
+        w.Write("</td></tr>") : camp("Număr decizie", "numar_decizie", numar_decizie)
+        w.Write("<tr><td>Data deciziei</td><td>") : data_decizie_componenta.Write("data_decizie") : w.Write("</td></tr>")
+        camp("Număr ordonanţă", "numar_ordonata", numar_ordonata)
+        w.Write("<tr><td>Data ordonanţei</td><td>") : data_ordonata_componenta.Write("data_ordonata") : w.Write("</td></tr>")
+        camp("Număr volume", "numar_volume", numar_volume)
+        w.Write("</table>")
+        For Each a As String() In {New String() {"adauga", "Adaugă"}, New String() {"modifica", "Modifică"}, New String() {"sterge", "Şterge"}, New String() {"actualizeaza", "Soluţii"}}
+            w.Write("<input type=""submit"" name=""btn_" & a(0) & """ value=""" & a(1) & """ onclick=""this.form.actiune.value='" & a(0) & "';"" /> ")
+        Next
+        AddTable("dosar_componente", "id_dosar = " & CLng(id_dosar), 10, 300)
+    End Sub
 
     Protected ReadOnly Property Profile() As System.Web.Profile.DefaultProfile
         Get

@@ -18,6 +18,11 @@ Public Class Browser
     Public Headers As WebHeaderCollection
     Public Status As Integer
 
+    ' A cookie the page's script would set (the test browser runs no script).
+    Public Sub Cookie(ByVal name As String, ByVal value As String)
+        cookies.Add(New Uri(Root), New System.Net.Cookie(name, value, "/"))
+    End Sub
+
     Public Function [Get](ByVal path As String) As String
         Return Send(New Uri(New Uri(Root), path), Nothing, Nothing)
     End Function
@@ -118,6 +123,7 @@ Public Class Browser
         request.AllowAutoRedirect = False
         ' As a browser does, the page last read is the referrer of the next request.
         If Url IsNot Nothing Then request.Referer = Url
+        request.UserAgent = "Mozilla/5.0 (Web.Tests)"
         request.Timeout = 300000
         If body IsNot Nothing Then
             request.Method = "POST"

@@ -433,4 +433,47 @@ Public Class PartiDocumenteTests
             Clean(9113)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub ComponentsAreAddedListedModifiedForwardedAndDeleted()
+        ' dosar_componente.aspx (006): a component is added (the dossier's complexity recalculated),
+        ' listed by creaza_tabel.aspx, loaded from the list, modified, its decision forwarded to the
+        ' solutions page and deleted; one dated after the dossier is added with a warning.
+        Dim d As Long = NewDossier(9114)
+        Try
+            Dim b As Browser = LogIn("admin")
+            b.Get("dosar_componente.aspx?id_dosar=" & d)
+            b.Post("btn_adauga", "actiune", "adauga", "numar", "10/4/2023", "data_z", "05", "data_l", "01", "data_a", "2023", "id_institutie", "4", "id_tipstadiuprocesual", "1", "numar_volume", "2")
+            Assert.Contains("Adăugarea dosarului component a fost efectuată.", b.Html)
+            Assert.Contains("Recalcularea complexităţii a fost efectuată.", b.Html)
+            Dim comp As Long = CLng(Db.Scalar("SELECT id_dosar_inclus FROM Dosar_Inclus WHERE id_dosar = " & d))
+            Assert.Contains("SetCookie('URLReferer', parent.window.location);", b.Html)
+            b.Cookie("URLReferer", b.Url)
+            b.Get("creaza_tabel.aspx?cmd=init&name=dosar_componente")
+            Assert.Contains("dosar_componente.aspx?id_dosar=" & d & "&id_comp=" & comp & "');"">10/4/2023</a>", b.Html)
+            Assert.Contains("<td>Judecătoria Exemplu</td><td>Fond</td>", b.Html)
+            b.Get("dosar_componente.aspx?id_dosar=" & d & "&id_comp=" & comp)
+            Assert.Contains("name=""numar"" value=""10/4/2023""", b.Html)
+            b.Post("btn_modifica", "actiune", "modifica", "numar", "11/4/2023")
+            Assert.Contains("Modificarea dosarului component a fost efectuată.", b.Html)
+            Assert.Equal("11/4/2023", CStr(Db.Scalar("SELECT numar FROM Dosar_Inclus WHERE id_dosar_inclus = " & comp)))
+            b.Get("dosar_componente.aspx?id_dosar=" & d & "&id_comp=" & comp)
+            b.Post("btn_actualizeaza", "actiune", "actualizeaza")
+            Assert.Contains("Nu aţi specificat tipul deciziei.", b.Html)
+            b.Post("btn_actualizeaza", "actiune", "actualizeaza", "id_tip_decizie", "2", "data_decizie_z", "10", "data_decizie_l", "02", "data_decizie_a", "2023",
+                   "data_ordonata_z", "12", "data_ordonata_l", "02", "data_ordonata_a", "2023")
+            Assert.Contains("<form action=""dosar_solutii.aspx"" method=""POST"" name=""form1"">", b.Html)
+            Assert.Contains("name=""decizie"" value=""Admite""", b.Html)
+            Assert.Contains("name=""id_dosar_inclus"" value=""" & comp & """", b.Html)
+            b.Get("dosar_componente.aspx?id_dosar=" & d & "&id_comp=" & comp)
+            b.Post("btn_sterge", "actiune", "sterge")
+            Assert.Contains("Ştergerea dosarului component a fost efectuată.", b.Html)
+            Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Dosar_Inclus WHERE id_dosar = " & d)))
+            b.Post("btn_adauga", "actiune", "adauga", "numar", "12/4/2030", "data_z", "05", "data_l", "01", "data_a", "2030")
+            Assert.Contains("Data dosarului component este ulterioara datei dosarului parinte.", b.Html)
+        Finally
+            Db.Exec("DELETE FROM Dosar_Inclus WHERE id_dosar IN (SELECT id_dosar FROM Dosar WHERE numar = 9114)")
+            Clean(9114)
+        End Try
+    End Sub
 End Class

@@ -1,0 +1,1 @@
+<%@ Page Language="C#" Inherits="creaza_tabel" AutoEventWireup="false" %>
