@@ -80,4 +80,28 @@ Public Class ExecutionsStatisticsTests
         Assert.Contains("Eroare la adaugarea obiectului dosarului.", b.Html)
         Assert.Equal(1, CInt(Db.Scalar("SELECT COUNT(*) FROM Dosar_Obiect WHERE id_dosar = " & id)))
     End Sub
+
+    <Fact>
+    Public Sub TheMainObjectIsModifiedAndASecondaryOneModifiedAndDeleted()
+        Dim id As Long = Dossier(1672)
+        MainObject(id)
+        Dim secondary As Long = CLng(Db.Scalar("INSERT INTO Dosar_Obiect (id_dosar, id_tipobiectdosar, obiectdosar, principal) VALUES (" & id & ", 6, N'noaptea', 0) SELECT SCOPE_IDENTITY()"))
+        Dim b As Browser = Page(id)
+        b.PostBack("uxJFDossierObjectsGrid$ctl03$uxJFDossierObjectsGridLinkButton", "")
+        b.Post("btnModifyObject", "tbxCompletareObiect", "noaptea, prin efractie")
+        Assert.Contains("Obiectul dosarului a fost modificat.", b.Html)
+        Assert.Equal("noaptea, prin efractie", Db.Scalar("SELECT obiectdosar FROM Dosar_Obiect WHERE id_dosar_obiect = " & secondary))
+        b.PostBack("uxJFDossierObjectsGrid$ctl03$uxJFDossierObjectsGridLinkButton", "")
+        b.Post("btnDeleteObject")
+        Assert.Contains("Obiectul dosarului a fost sters.", b.Html)
+        Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Dosar_Obiect WHERE id_dosar_obiect = " & secondary)))
+        Assert.Equal(6, CInt(Db.Scalar("SELECT TipObiectDosar FROM SecondaryObjectsDeletionLog WHERE DossierId = " & id)))
+        ' The main object can't be deleted; modified, it is the dossier's object.
+        b.PostBack("uxJFDossierObjectsGrid$ctl02$uxJFDossierObjectsGridLinkButton", "")
+        Assert.Contains("name=""btnDeleteObject"" value=""Şterge"" disabled=""disabled""", b.Html)
+        b.Post("btnModifyObject", "tbxCompletareObiect", "furt din buzunare", "chkCuAplicarea13", "on")
+        Assert.Contains("Obiectul dosarului a fost modificat.", b.Html)
+        Assert.Equal("furt din buzunare|True", String.Join("|", Db.Table("SELECT obiectdosar, obiectdosarart13cp FROM Dosar WHERE id_dosar = " & id).Rows(0).ItemArray))
+        Assert.Equal("furt din buzunare", Db.Scalar("SELECT obiectdosar FROM Dosar_Obiect WHERE principal = 1 AND id_dosar = " & id))
+    End Sub
 End Class

@@ -72,6 +72,7 @@ Public Module ExecutionsData
                 "DELETE FROM Dosar_Circuit_Extern WHERE id_dosar IN " & dossiers & " " &
                 "DELETE FROM Dosar_ObiectDetails WHERE id_dosar_obiect IN (SELECT id_dosar_obiect FROM Dosar_Obiect WHERE id_dosar IN " & dossiers & ") " &
                 "DELETE FROM Dosar_Obiect WHERE id_dosar IN " & dossiers & " " &
+                "DELETE FROM SecondaryObjectsDeletionLog WHERE DossierId IN " & dossiers & " " &
                 "DELETE FROM N_ObjectAttributes WHERE Name LIKE N'atribut 16%' " &
                 "DELETE FROM Executions_Penal_SupervisionRequest WHERE ID IN " & executions & " " &
                 "DELETE FROM Executions_Penal_ObjectDetails WHERE ExecutionObjectID IN (SELECT id FROM Executions_Penal_Objects WHERE Execution_ID IN " & executions & ") " &
