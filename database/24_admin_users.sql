@@ -183,3 +183,83 @@ SELECT gi.id_grup, gi.id_interface, gi.permisiuni, li.nume, li.fisiere_asoc, li.
 FROM local_groups_interfaces gi
 INNER JOIN local_interfaces li ON li.id = gi.id_interface
 GO
+
+-- The reset of the panels' date (reset_data_complet.aspx): a panel takes new dossiers at
+-- distribution from its data_disponibil on (NULL: from today). ResetCompletData_Get lists the
+-- active panels with that date and their hearings and dossiers of the next @numDays days.
+ALTER TABLE Complet ADD data_disponibil datetime NULL
+GO
+CREATE PROCEDURE ResetCompletData_Get
+    @numDays int
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @azi datetime
+    SET @azi = CONVERT(datetime, CONVERT(varchar(10), GETDATE(), 120), 120)
+    SELECT c.id_complet, c.nume AS complet, d.nume AS departament,
+           CONVERT(varchar(10), CASE WHEN c.data_disponibil > @azi THEN c.data_disponibil ELSE @azi END, 103) AS data_disponibil,
+           (SELECT COUNT(*) FROM Sedinta s WHERE s.id_complet = c.id_complet AND s.data >= @azi AND s.data < DATEADD(day, @numDays + 1, @azi)) AS numar_sedinte,
+           (SELECT COUNT(*) FROM Sedinta s INNER JOIN Sedinta_Dosar sd ON sd.id_sedinta = s.id_sedinta
+            WHERE s.id_complet = c.id_complet AND s.data >= @azi AND s.data < DATEADD(day, @numDays + 1, @azi)) AS numar_dosare
+    FROM Complet c
+    INNER JOIN Departament d ON d.id_departament = c.id_departament
+    WHERE c.activ = 1
+    ORDER BY d.nume, c.nume
+END
+GO
+-- The panel's date set @days days after today: @data_disponibil gives it (dd/mm/yyyy) and
+-- @dosare the dossiers already on its hearings before it (within the next @daysInAdvance days),
+-- which it will hear though closed to new ones. ResetCompletData_Update also sets the date.
+CREATE PROCEDURE ResetCompletData_Calculate
+    @completId int,
+    @daysInAdvance int,
+    @days int,
+    @dosare varchar(2000) OUTPUT,
+    @data_disponibil varchar(20) OUTPUT
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @azi datetime, @data datetime, @numar varchar(25)
+    IF NOT EXISTS (SELECT 1 FROM Complet WHERE id_complet = @completId)
+    BEGIN
+        RAISERROR('Completul %d nu există.', 16, 1, @completId)
+        RETURN 1
+    END
+    SET @azi = CONVERT(datetime, CONVERT(varchar(10), GETDATE(), 120), 120)
+    SET @data = DATEADD(day, @days, @azi)
+    SET @data_disponibil = CONVERT(varchar(10), @data, 103)
+    SET @dosare = ''
+    DECLARE dosare_complet CURSOR FOR
+        SELECT d.numar_national FROM Sedinta s
+        INNER JOIN Sedinta_Dosar sd ON sd.id_sedinta = s.id_sedinta
+        INNER JOIN Dosar d ON d.id_dosar = sd.id_dosar
+        WHERE s.id_complet = @completId AND s.data >= @azi AND s.data < @data AND s.data < DATEADD(day, @daysInAdvance + 1, @azi)
+        ORDER BY s.data, d.numar_national
+    OPEN dosare_complet
+    FETCH NEXT FROM dosare_complet INTO @numar
+    WHILE @@FETCH_STATUS = 0
+    BEGIN
+        SET @dosare = LEFT(@dosare + CASE WHEN @dosare = '' THEN '' ELSE ', ' END + ISNULL(@numar, ''), 2000)
+        FETCH NEXT FROM dosare_complet INTO @numar
+    END
+    CLOSE dosare_complet
+    DEALLOCATE dosare_complet
+    RETURN 0
+END
+GO
+CREATE PROCEDURE ResetCompletData_Update
+    @completId int,
+    @daysInAdvance int,
+    @days int,
+    @dosare varchar(2000) OUTPUT,
+    @data_disponibil varchar(20) OUTPUT
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @r int
+    EXEC @r = ResetCompletData_Calculate @completId, @daysInAdvance, @days, @dosare OUTPUT, @data_disponibil OUTPUT
+    IF @r <> 0 RETURN @r
+    UPDATE Complet SET data_disponibil = CONVERT(datetime, @data_disponibil, 103) WHERE id_complet = @completId
+    RETURN 0
+END
+GO

@@ -26,7 +26,8 @@ if [ "${1:-}" = stop ]; then
   exit 0
 fi
 
-mkdir -p "$RUN"
+# .run/backup is the folder of the database backups (Backup.aspx, master config db_backup_location).
+mkdir -p "$RUN/backup"
 [ -f "$SITE/bin/App.dll" ] || dotnet build Courts.slnx -nologo -v q || exit 1
 bash stubs/sqlserver/db.sh start || exit 1
 

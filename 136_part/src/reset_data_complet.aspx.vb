@@ -33,6 +33,9 @@ Partial Class reset_data_complet
     Protected dosare As String
     Protected data_disponibil As Object
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        ' The security check of the page and its action, as the lost markup made it.
+        libSecurity_load()
+        libSecurity_check()
         actiune = GetParamValue("actiune")
         nume = GetParamValue("nume")
         numar_zileCalcul = GetParamValue("numar_ZileCalcul")
@@ -56,7 +59,12 @@ Partial Class reset_data_complet
             mpMessage.ErrorMessage = ex.Message
         End Try
 
-
+        ' What the lost markup ran and wrote: the action asked for, the days ahead it takes and its
+        ' result.
+        ActionView()
+        ActionModify()
+        FindControl("phRezultat").SetRenderMethodDelegate(Sub(w, c) w.Write("<input type=""hidden"" name=""numar_ZileCalcul"" value=""" & Inloc(numar_zileAvans.Text) &
+            """ /><p>Data disponibilă: " & Inloc(data_disponibil) & "</p><p>Dosare: " & dosare & "</p>"))
     End Sub
 
 #Region " Grid Events"

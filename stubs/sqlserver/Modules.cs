@@ -369,6 +369,7 @@ sealed partial class Session
         string db = (b.DatabaseName.Identifier?.Value ?? TypeInfo.Text(Eval(b.DatabaseName.ValueExpression, f))).ToLowerInvariant();
         if (Scalar($"SELECT public.db_id({Sql.Lit(db)})") == null) throw new TsqlError(911, 16, 11, $"Database '{db}' does not exist. Make sure that the name is entered correctly.");
         string path = TypeInfo.Text(Eval(b.Devices[0].PhysicalDevice, f));
+        if (!Path.IsPathRooted(path)) path = Path.GetFullPath(Path.Combine(En.Settings.Folder, En.Settings.BackupDirectory, path));
         var cs = new NpgsqlConnectionStringBuilder(En.Settings.Postgres);
         var psi = new ProcessStartInfo(Path.Combine(En.Settings.PgBin, "pg_dump")) { RedirectStandardError = true, UseShellExecute = false };
         foreach (var a in new[] { "-h", cs.Host, "-p", cs.Port.ToString(), "-U", cs.Username, "-d", cs.Database, "-n", db, "-f", path }) psi.ArgumentList.Add(a);

@@ -59,11 +59,16 @@ namespace SqlServerStandIn
         public string DateFormat { get; set; } = "dmy";
         public int DateFirst { get; set; } = 1;
         public string DefaultDatabase { get; set; } = "master";
+        /// <summary>The default backup folder, where a relative BACKUP ... TO DISK path goes; relative to the settings file's folder.</summary>
+        public string BackupDirectory { get; set; } = ".";
+        [System.Text.Json.Serialization.JsonIgnore] public string Folder { get; set; }
 
         public static Settings Load()
         {
             string file = File.Exists("sqlserver.json") ? "sqlserver.json" : Path.Combine(AppContext.BaseDirectory, "sqlserver.json");
-            return JsonSerializer.Deserialize<Settings>(File.ReadAllText(file), new JsonSerializerOptions { PropertyNameCaseInsensitive = true });
+            var s = JsonSerializer.Deserialize<Settings>(File.ReadAllText(file), new JsonSerializerOptions { PropertyNameCaseInsensitive = true });
+            s.Folder = Path.GetDirectoryName(Path.GetFullPath(file));
+            return s;
         }
     }
 }

@@ -251,6 +251,12 @@ Public Class AdminUsersTests
             Assert.Equal(2, found.Count)
             Assert.Contains(found, Function(r) Regex.IsMatch(r, "\|Administrator Sistem\|Secţia I civilă\|Administrare - personal\|M\|Test Paisprezece\|Secţia penală\|on\|NU\|"))
             Assert.Contains(found, Function(r) Regex.IsMatch(r, "\|Administrare - grupuri de permisiuni\|M\|Test Paisprezece\|&nbsp;\|&nbsp;\|DA\|"))
+            ' The export gives the rows shown, with what was read from their forms.
+            Assert.Contains("afisare_pagina('../export/export_sql_csv.aspx')", b.Html)
+            Dim csv As String = b.Get("export/export_sql_csv.aspx")
+            Assert.Contains("""fullname"",""PersonalDepartment"",""Activ"",""IsSecurity""", csv)
+            Assert.Equal(2, Regex.Matches(csv, """" & id & """,""Test Paisprezece"",").Count)
+            b.Get("admin/log_users.aspx")
             b.Post("btnFilter", DateBoxes("dpDateFrom", Date.Today).Concat({"ddlPersonal", id, "ddlAction", "S"}).ToArray())
             Assert.Contains("Nu există informaţii despre operaţiile efectuate în perioada specificată.", b.Html)
             b.Post("btnFilter", "dpOldDateFrom$date_l", "5", "dpOldDateFrom$date_a", "2001")
@@ -258,6 +264,81 @@ Public Class AdminUsersTests
         Finally
             DeleteUser("test13b")
             Db.Exec("DELETE FROM ecris_log.dbo.LogCdms WHERE id > " & since)
+        End Try
+    End Sub
+
+    ' The checkout, the site's working folder (the tests run in tests/Web.Tests/bin/Debug/net48).
+    Private Shared ReadOnly Checkout As String = IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", ".."))
+
+    <Fact>
+    Public Sub BackupWritesBothDatabasesIntoTheConfiguredFolder()
+        ' The folder db_backup_location (.run/backup/, from the checkout, where the site and the tests
+        ' run) gets a copy of the courts database and of the log database.
+        Dim b As Browser = Open("Copie de siguranţă")
+        b.Post("btnBackup", "txbUsername", "", "txbPassword", "")
+        Assert.Contains("Completaţi utilizatorul.", b.Html)
+        Assert.DoesNotContain("Backing up", b.Html)
+        b.Post("btnBackup", "txbUsername", "ecris", "txbPassword", "ecris")
+        Dim files As List(Of String) = Regex.Matches(b.Html, "<b>Backing up Ecris courts (?:Log )?database to ([^<]*)</b>").Cast(Of Match)().Select(Function(m) m.Groups(1).Value).ToList()
+        Try
+            Assert.Equal(2, files.Count)
+            Assert.Matches("^\.run/backup/ecris_cdms_2007_\d{12}\.bak$", files(0))
+            Assert.Matches("^\.run/backup/Ecris_Log_\d{12}\.bak$", files(1))
+            Assert.Equal(2, Regex.Matches(b.Html, "BACKUP DATABASE successfully processed \d+ pages.").Count)
+            Assert.Contains("CREATE TABLE ecris_cdms_2007.personal", IO.File.ReadAllText(IO.Path.Combine(Checkout, files(0))))
+            Assert.Contains("CREATE TABLE ecris_log.logcdms", IO.File.ReadAllText(IO.Path.Combine(Checkout, files(1))))
+        Finally
+            files.ForEach(Sub(f) IO.File.Delete(IO.Path.Combine(Checkout, f)))
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub BackupWaitsForAnExistingFolder()
+        Dim folder As String = IO.Path.Combine(Checkout, ".run", "backup")
+        IO.Directory.Move(folder, folder & "13")
+        Try
+            Dim b As Browser = Open("Copie de siguranţă")
+            Assert.Contains("Vă rugăm să definiţi iniţial parametrii pentru copia de siguranţă", b.Html)
+            Assert.Matches("name=""btnBackup""[^>]*disabled", b.Html)
+        Finally
+            IO.Directory.Move(folder & "13", folder)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PanelDateIsCalculatedAndReset()
+        ' A panel with a dossier on its hearing in two days and one in ten: its date set five days
+        ' on leaves the first dossier before it; the calculation shows it, the change sets it.
+        AddDossier()
+        Db.Exec("INSERT INTO Dosar (numar, numar_national, data, id_departament, id_tipcategoriecaz, id_tipstadiuprocesual) VALUES (13002, '13002/2/2001', '2001-01-10', 1, 1, 1) " &
+                "INSERT INTO Complet (nume, id_departament) VALUES (N'Complet 13', 1) " &
+                "INSERT INTO Sedinta (data, id_complet, id_departament) SELECT DATEADD(day, x.n, CONVERT(datetime, CONVERT(varchar(10), GETDATE(), 120), 120)), c.id_complet, 1 " &
+                "FROM Complet c, (SELECT 2 AS n UNION ALL SELECT 10) x WHERE c.nume = N'Complet 13' " &
+                "INSERT INTO Sedinta_Dosar (id_sedinta, id_dosar) SELECT s.id_sedinta, d.id_dosar FROM Sedinta s INNER JOIN Complet c ON c.id_complet = s.id_complet, Dosar d " &
+                "WHERE c.nume = N'Complet 13' AND d.numar = CASE WHEN s.data < DATEADD(day, 5, GETDATE()) THEN 13001 ELSE 13002 END")
+        Dim id As String = CStr(Db.Scalar("SELECT id_complet FROM Complet WHERE nume = N'Complet 13'"))
+        Dim day = Function(n As Integer) Date.Today.AddDays(n).ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture)
+        Try
+            Dim b As Browser = LogInAs("admin", "admin")
+            b.Get(Regex.Match(b.Get("Default.aspx"), "<a href=""([^""]*)"">Resetare dată complet</a>").Groups(1).Value)
+            Assert.Contains("Complet 13|Secţia I civilă|" & day(0) & "|2|2", Rows(b.Html, "gvSearchResults"))
+            b.Get("reset_data_complet.aspx?id_complet=" & id)
+            b.Post(Nothing, "actiune", "calculeaza", "numar_zile", "5")
+            Assert.Contains("Calcul efectuat", b.Html)
+            Assert.Contains("<p>Data disponibilă: " & day(5) & "</p><p>Dosare: 13001/2/2001</p>", b.Html)
+            Assert.IsType(Of DBNull)(Db.Scalar("SELECT data_disponibil FROM Complet WHERE id_complet = " & id))
+            b.Post(Nothing, "actiune", "modifica", "numar_zile", "5")
+            Assert.Contains("Complet 13|Secţia I civilă|" & day(5) & "|2|2", Rows(b.Html, "gvSearchResults"))
+            b.Post(Nothing, "actiune", "modifica", "numar_zile", "25")
+            Assert.Contains("Numar de zile trebuie sa fie mai mic decat 20", b.Html)
+            b.Get("reset_data_complet.aspx")
+            b.Post(Nothing, "actiune", "calculeaza", "numar_zile", "5")
+            Assert.Contains("Alegeti un complet pentru care sa vizualizati modificarea informatiilor", b.Html)
+            Assert.Contains("Nu aveţi permisiunea de a accesa această interfaţă", LogInAs("grefier", "grefier").Get("reset_data_complet.aspx"))
+        Finally
+            Db.Exec("DELETE FROM Sedinta_Dosar WHERE id_sedinta IN (SELECT id_sedinta FROM Sedinta WHERE id_complet = " & id & ") DELETE FROM Sedinta WHERE id_complet = " & id &
+                    " DELETE FROM Complet WHERE id_complet = " & id & " DELETE FROM Dosar WHERE numar = 13002")
+            DeleteDossier()
         End Try
     End Sub
 

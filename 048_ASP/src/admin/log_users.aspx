@@ -22,7 +22,7 @@
 <tr><td>IP</td><td><asp:TextBox ID="txbIP" runat="server" /></td></tr>
 </table>
 <asp:Button ID="btnFilter" runat="server" Text="Filtrează" OnClick="btnFilter_Click" /><asp:Literal ID="ltrLastUpdated" runat="server" />
-<ecris:CourtsGridView ID="gvUserLog" runat="server" AutoGenerateColumns="false" AllowPaging="true" AllowSorting="true" OnPageIndexChanging="gvUserLog_PageIndexChanging" OnSorting="gvUserLog_Sorting">
+<ecris:CourtsGridView ID="gvUserLog" runat="server" AutoGenerateColumns="false" ExportButtonsVisible="true" AllowPaging="true" AllowSorting="true" OnPageIndexChanging="gvUserLog_PageIndexChanging" OnSorting="gvUserLog_Sorting">
 <Columns>
 <asp:BoundField DataField="data" HeaderText="Data" SortExpression="data" />
 <asp:BoundField DataField="nume" HeaderText="Utilizator" SortExpression="nume" />
