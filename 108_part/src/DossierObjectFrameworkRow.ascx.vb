@@ -66,10 +66,10 @@ Partial Class _controls_Executions_DossierObjectFrameworkRow
     Public Event AssociationValueChanged As EventHandler(Of AssociationTypeChangedEventArgs)
 
     ''' <summary>
-    ''' The event argument is ignored, and the event is always raised with empty arguments.
+    ''' The event argument is ignored: the event tells of this row and asks no change of the rows.
     ''' </summary>
     Public Sub RaisePostBackEvent(ByVal eventArgument As String) Implements System.Web.UI.IPostBackEventHandler.RaisePostBackEvent
-        OnAssociationValueChanged(AssociationTypeChangedEventArgs.Empty)
+        OnAssociationValueChanged(GetEventArgs(Me, Nothing))
     End Sub
 
     Protected Sub OnAssociationValueChanged(ByVal e As AssociationTypeChangedEventArgs)

@@ -352,3 +352,79 @@ Public Class DosarTests
         End Try
     End Sub
 End Class
+
+' The controls of a dossier object's qualification (056 container, 108 rows) and the solution
+' list (117), as the execution's details page (104) holds them for the object of its dossier; the
+' dossier and execution are made as the executions' tests make them (number 1691) and removed after.
+Public Class DosarObiectControaleTests
+    Private Const P As String = "ctl00$ContentPlaceHolder1$"
+
+    ' Opens the execution's qualification tab and the dossier's object in it.
+    Private Shared Function Obiect() As Browser
+        Dim b As Browser = ExecutionsData.LogIn()
+        b.Get("Executions_Details_ncpp.aspx?id_execution=" & ExecutionsData.Execution(ExecutionsData.Dossier(1691), 1))
+        b.PostBack(P & "butLeft1", "")
+        b.PostBack(Regex.Match(b.Html, "__doPostBack\(&#39;([^&]*uxJFDossierObjectsGridLinkButton)&#39;").Groups(1).Value, "")
+        Return b
+    End Function
+
+    <Fact>
+    Public Sub QualificationRowsAreAddedSavedAndRemoved()
+        Try
+            Dim b As Browser = Obiect()
+            Const rows As String = P & "uxJFObjectFrameworkDetails$RepeaterAttributeRows$"
+            Dim randuri = Function() Regex.Matches(b.Html, "name=""[^""]*(ctl\d+)\$row\$uxAssociationTypeList""").Count
+            Assert.Equal(1, randuri())
+            ' An association type on the last row adds a row after it.
+            b.PostBack(rows & "ctl00$row$uxAssociationTypeList", "", rows & "ctl00$row$uxAssociationTypeList", "1")
+            Assert.Equal(2, randuri())
+            ' A postback of a row itself raises its event, which asks no change of the rows.
+            b.PostBack(rows & "ctl00$row", "")
+            Assert.Equal(2, randuri())
+            b.Post(P & "uxJFSaveObjectDetailsButton", rows & "ctl00$row$uxArticleTextBox", "229", rows & "ctl00$row$uxAlineatTextBox", "2", rows & "ctl00$row$uxActNormativList", "1",
+                   rows & "ctl01$row$uxArticleTextBox", "228", rows & "ctl01$row$uxAlineatTextBox", "1", rows & "ctl01$row$uxActNormativList", "1",
+                   P & "uxJFObjectPunishmentPrisonYears", "3", P & "uxJFObjectSolutionTypeFreeTxt_Value", "condamnare")
+            Assert.Contains("Detaliile obiectului au fost salvate.", b.Html)
+            Const detalii As String = "SELECT Articol, Alineat, N_TypeOfObjectAssociation_ID, RecordIndex FROM Executions_Penal_ObjectDetails WHERE ExecutionObjectID IN " &
+                                      "(SELECT id FROM Executions_Penal_Objects WHERE Execution_ID IN (SELECT id_execution FROM Executions_Penal WHERE Dossier_ID IN (SELECT id_dosar FROM Dosar WHERE numar = 1691))) ORDER BY RecordIndex"
+            Assert.Equal("229:2:1:1,228:1::2", DosarTests.Randuri(detalii))
+            ' The penultimate row taken back to no association removes the last row; saved, it
+            ' is deleted.
+            b.PostBack(rows & "ctl00$row$uxAssociationTypeList", "", rows & "ctl00$row$uxAssociationTypeList", "0")
+            Assert.Equal(1, randuri())
+            b.Post(P & "uxJFSaveObjectDetailsButton")
+            Assert.Equal("229:2::1", DosarTests.Randuri(detalii))
+        Finally
+            ExecutionsData.Clean()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SolutionListShowsItsBranchesAndTakesTheChoice()
+        Try
+            Db.Exec("INSERT INTO N_TipDecizie (id, id_parinte, nume, calea_completa, urma, filtru_rezervat) VALUES (909, 0, N'T9 rezervat', N'T9 rezervat', '|0|909|', 'ICCJ')")
+            Dim b As Browser = Obiect()
+            Const tree As String = P & "uxJFObjectSolutionTypesList_Value$uxSolutionsTreeView"
+            ' The top of the tree: the types kept for every court or for this kind of court.
+            Assert.Contains(">Soluţionat</a>", b.Html)
+            Assert.Contains(">Amânat</a>", b.Html)
+            Assert.DoesNotContain("T9 rezervat", b.Html)
+            Assert.DoesNotContain(">Admite</a>", b.Html)
+            ' A branch opened is filled from the server (a client callback).
+            Dim nod As Match = Regex.Match(b.Html, "TreeView_ToggleExpand \(&#39;[^&]*&#39;,&#39;(\d+)&#39;,&#39;(\d+)&#39;")
+            Dim pagina As String = b.Url
+            b.Post(Nothing, "__CALLBACKID", tree, "__CALLBACKPARAM", nod.Groups(1).Value & "|" & nod.Groups(2).Value & "|||")
+            Assert.Contains(">Admite</a>", b.Html)
+            Assert.Contains(">Respinge</a>", b.Html)
+            ' A type chosen is the list's value.
+            b.Get(pagina)
+            b.PostBack(P & "butLeft1", "")
+            b.PostBack(Regex.Match(b.Html, "__doPostBack\(&#39;([^&]*uxJFDossierObjectsGridLinkButton)&#39;").Groups(1).Value, "")
+            b.PostBack(tree, Regex.Match(b.Html, "&#39;(sel\|\d+)&#39;\)"">Amânat</a>").Groups(1).Value)
+            Assert.Matches("name=""[^""]*uxSelectedValue""[^>]*value=""4""", b.Html)
+        Finally
+            Db.Exec("DELETE FROM N_TipDecizie WHERE id = 909")
+            ExecutionsData.Clean()
+        End Try
+    End Sub
+End Class
