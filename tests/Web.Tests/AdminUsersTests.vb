@@ -261,9 +261,14 @@ Public Class AdminUsersTests
             Assert.Contains("Nu există informaţii despre operaţiile efectuate în perioada specificată.", b.Html)
             b.Post("btnFilter", "dpOldDateFrom$date_l", "5", "dpOldDateFrom$date_a", "2001")
             Assert.Contains("Nu există tabela 'ecris_log.dbo.LogCdms200105' in baza de date.", b.Html)
+            ' An archived month: a change of March 2001, moved to its table.
+            LogOperations(1, "|personal.aspx|", "CONVERT(datetime, '2001-03-05', 120)", "M", "10.0.13.6", "id_persoana_crt=" & id & "&id_departament=2&activ=&")
+            Db.Exec("EXEC ecris_log.dbo.SyncronizeLog")
+            b.Post("btnFilter", "dpOldDateFrom$date_l", "3", "dpOldDateFrom$date_a", "2001", "ddlPersonal", id, "ddlAction", "")
+            Assert.Matches("\|Administrare - personal\|M\|Test Paisprezece\|Secţia penală\|&nbsp;\|NU\|10.0.13.6$", Rows(b.Html, "gvUserLog").Single())
         Finally
             DeleteUser("test13b")
-            Db.Exec("DELETE FROM ecris_log.dbo.LogCdms WHERE id > " & since)
+            Db.Exec("DELETE FROM ecris_log.dbo.LogCdms WHERE id > " & since & " IF OBJECT_ID('ecris_log.dbo.LogCdms200103', 'U') IS NOT NULL DROP TABLE ecris_log.dbo.LogCdms200103 DELETE FROM ecris_log.dbo.ArchiveInfo")
         End Try
     End Sub
 
