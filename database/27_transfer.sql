@@ -76,15 +76,20 @@ BEGIN
 END
 GO
 
--- The partner institutions: the prosecutor's office; the other court, the penitentiary and the
--- probation service are the executions' (22). The ECRIS_appserver of the institutions on this
--- machine, this court's too, is the address of the data-transfer web service of the transfer
--- service (Web.config, wsDataTransfer.Service), which answers for the partners and passes what
--- goes to a court on to the court's own.
-INSERT INTO Institutie (id, nume, localitate, judet, ECRIS_appserver, id_tipentitatejudiciara, curenta) VALUES
-(1605, N'Parchetul de pe lângă Tribunalul Exemplu', N'Bucureşti', N'Bucureşti', '127.0.0.1:8093', 1, 0)
+-- The institutions of the network (prosecutor's offices 1, courts 2, penitentiaries 4, probation
+-- services 5), this court too, are reached at the address (ECRIS_appserver) of the data-transfer
+-- web service of the transfer service (Web.config, wsDataTransfer.Service), which answers for the
+-- partners and passes what goes to a court on to the court's own.
+UPDATE Institutie SET ECRIS_appserver = '127.0.0.1:8093' WHERE id_tipentitatejudiciara IN (1, 2, 4, 5)
 GO
-UPDATE Institutie SET ECRIS_appserver = '127.0.0.1:8093' WHERE id IN (1601, 1602, 1603) OR curenta = 1
+
+-- The institutions as the national nomenclature lists them (26_comunicari), with their state,
+-- addresses and kind (the transfer page offers the courts and prosecutor's offices).
+ALTER VIEW v_N_Institutie_Informatii_Complete AS
+SELECT id, nume, adresa, localitate, judet, cod_postal, curenta, activ, CAST(NULL AS varchar(100)) AS ECRIS_dbserver, ECRIS_appserver,
+       CAST(NULL AS varchar(100)) AS ECRIS_replserver, CAST(NULL AS int) AS id_judet, CAST(NULL AS int) AS id_localitate,
+       CAST(NULL AS int) AS id_tipinstitutie, id_tipentitatejudiciara, CAST(NULL AS int) AS id_tipierarhiejudiciara
+FROM Institutie
 GO
 
 -- The evaluation requests (21_hearings): a new request, and what its transfer and the probation
@@ -161,4 +166,186 @@ BEGIN
     WHERE RequestGUID = @RequestGUID
     RETURN 0
 END
+GO
+
+-- A department as DepartmentController reads it (the transfer asks whether it is the registry):
+-- its summons settings, stamp, load and contacts.
+ALTER TABLE Departament ADD
+    stampila_citatie nvarchar(500) NULL,
+    citatie_cu_intampinare bit NOT NULL DEFAULT 0,
+    citatie_cu_amenda bit NOT NULL DEFAULT 0,
+    citatie_cu_termen bit NOT NULL DEFAULT 0,
+    citatie_cu_info_nastere bit NOT NULL DEFAULT 0,
+    citatie_cu_adresanecunoscuta bit NOT NULL DEFAULT 0,
+    citatie_cu_copieactiune bit NOT NULL DEFAULT 0,
+    citatie_cu_copiemotive bit NOT NULL DEFAULT 0,
+    cu_stampila_unitatii bit NOT NULL DEFAULT 0,
+    text_stampila_unitatii nvarchar(500) NULL,
+    text_taxe nvarchar(1000) NULL,
+    text_neprezentare nvarchar(1000) NULL,
+    cu_text_neprezentare bit NOT NULL DEFAULT 0,
+    nr_parti_adverse int NOT NULL DEFAULT 0,
+    tipcategoriecaz varchar(50) NULL,
+    procent_incarcare decimal(5,2) NOT NULL DEFAULT 100,
+    minori_arestati tinyint NULL,
+    Phone varchar(50) NULL,
+    Fax varchar(50) NULL,
+    Email varchar(100) NULL
+GO
+ALTER VIEW v_Departament AS
+SELECT id_departament, nume, este_registratura, adresa, localitate, cod_postal, CodeOfDataOperator, cu_nr_complet, stampila_citatie,
+       citatie_cu_intampinare, citatie_cu_amenda, citatie_cu_termen, citatie_cu_info_nastere, citatie_cu_adresanecunoscuta,
+       citatie_cu_copieactiune, citatie_cu_copiemotive, cu_stampila_unitatii, text_stampila_unitatii, text_taxe, text_neprezentare,
+       cu_text_neprezentare, nr_parti_adverse, tipcategoriecaz, procent_incarcare, minori_arestati, Phone, Fax, Email
+FROM Departament
+GO
+
+-- The requests of this court (dosar_transfer.aspx) for a dossier of another court or of a
+-- prosecutor's office (id_institutie_sursa), with the matter, stage and objects it is to be
+-- registered with here; stare 0 waiting, 1 received (mesaj: the number it got, id_departament:
+-- where it went), 2 failed (mesaj: why).
+CREATE TABLE Dosar_Transfer (
+    id_dosar_transfer bigint IDENTITY(1,1) PRIMARY KEY,
+    numar_national varchar(25) NOT NULL,
+    id_institutie_sursa int NOT NULL,
+    id_institutie_destination int NOT NULL,
+    id_departament int NOT NULL,
+    id_tipcategoriecaz int NULL,
+    id_stadiuprocesual int NULL,
+    id_tipobiect int NULL,
+    id_personal int NULL,
+    generateUniqueId bit NOT NULL DEFAULT 0,
+    DistributePerDepartment bit NOT NULL DEFAULT 0,
+    automat bit NOT NULL DEFAULT 0,
+    rejudecare_ncpp bit NOT NULL DEFAULT 0,
+    stare smallint NOT NULL DEFAULT 0,
+    mesaj nvarchar(1000) NULL,
+    data_initiere_transfer datetime NOT NULL DEFAULT GETDATE(),
+    data_finalizare_transfer datetime NULL
+)
+GO
+CREATE TABLE Dosar_Transfer_Obiect (
+    id bigint IDENTITY(1,1) PRIMARY KEY,
+    id_dosar_transfer bigint NOT NULL,
+    id_tipobiectdosar int NOT NULL,
+    obiectdosar nvarchar(500) NULL,
+    principal bit NOT NULL DEFAULT 0,
+    obiectdosarart13cp bit NULL,
+    family_violence bit NULL
+)
+GO
+CREATE VIEW v_Dosar_Transfer AS
+SELECT t.id_dosar_transfer, t.numar_national, t.id_institutie_sursa AS id_institutie, i.nume AS institutie, t.id_institutie_destination,
+       t.id_departament, d.nume AS departament, t.id_tipcategoriecaz, t.id_stadiuprocesual, t.id_tipobiect, t.id_personal, t.generateUniqueId,
+       t.DistributePerDepartment, t.automat, t.rejudecare_ncpp, t.stare, t.mesaj, t.data_initiere_transfer, t.data_finalizare_transfer
+FROM Dosar_Transfer t
+LEFT OUTER JOIN Institutie i ON i.id = t.id_institutie_sursa
+LEFT OUTER JOIN Departament d ON d.id_departament = t.id_departament
+GO
+CREATE PROCEDURE Dosar_Transfer_Salveaza
+    @numar_national varchar(25),
+    @id_institutie_sursa int,
+    @id_institutie_destination int,
+    @id_departament int,
+    @id_tipcategoriecaz int,
+    @id_stadiuprocesual int,
+    @id_tipobiect int,
+    @id_personal int,
+    @generateUniqueId bit,
+    @DistributePerDepartment bit,
+    @automat bit,
+    @id_dosar_transfer bigint OUTPUT,
+    @rejudecare_ncpp bit = 0
+AS
+BEGIN
+    SET NOCOUNT ON
+    INSERT INTO Dosar_Transfer (numar_national, id_institutie_sursa, id_institutie_destination, id_departament, id_tipcategoriecaz,
+        id_stadiuprocesual, id_tipobiect, id_personal, generateUniqueId, DistributePerDepartment, automat, rejudecare_ncpp)
+    VALUES (@numar_national, @id_institutie_sursa, @id_institutie_destination, @id_departament, NULLIF(@id_tipcategoriecaz, 0),
+        NULLIF(@id_stadiuprocesual, 0), NULLIF(@id_tipobiect, 0), @id_personal, @generateUniqueId, @DistributePerDepartment, @automat,
+        ISNULL(@rejudecare_ncpp, 0))
+    SET @id_dosar_transfer = SCOPE_IDENTITY()
+    RETURN 0
+END
+GO
+CREATE PROCEDURE Dosar_Transfer_Obiect_Adauga
+    @id_dosar_transfer bigint,
+    @id_tipobiectdosar int,
+    @obiectdosar nvarchar(500) = NULL,
+    @principal bit = 0,
+    @obiectdosarart13cp bit = NULL,
+    @family_violence bit = NULL
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF ISNULL(@id_tipobiectdosar, 0) = 0 RETURN 0
+    INSERT INTO Dosar_Transfer_Obiect (id_dosar_transfer, id_tipobiectdosar, obiectdosar, principal, obiectdosarart13cp, family_violence)
+    VALUES (@id_dosar_transfer, @id_tipobiectdosar, @obiectdosar, ISNULL(@principal, 0), @obiectdosarart13cp, @family_violence)
+    RETURN 0
+END
+GO
+CREATE PROCEDURE Dosar_Transfer_Sterge
+    @id_dosar_transfer bigint
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM Dosar_Transfer WHERE id_dosar_transfer = @id_dosar_transfer
+    RETURN 0
+END
+GO
+CREATE PROCEDURE Dosar_Transfer_Object_Sterge
+    @id_dosar_transfer bigint
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM Dosar_Transfer_Obiect WHERE id_dosar_transfer = @id_dosar_transfer
+    RETURN 0
+END
+GO
+-- The outcome of a request: received (1) in a department, or failed (2), with its message.
+CREATE PROCEDURE DosarTransferUpdate
+    @stare smallint,
+    @mesaj nvarchar(1000),
+    @id_departament int,
+    @id_dosar_transfer bigint
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE Dosar_Transfer SET stare = @stare, mesaj = @mesaj, id_departament = ISNULL(@id_departament, id_departament),
+        data_finalizare_transfer = GETDATE()
+    WHERE id_dosar_transfer = @id_dosar_transfer
+    RETURN 0
+END
+GO
+-- 1 when a dossier of this court has the national number, else 0.
+CREATE PROCEDURE sp_CheckNewDossierExists
+    @numar_national varchar(25)
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF EXISTS (SELECT 1 FROM Dosar WHERE numar_national = @numar_national) RETURN 1
+    RETURN 0
+END
+GO
+
+-- The dossiers received from a prosecutor's office: the file it sent (XmlContent), its number and
+-- the id of its transfer; IsDossierAlreadyTransfered gives the court's dossier made of one.
+CREATE TABLE ProsecutorDossiers (
+    id bigint IDENTITY(1,1) PRIMARY KEY,
+    id_dosar bigint NOT NULL,
+    ProsecutorNumarNational varchar(25) NOT NULL,
+    XmlContent nvarchar(max) NULL,
+    ProsecutorIDTransfer int NULL
+)
+GO
+CREATE PROCEDURE IsDossierAlreadyTransfered
+    @NumarNational varchar(25)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT TOP 1 id_dosar FROM ProsecutorDossiers WHERE ProsecutorNumarNational = @NumarNational
+END
+GO
+-- The indictment, the document a dossier received from a prosecutor's office starts with.
+INSERT INTO N_TipDocument (id, nume, incoming, outgoing, se_editeaza, inchide_dosar) VALUES (3012, N'Rechizitoriu', 1, 0, 0, 0)
 GO

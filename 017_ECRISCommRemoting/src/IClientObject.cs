@@ -10,8 +10,10 @@ namespace ECRIS.Comm.Remoting
 	public interface IClientObject
 	{
 		/// <summary>
-		/// Clients call this; the server sees the id through OnRequest.
+		/// Clients call this; the server sees the id through OnRequest. One-way, as Remoter's, so the
+		/// client returns at once and the server sends no reply.
 		/// </summary>
+		[OneWay]
 		void Request(long id);
 	}
 

@@ -201,7 +201,8 @@ namespace TransferService
             file.Columns.Add("blob_doc", typeof(byte[]));
             file.Columns.Add("extension", typeof(string));
             DataTable parti = ds.Tables.Add("dtParti");
-            foreach (string c in new[] { "id_parte", "id_tipcalitateparte", "id_tiporganizatieparte", "id_tipidentificatorparte", "id_judet_nastere", "id_judet", "id_tara" })
+            parti.Columns.Add("id_parte", typeof(long));
+            foreach (string c in new[] { "id_tipcalitateparte", "id_tiporganizatieparte", "id_tipidentificatorparte", "id_judet_nastere", "id_judet", "id_tara" })
                 parti.Columns.Add(c, typeof(int));
             foreach (string c in new[] { "pfiz_nume", "pfiz_initiala", "pfiz_prenume", "nume_compus", "nr_identificare", "locul_nasterii", "nume_tata", "nume_mama",
                                          "adresa_compusa", "localitate", "sector", "strada", "numar", "bloc", "scara", "etaj", "apartament", "codul_postal" })
@@ -211,7 +212,7 @@ namespace TransferService
             parti.Columns.Add("este_domiciliu", typeof(bool));
             parti.Columns.Add("este_corespondent", typeof(bool));
             DataTable cetatenii = ds.Tables.Add("dtCetatenii");
-            cetatenii.Columns.Add("id_parte", typeof(int));
+            cetatenii.Columns.Add("id_parte", typeof(long));
             cetatenii.Columns.Add("id_tip_cetatenie", typeof(int));
             var fisa = new StringBuilder("<dosar numar=\"" + System.Security.SecurityElement.Escape(number) + "\">");
             int index = Array.IndexOf(lines, dossier);
@@ -220,7 +221,7 @@ namespace TransferService
                 // parte, id, role, first name, last name, CNP, sex (M/F), born, place of birth, locality, street, number, citizenship
                 string[] p = lines[i];
                 DataRow r = parti.NewRow();
-                r["id_parte"] = int.Parse(p[1]);
+                r["id_parte"] = long.Parse(p[1]);
                 r["id_tipcalitateparte"] = int.Parse(p[2]);
                 r["id_tiporganizatieparte"] = 1;
                 r["pfiz_nume"] = p[3];
@@ -238,7 +239,7 @@ namespace TransferService
                 r["este_domiciliu"] = true;
                 r["este_corespondent"] = true;
                 parti.Rows.Add(r);
-                cetatenii.Rows.Add(int.Parse(p[1]), int.Parse(p[12]));
+                cetatenii.Rows.Add(long.Parse(p[1]), int.Parse(p[12]));
                 fisa.Append("<parte calitate=\"" + p[2] + "\">" + System.Security.SecurityElement.Escape(p[3] + " " + p[4]) + "</parte>");
             }
             int id;

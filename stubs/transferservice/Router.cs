@@ -5,7 +5,8 @@
 // Config/configurare.xml with the requester's choices) and what comes back is written into the
 // requesting court by the same configuration (019's CourtXmlHelper.SmartInsert), under the
 // dossier's national number, that number with "*" when the court already holds it, or a new
-// number of its unique register when the request asks for one. The request is then marked
+// number of its unique register when the request asks for one; it gets the objects the request
+// chose, and notes the court it came from (Dosar_Circuit_Extern). The request is then marked
 // received (1) or failed (2) with the reason (DosarTransferUpdate).
 using System;
 using System.Collections;
@@ -107,10 +108,11 @@ namespace TransferService
                 else if (Scalar(c, t, "SELECT COUNT(*) FROM v_Dosar WHERE numar_national = @n", new SqlParameter("@n", number)).Equals(0) == false
                          || Archived(number))
                     number += "*";
-                dossier.Tables["Dosar"].Rows[0]["numar_national"] = number;
+                dossier.AcceptChanges();
                 foreach (DataTable table in dossier.Tables)
                     foreach (DataRow row in table.Rows)
-                        if (row.RowState == DataRowState.Unchanged) row.SetAdded();
+                        row.SetAdded();
+                dossier.Tables["Dosar"].Rows[0]["numar_national"] = number;
                 var xml = new CourtXmlHelper
                 {
                     Transaction = t,
@@ -118,6 +120,14 @@ namespace TransferService
                     FilledDataSet = dossier,
                 };
                 xml.SmartInsert();
+                // The objects the request chose, and where the dossier came from.
+                var id = new SqlParameter("@id", request["id_dosar_transfer"]);
+                object dosar = Scalar(c, t, "SELECT id_dosar FROM Dosar WHERE numar_national = @n", new SqlParameter("@n", number));
+                Scalar(c, t, "INSERT INTO Dosar_Obiect (id_dosar, id_tipobiectdosar, obiectdosar, principal, obiectdosarart13cp, family_violence) " +
+                    "SELECT @d, id_tipobiectdosar, obiectdosar, principal, obiectdosarart13cp, family_violence FROM Dosar_Transfer_Obiect WHERE id_dosar_transfer = @id",
+                    new SqlParameter("@d", dosar), id);
+                Scalar(c, t, "INSERT INTO Dosar_Circuit_Extern (id_dosar, id_institutie_sursa, data_intrare) VALUES (@d, @s, GETDATE())",
+                    new SqlParameter("@d", dosar), new SqlParameter("@s", request["id_institutie"]));
                 t.Commit();
                 return number;
             }

@@ -1,4 +1,5 @@
 Imports System.Data
+Imports System.Text.RegularExpressions
 Imports System.Threading
 Imports Xunit
 
@@ -17,6 +18,11 @@ Public Module TransferData
     End Function
 
     ' Removes the dossiers 1700-1799 and what was made of them (as the executions' Clean does).
+    ' The first column of the rows, joined with "|".
+    Public Function Names(ByVal sql As String) As String
+        Return String.Join("|", Db.Table(sql).Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(0))))
+    End Function
+
     Public Sub CleanTransfers()
         Const dossiers As String = "(SELECT id_dosar FROM Dosar WHERE numar BETWEEN 1700 AND 1799)"
         Const executions As String = "(SELECT id_execution FROM Executions_Penal WHERE Dossier_ID IN " & dossiers & ")"
@@ -82,5 +88,144 @@ Public Class ExecutionPackagesTests
         b.Get("Executions_Details_ncpp.aspx?id_execution=" & id)
         b.PostBack(P & "butLeft1", "")
         Assert.Contains("Transferul datelor către instituţia destinaţie a eşuat.", b.Html)
+    End Sub
+End Class
+
+' A dossier of another court or of a prosecutor's office asked for and received into this court
+' (contents/dossiers/dosar_transfer.aspx, 098).
+Public Class DossierTransferTests
+    Implements IDisposable
+
+    Private Const Page As String = "contents/dossiers/dosar_transfer.aspx"
+    Private Const F As String = "ctl00$ContentPlaceHolder1$"
+
+    Public Sub New()
+        Clean()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Clean()
+    End Sub
+
+    ' The requests of the numbers 17xx and the dossiers they brought.
+    Private Shared Sub Clean()
+        Const requested As String = "(SELECT numar_national FROM Dosar_Transfer WHERE numar_national LIKE '17%')"
+        Const received As String = "(SELECT id_dosar FROM Dosar WHERE numar_national LIKE '17%' OR id_dosar IN (SELECT id_dosar FROM ProsecutorDossiers WHERE ProsecutorNumarNational IN " & requested & "))"
+        Db.Exec("DELETE FROM Attachment WHERE DocumentId IN (SELECT id_document FROM Document WHERE id_dosar IN " & received & ") " &
+                "DELETE FROM Parte_Cetatenie WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar IN " & received & ") " &
+                "DELETE FROM Adresa_Detalii WHERE id_adresa IN (SELECT id_adresa FROM Adresa WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar IN " & received & ")) " &
+                "DELETE FROM Adresa WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar IN " & received & ") " &
+                "DELETE FROM Parte_Detalii WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar IN " & received & ") " &
+                "DELETE FROM Parte WHERE id_dosar IN " & received & " " &
+                "DELETE FROM Document_Flux_Extern WHERE id_document IN (SELECT id_document FROM Document WHERE id_dosar IN " & received & ") " &
+                "DELETE FROM Document WHERE id_dosar IN " & received & " " &
+                "DELETE FROM Dosar_Inclus WHERE id_dosar IN " & received & " " &
+                "DELETE FROM Dosar_Obiect WHERE id_dosar IN " & received & " " &
+                "DELETE FROM Dosar_Circuit_Extern WHERE id_dosar IN " & received & " " &
+                "DELETE FROM Dosar_Registru_Unic WHERE id_dosar IN " & received & " " &
+                "DELETE FROM ProsecutorDossiers WHERE id_dosar IN " & received & " " &
+                "DELETE FROM Dosar WHERE id_dosar IN " & received & " " &
+                "DELETE FROM Dosar_Transfer_Obiect WHERE id_dosar_transfer IN (SELECT id_dosar_transfer FROM Dosar_Transfer WHERE numar_national LIKE '17%') " &
+                "DELETE FROM Dosar_Transfer WHERE numar_national LIKE '17%'")
+        CleanTransfers()
+    End Sub
+
+    ' The request form filled for a source institution, a penal dossier of the number given.
+    Private Shared Function Request(ByVal institution As String, ByVal number As String) As Browser
+        Dim b As Browser = LogIn()
+        b.Get(Page)
+        b.PostBack(F & "ddlInstanta", "", F & "ddlInstanta", institution)
+        b.PostBack(F & "ddlMateriaJuridica", "", F & "ddlMateriaJuridica", "2")
+        b.Post(F & "btnTransfer", F & "txtNumarNational", number, F & "ddlStadiuProcesual", "1", F & "ddlObiectDosar", "6")
+        Return b
+    End Function
+
+    <Fact>
+    Public Sub DossierOfTheProsecutorsOfficeIsReceivedWithItsPartiesAndIndictment()
+        Dim b As Browser = Request("3", "1700/P/2026")
+        Dim message As String = CStr(WaitFor("SELECT mesaj FROM Dosar_Transfer WHERE stare = 1 AND numar_national = '1700/P/2026'"))
+        Dim id As Long = CLng(Db.Scalar("SELECT id_dosar FROM ProsecutorDossiers WHERE ProsecutorNumarNational = '1700/P/2026'"))
+        Dim dossier As DataRow = Db.Table("SELECT numar_national, id_tipcategoriecaz, id_tipstadiuprocesual, id_tipobiectdosar, id_departament FROM Dosar WHERE id_dosar = " & id).Rows(0)
+        Assert.Equal("Succes => " & CStr(dossier("numar_national")), message)
+        Assert.Equal("2|1|6|1", String.Join("|", dossier("id_tipcategoriecaz"), dossier("id_tipstadiuprocesual"), dossier("id_tipobiectdosar"), dossier("id_departament")))
+        Assert.Equal("Pavel Sorin|Stan Elena", Names("SELECT nume FROM Parte WHERE id_dosar = " & id & " ORDER BY nume"))
+        Assert.Equal("1985-01-01|True|Lalelelor|7", String.Join("|", Db.Table("SELECT CONVERT(varchar(10), d.data_nastere, 120), d.sex, ad.strada, ad.numar FROM Parte p " &
+            "INNER JOIN Parte_Detalii d ON d.id_parte = p.id_parte INNER JOIN Adresa a ON a.id_parte = p.id_parte INNER JOIN Adresa_Detalii ad ON ad.id_adresa = a.id_adresa " &
+            "WHERE p.nume = N'Pavel Sorin' AND p.id_dosar = " & id).Rows(0).ItemArray))
+        Assert.Equal("3|1700/P/2026", String.Join("|", Db.Table("SELECT id_institutie, numar FROM Dosar_Inclus WHERE id_dosar = " & id).Rows(0).ItemArray))
+        Assert.Equal("Rechizitoru", Db.Scalar("SELECT a.AttachmentName FROM Attachment a INNER JOIN Document d ON d.id_document = a.DocumentId WHERE d.id_tipdocument = 3012 AND d.id_dosar = " & id))
+        ' The prosecutor's office is told the number the dossier got here.
+        WaitFor("SELECT 1 FROM WebTransactionLog WHERE LogType = 'Output' AND Status = 1 AND DataIdentity = 'Court->Prosecutor:Acknowledgement'")
+        b.Get(Page)
+        Assert.Contains("Dosarul a fost repartizat la Secţia I civilă", b.Html)
+    End Sub
+
+    <Fact>
+    Public Sub DossierTheProsecutorsOfficeDoesNotHoldFailsWithItsReasonAndCanBeAskedForAgainOrDeleted()
+        Dim b As Browser = Request("3", "1799/P/2026")
+        Assert.Equal("Dosarul 1799/P/2026 nu este înregistrat la parchet.", WaitFor("SELECT mesaj FROM Dosar_Transfer WHERE stare = 2 AND numar_national = '1799/P/2026'"))
+        b.Get(Page)
+        Assert.Contains("Dosarul 1799/P/2026 nu este înregistrat la parchet.", b.Html)
+        ' A request of the last ten minutes is not made again.
+        b = Request("3", "1799/P/2026")
+        Assert.Contains("Un dosar cu acest număr a fost transferat de cel putin 10 minute.", b.Html)
+        Dim id As String = CStr(Db.Scalar("SELECT id_dosar_transfer FROM Dosar_Transfer WHERE numar_national = '1799/P/2026'"))
+        b.Get(Page)
+        Dim button As String = Regex.Match(b.Html, "name=""([^""]*btnDelete)""[^>]*>").Groups(1).Value
+        Assert.NotEqual("", button)
+        b.Post(button)
+        Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Dosar_Transfer WHERE id_dosar_transfer = " & id)))
+    End Sub
+
+    <Fact>
+    Public Sub DossierOfAnotherCourtIsReceivedUnderItsNumberWithAStarWhenTheCourtHoldsIt()
+        ' The dossier the Court of Appeal sent to this court (its external circuit), with a party.
+        Dim source As Long = Dossier(1711)
+        Db.Exec("INSERT INTO Dosar_Circuit_Extern (id_dosar, id_institutie_destinatie, data_iesire) VALUES (" & source & ", 2, GETDATE()) " &
+                "INSERT INTO Parte_Detalii (id_parte, pf_nume, pf_prenume, data_nastere) SELECT id_parte, N'Popescu', N'Ion', '1970-05-06' FROM Parte WHERE id_dosar = " & source & " " &
+                "INSERT INTO Adresa (id_parte, adresa, este_domiciliu) SELECT id_parte, N'Str. Florilor 2', 1 FROM Parte WHERE id_dosar = " & source & " " &
+                "INSERT INTO Adresa_Detalii (id_adresa, localitate) SELECT id_adresa, N'Braşov' FROM Adresa WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar = " & source & ")")
+        Dim b As Browser = Request("1601", "1711/2/2024")
+        Assert.Contains("Un dosar cu acest număr există înregistrat în sistem sau in Arhiva; Acesta va fi generat ca dosar nou !", b.Html)
+        b.Post(F & "btnTransfer", F & "ddlStadiuProcesual", "2", F & "ddlObiectDosar", "6")
+        Assert.Equal("Succes => 1711/2/2024*", WaitFor("SELECT mesaj FROM Dosar_Transfer WHERE stare = 1 AND numar_national = '1711/2/2024'"))
+        Dim id As Long = CLng(Db.Scalar("SELECT id_dosar FROM Dosar WHERE numar_national = '1711/2/2024*'"))
+        Assert.Equal("2|2|6|1", String.Join("|", Db.Table("SELECT id_tipcategoriecaz, id_tipstadiuprocesual, id_tipobiectdosar, id_departament FROM Dosar WHERE id_dosar = " & id).Rows(0).ItemArray))
+        Assert.Equal("Popescu Ion|Popescu|1970-05-06|Str. Florilor 2|Braşov", String.Join("|", Db.Table(
+            "SELECT p.nume, d.pf_nume, CONVERT(varchar(10), d.data_nastere, 120), a.adresa, ad.localitate FROM Parte p INNER JOIN Parte_Detalii d ON d.id_parte = p.id_parte " &
+            "INNER JOIN Adresa a ON a.id_parte = p.id_parte INNER JOIN Adresa_Detalii ad ON ad.id_adresa = a.id_adresa WHERE p.id_dosar = " & id).Rows(0).ItemArray))
+        Assert.Equal("6|True", String.Join("|", Db.Table("SELECT id_tipobiectdosar, principal FROM Dosar_Obiect WHERE id_dosar = " & id).Rows(0).ItemArray))
+        Assert.Equal(1601, CInt(Db.Scalar("SELECT id_institutie_sursa FROM Dosar_Circuit_Extern WHERE id_dosar = " & id)))
+    End Sub
+
+    ' The source court did not send the dossier to this court: the request fails with the reason;
+    ' asked for again once it did, it is received.
+    <Fact>
+    Public Sub DossierTheSourceCourtDidNotSendFailsAndIsAskedForAgain()
+        Dim source As Long = Dossier(1713)
+        Dim b As Browser = Request("1601", "1713/2/2024")
+        b.Post(F & "btnTransfer", F & "ddlStadiuProcesual", "2", F & "ddlObiectDosar", "6")
+        Assert.Equal("Dosarul 1713/2/2024 nu a fost trimis instanţei de instanţa sursă.", WaitFor("SELECT mesaj FROM Dosar_Transfer WHERE stare = 2 AND numar_national = '1713/2/2024'"))
+        Db.Exec("INSERT INTO Dosar_Circuit_Extern (id_dosar, id_institutie_destinatie, data_iesire) VALUES (" & source & ", 2, GETDATE())")
+        b.Get(Page)
+        b.Post(Regex.Match(b.Html, "name=""([^""]*btnRequest)""").Groups(1).Value)
+        Assert.Equal("Succes => 1713/2/2024*", WaitFor("SELECT mesaj FROM Dosar_Transfer WHERE stare = 1 AND numar_national = '1713/2/2024'"))
+    End Sub
+
+    ' The number the dossier would get here ("*" added) must be free and short enough.
+    <Fact>
+    Public Sub TransferIsBlockedWhenTheNumberWithAStarIsTakenOrTooLong()
+        Dosar("1712/2/2024")
+        Dosar("1712/2/2024*")
+        Dim b As Browser = Request("1601", "1712/2/2024")
+        Assert.Contains("Viitorul numar national('1712/2/2024*') setat, exista deja in baza de date.Transferul este blocat.", b.Html)
+        Dosar("17123456789012345678/2024")
+        b = Request("1601", "17123456789012345678/2024")
+        Assert.Contains("depaseste 25 de caractere.Transferul este blocat.", b.Html)
+        Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Dosar_Transfer WHERE numar_national LIKE '17%'")))
+    End Sub
+
+    Private Shared Sub Dosar(ByVal number As String)
+        Db.Exec("INSERT INTO Dosar (numar, numar_national, data, id_departament, id_tipcategoriecaz, id_tipstadiuprocesual, creator) VALUES (1799, '" & number & "', GETDATE(), 1, 2, 1, 1)")
     End Sub
 End Class
