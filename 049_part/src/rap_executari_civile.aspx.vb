@@ -99,7 +99,7 @@ Public Class rap_executari_civile2
 
         If (dpDateFrom.isValid And Not dpDateFrom.isEmpty()) Then
             ' Style 103 reads the date as dd/mm/yyyy.
-            sWhere.Append(String.Format("AND data  >= CONVERT(DATETIME, '{0} 00:00:00.000', 103) ", dpDateFrom.sDate.Replace("'", "''")))
+            sWhere.Append(String.Format(" AND data  >= CONVERT(DATETIME, '{0} 00:00:00.000', 103) ", dpDateFrom.sDate.Replace("'", "''")))
         Else
             ' An invalid or empty date adds no filter and is cleared in the input.
             dpDateFrom.sDate = ""
@@ -109,7 +109,7 @@ Public Class rap_executari_civile2
             ' 23:59:59.997 is the last DATETIME value within a day, so the whole end date is
             ' included. A value of .998 would round down to .997, and .999 would round up to
             ' midnight of the next day.
-            sWhere.Append(String.Format("AND data  <= CONVERT(DATETIME, '{0} 23:59:59.997', 103) ", dpDateTo.sDate.Replace("'", "''")))
+            sWhere.Append(String.Format(" AND data  <= CONVERT(DATETIME, '{0} 23:59:59.997', 103) ", dpDateTo.sDate.Replace("'", "''")))
         Else
             dpDateTo.sDate = ""
         End If
@@ -157,7 +157,7 @@ Public Class rap_executari_civile2
 
         'titlul executarii , Pentru reportul detaliat se preia doar titlul executarii, iar pentru reportul parcurs da fara filtru
         If Not String.IsNullOrEmpty(execution_mode_query) Then
-            civil_query_titlu = String.Format("SELECT TOP 1  id_executare_civila_titlu,id_executare_civila, tipexecutareobligatie, denumire, obligatia_de_executat, proces_verbal_contraventie, data_inregistrare, modalitate_executare FROM v_Executare_Civila_Titlu NOLOCK WHERE  " & execution_mode_query & " id_dosar IN (SELECT DISTINCT TOP {1} id_dosar FROM v_Executare_Civila_Informatii_Complete NOLOCK WHERE  {0})" & " " & " ORDER BY id_executare_civila_titlu DESC", sWhere.ToString(), MAX_RESULTS)
+            civil_query_titlu = String.Format("SELECT id_executare_civila_titlu,id_executare_civila, tipexecutareobligatie, denumire, obligatia_de_executat, proces_verbal_contraventie, data_inregistrare, modalitate_executare FROM v_Executare_Civila_Titlu NOLOCK WHERE  " & execution_mode_query & " id_dosar IN (SELECT DISTINCT TOP {1} id_dosar FROM v_Executare_Civila_Informatii_Complete NOLOCK WHERE  {0})" & " " & " ORDER BY id_executare_civila_titlu DESC", sWhere.ToString(), MAX_RESULTS)
             dsTmp = SqlHelper.ExecuteDataset(Me.ConnectionString, CommandType.Text, civil_query_titlu)
             dsTmp.Tables(0).TableName = "CivilReportTitlu"
             ds.Merge(dsTmp)
@@ -167,14 +167,14 @@ Public Class rap_executari_civile2
         Else
 
             execution_mode_query = String.Format(" modalitate_executare = {0} AND ", 1)
-            civil_query_titlu = String.Format("SELECT TOP 1  id_executare_civila_titlu,id_executare_civila, tipexecutareobligatie, denumire, obligatia_de_executat, proces_verbal_contraventie, data_inregistrare, modalitate_executare FROM v_Executare_Civila_Titlu NOLOCK WHERE  " & execution_mode_query & " id_dosar IN (SELECT DISTINCT TOP {1} id_dosar FROM v_Executare_Civila_Informatii_Complete NOLOCK WHERE  {0})" & " " & " ORDER BY id_executare_civila_titlu DESC", sWhere.ToString(), MAX_RESULTS)
+            civil_query_titlu = String.Format("SELECT id_executare_civila_titlu,id_executare_civila, tipexecutareobligatie, denumire, obligatia_de_executat, proces_verbal_contraventie, data_inregistrare, modalitate_executare FROM v_Executare_Civila_Titlu NOLOCK WHERE  " & execution_mode_query & " id_dosar IN (SELECT DISTINCT TOP {1} id_dosar FROM v_Executare_Civila_Informatii_Complete NOLOCK WHERE  {0})" & " " & " ORDER BY id_executare_civila_titlu DESC", sWhere.ToString(), MAX_RESULTS)
             dsTmp = SqlHelper.ExecuteDataset(Me.ConnectionString, CommandType.Text, civil_query_titlu)
             dsTmp.Tables(0).TableName = "CivilReportTitlu"
 
             ' From here on execution_mode_query holds the mode 0 condition, and the hearing,
             ' document, appeal and movement queries below reuse it.
             execution_mode_query = String.Format(" modalitate_executare = {0} AND ", 0)
-            civil_query_titlu = String.Format("SELECT TOP 1  id_executare_civila_titlu,id_executare_civila, tipexecutareobligatie, denumire, obligatia_de_executat, proces_verbal_contraventie, data_inregistrare, modalitate_executare FROM v_Executare_Civila_Titlu NOLOCK WHERE  " & execution_mode_query & " id_dosar IN (SELECT DISTINCT TOP {1} id_dosar FROM v_Executare_Civila_Informatii_Complete NOLOCK WHERE  {0})" & " " & " ORDER BY id_executare_civila_titlu DESC", sWhere.ToString(), MAX_RESULTS)
+            civil_query_titlu = String.Format("SELECT id_executare_civila_titlu,id_executare_civila, tipexecutareobligatie, denumire, obligatia_de_executat, proces_verbal_contraventie, data_inregistrare, modalitate_executare FROM v_Executare_Civila_Titlu NOLOCK WHERE  " & execution_mode_query & " id_dosar IN (SELECT DISTINCT TOP {1} id_dosar FROM v_Executare_Civila_Informatii_Complete NOLOCK WHERE  {0})" & " " & " ORDER BY id_executare_civila_titlu DESC", sWhere.ToString(), MAX_RESULTS)
             Dim dsTmp1 As DataSet = SqlHelper.ExecuteDataset(Me.ConnectionString, CommandType.Text, civil_query_titlu)
             dsTmp1.Tables(0).TableName = "CivilReportTitlu"
 
@@ -204,7 +204,7 @@ Public Class rap_executari_civile2
                 If Not (String.IsNullOrEmpty(civil_join_plati)) Then
                     civil_join_plati = civil_join_plati & ", "
                 End If
-                civil_join_plati = CStr(row.Item("id_executare_civila_titlu"))
+                civil_join_plati = civil_join_plati & CStr(row.Item("id_executare_civila_titlu"))
             End If
         Next
 

@@ -70,6 +70,12 @@ Public Module ExecutionsData
                 "DELETE FROM Executions_Penal_Transfers WHERE id_execution IN " & executions & " " &
                 "DELETE FROM Executions_Penal_Evdet_Transfer WHERE ID IN " & executions & " " &
                 "DELETE FROM Dosar_Circuit_Extern WHERE id_dosar IN " & dossiers & " " &
+                "DELETE FROM Executare_Civila_Plata WHERE id_executare_civila_titlu IN (SELECT id_executare_civila_titlu FROM v_Executare_Civila_Titlu WHERE id_dosar IN " & dossiers & ") " &
+                "DELETE FROM Executare_Civila_Titlu WHERE id_executare_civila IN (SELECT id_executare_civila FROM Executare_Civila WHERE id_dosar IN " & dossiers & ") " &
+                "DELETE FROM Executare_Civila_Cale_Atac WHERE id_executare_civila IN (SELECT id_executare_civila FROM Executare_Civila WHERE id_dosar IN " & dossiers & ") " &
+                "DELETE FROM Executare_Civila WHERE id_dosar IN " & dossiers & " " &
+                "DELETE FROM N_Executions_Offices WHERE Name LIKE N'%test 16' DELETE FROM N_Executions_TitleName WHERE Name LIKE N'%test 16' " &
+                "DELETE FROM Document_Flux_Extern WHERE id_document IN (SELECT id_document FROM Document WHERE id_dosar IN " & dossiers & ") " &
                 "DELETE FROM Dosar_ObiectDetails WHERE id_dosar_obiect IN (SELECT id_dosar_obiect FROM Dosar_Obiect WHERE id_dosar IN " & dossiers & ") " &
                 "DELETE FROM Dosar_Obiect WHERE id_dosar IN " & dossiers & " " &
                 "DELETE FROM SecondaryObjectsDeletionLog WHERE DossierId IN " & dossiers & " " &
