@@ -83,3 +83,19 @@ BEGIN
     RETURN 0
 END
 GO
+
+-- The parties with their details and addresses (22_executions), as the evaluation requests to the
+-- probation services (InteractionProbation.aspx) and the packages to the penitentiaries read them.
+ALTER VIEW v_Parte_Adresa_Informatii_Complete AS
+SELECT p.id_parte, p.id_dosar, p.nume, p.id_tipnumaridentificare, p.numar_identificare, d.pf_nume, d.pf_prenume, d.pf_initiala,
+       d.data_nastere, d.loc_nastere, d.minor, a.id_adresa, a.adresa, a.id_judet, ISNULL(ad.tip_adresa, 0) AS tip_adresa, ad.id_institutie_penitenciar,
+       p.id_tipcalitateparte, p.completare_tipcalitateparte, t.nume AS tipparteindosar, p.ordine, p.ordine_in_dosar AS ordine_parte,
+       ISNULL(p.id_tiporganizatieparte, d.id_tiporganizatieparte) AS id_tiporganizatieparte, d.nume_tata, d.nume_mama, d.id_judet_nastere,
+       d.judecat_in_arest, d.sex, d.EvdetPrisonerId, a.este_domiciliu, a.se_emit_citatii, ad.id_tara, ad.localitate, ad.strada, ad.numar,
+       ad.bloc, ad.scara, ad.etaj, ad.apartament, ad.sector, ad.cod_postal, ad.nume_penitenciar
+FROM Parte p
+LEFT OUTER JOIN Parte_Detalii d ON d.id_parte = p.id_parte
+LEFT OUTER JOIN Adresa a ON a.id_parte = p.id_parte
+LEFT OUTER JOIN Adresa_Detalii ad ON ad.id_adresa = a.id_adresa
+LEFT OUTER JOIN N_TipParteInDosar t ON t.id = p.id_tipcalitateparte
+GO

@@ -96,7 +96,7 @@ Public Class RemoteBusinessActions
                 parameters(6).Value = .Tables(0).Rows(0).Item("Notes")
                 parameters(7).Value = .Tables(0).Rows(0).Item("ModalitateSolutionare")
                 parameters(8).Value = .Tables(0).Rows(0).Item("SecondaryProbOfficeIDs")
-                parameters(9).Value = 2
+                parameters(9).Value = 4
 
                 SqlHelper.ExecuteNonQuery(strConnectionString, CommandType.StoredProcedure, "EvaluationRequestUpdate", parameters)
 

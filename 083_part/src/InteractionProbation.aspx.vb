@@ -612,7 +612,7 @@ Public Class InteractionProbation
         cmdText.Append("FROM v_Document_Informatii_Complete ")
         cmdText.Append("WHERE id_tipdocument = 10007 ")
         cmdText.Append("AND id_dosar = " & DossierID.ToString & " ")
-        cmdText.Append("AND id_parte like '%" & ParteID.ToString & "%' ")
+        cmdText.Append("AND id_parte like '%|" & ParteID.ToString & "|%' ")
         Dim ds As New DataSet("ds")
         SqlHelper.FillDataset(Me.ConnectionString, CommandType.Text, cmdText.ToString, ds, New String() {"dt"})
         Return ds

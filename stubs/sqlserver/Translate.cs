@@ -123,11 +123,17 @@ sealed class Sql
             case TryConvertCall c: return Cast(c.DataType, c.Parameter, c.Style);
             case ScalarSubquery q: return "(" + Q(q.QueryExpression) + ")";
             case SearchedCaseExpression c:
-                return "CASE" + string.Concat(c.WhenClauses.Select(w => " WHEN " + B(w.WhenExpression) + " THEN " + E(w.ThenExpression)))
-                    + (c.ElseExpression != null ? " ELSE " + E(c.ElseExpression) : "") + " END";
+            {
+                bool n = Numeric(c.WhenClauses.Select(w => w.ThenExpression).Append(c.ElseExpression));
+                return "CASE" + string.Concat(c.WhenClauses.Select(w => " WHEN " + B(w.WhenExpression) + " THEN " + Result(w.ThenExpression, n)))
+                    + (c.ElseExpression != null ? " ELSE " + Result(c.ElseExpression, n) : "") + " END";
+            }
             case SimpleCaseExpression c:
-                return "CASE " + E(c.InputExpression) + string.Concat(c.WhenClauses.Select(w => " WHEN " + E(w.WhenExpression) + " THEN " + E(w.ThenExpression)))
-                    + (c.ElseExpression != null ? " ELSE " + E(c.ElseExpression) : "") + " END";
+            {
+                bool n = Numeric(c.WhenClauses.Select(w => w.ThenExpression).Append(c.ElseExpression));
+                return "CASE " + E(c.InputExpression) + string.Concat(c.WhenClauses.Select(w => " WHEN " + E(w.WhenExpression) + " THEN " + Result(w.ThenExpression, n)))
+                    + (c.ElseExpression != null ? " ELSE " + Result(c.ElseExpression, n) : "") + " END";
+            }
             case CoalesceExpression c: return "coalesce(" + string.Join(", ", c.Expressions.Select(E)) + ")";
             case NullIfExpression n: return "nullif(" + E(n.FirstExpression) + ", " + E(n.SecondExpression) + ")";
             case IIfCall i: return "CASE WHEN " + B(i.Predicate) + " THEN " + E(i.ThenExpression) + " ELSE " + E(i.ElseExpression) + " END";
@@ -135,6 +141,10 @@ sealed class Sql
         }
         throw No(e);
     }
+
+    // A CASE with a number among its results gives a number: a bit column among them converts to int.
+    static bool Numeric(IEnumerable<ScalarExpression> results) => results.Any(r => r is IntegerLiteral || r is NumericLiteral);
+    string Result(ScalarExpression e, bool numeric) => numeric && e is ColumnReferenceExpression ? "public.bitnum(" + E(e) + ")" : E(e);
 
     string Col(ColumnReferenceExpression c)
     {

@@ -152,6 +152,11 @@ CREATE OR REPLACE FUNCTION public.toint(v bigint) RETURNS bigint LANGUAGE sql IM
 CREATE OR REPLACE FUNCTION public.toint(v boolean) RETURNS bigint LANGUAGE sql IMMUTABLE AS 'SELECT v::int::bigint';
 CREATE OR REPLACE FUNCTION public.toint(v timestamp) RETURNS bigint LANGUAGE sql IMMUTABLE AS 'SELECT (v::date - ''1900-01-01''::date)::bigint';
 
+-- A CASE whose results mix a number with a bit column gives a number, as bit converts to int
+-- (Translate wraps such a column in bitnum; any other type passes through).
+CREATE OR REPLACE FUNCTION public.bitnum(v boolean) RETURNS integer LANGUAGE sql IMMUTABLE AS 'SELECT v::int';
+CREATE OR REPLACE FUNCTION public.bitnum(v anyelement) RETURNS anyelement LANGUAGE sql IMMUTABLE AS 'SELECT v';
+
 CREATE OR REPLACE FUNCTION public.len(v text) RETURNS integer LANGUAGE sql IMMUTABLE AS 'SELECT length(rtrim(v))';
 CREATE OR REPLACE FUNCTION public.charindex(a text, b text, start int DEFAULT 1) RETURNS integer LANGUAGE sql IMMUTABLE AS $$
   SELECT CASE WHEN a IS NULL OR b IS NULL THEN NULL WHEN coalesce(start, 1) <= 1 THEN strpos(lower(b), lower(a))

@@ -229,3 +229,81 @@ Public Class DossierTransferTests
         Db.Exec("INSERT INTO Dosar (numar, numar_national, data, id_departament, id_tipcategoriecaz, id_tipstadiuprocesual, creator) VALUES (1799, '" & number & "', GETDATE(), 1, 2, 1, 1)")
     End Sub
 End Class
+
+' Evaluation requests to the probation services (InteractionProbation.aspx, 083): sent, renewed
+' while the report is written, and answered with the report.
+Public Class ProbationRequestTests
+    Implements IDisposable
+
+    Private Const F As String = "ctl00$ContentPlaceHolder1$"
+
+    Public Sub New()
+        Clean()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Clean()
+    End Sub
+
+    Private Shared Sub Clean()
+        Db.Exec("DELETE FROM EvaluationRequests WHERE DosarID IN (SELECT id_dosar FROM Dosar WHERE numar BETWEEN 1700 AND 1799) " &
+                "DELETE FROM Adresa_Detalii WHERE id_adresa IN (SELECT id_adresa FROM Adresa WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar IN (SELECT id_dosar FROM Dosar WHERE numar BETWEEN 1700 AND 1799))) " &
+                "DELETE FROM Adresa WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar IN (SELECT id_dosar FROM Dosar WHERE numar BETWEEN 1700 AND 1799)) " &
+                "DELETE FROM Parte_Detalii WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar IN (SELECT id_dosar FROM Dosar WHERE numar BETWEEN 1700 AND 1799))")
+        CleanTransfers()
+    End Sub
+
+    ' A penal dossier whose accused has his details and address; returns the page opened on it.
+    Private Shared Function Open(ByRef id As Long, ByRef party As Long) As Browser
+        id = Dossier(1721)
+        party = CLng(Db.Scalar("SELECT id_parte FROM Parte WHERE id_dosar = " & id))
+        Db.Exec("UPDATE Parte SET id_tipcalitateparte = 5, id_tiporganizatieparte = 1, id_tipnumaridentificare = 1, numar_identificare = '1700101400015' WHERE id_parte = " & party & " " &
+                "INSERT INTO Parte_Detalii (id_parte, pf_nume, pf_prenume, data_nastere, loc_nastere, sex) VALUES (" & party & ", N'Popescu', N'Ion', '1970-01-01', N'Iaşi', 1) " &
+                "INSERT INTO Adresa (id_parte, adresa, este_domiciliu) VALUES (" & party & ", N'Str. Mare 1', 1)")
+        Dim b As Browser = LogIn()
+        b.Get("InteractionProbation.aspx?id_dosar=" & id)
+        Return b
+    End Function
+
+    <Fact>
+    Public Sub RequestIsSentRenewedAndAnsweredWithTheReport()
+        Dim dossier, party As Long
+        Dim b As Browser = Open(dossier, party)
+        b.PostBack(F & "WcComboParte$DropDownList1", "", F & "WcComboParte$DropDownList1", CStr(party))
+        Assert.Contains(">1700101400015<", b.Html)
+        b.Post(F & "btnFiltreaza", F & "WcComboProbationOffice$DropDownList1", "1603|127.0.0.1:8093", F & "ddlTemeiulCererii", "1", F & "txtObiectulCererii", "evaluarea inculpatului")
+        Dim request As String = Db.Scalar("SELECT RequestGUID FROM EvaluationRequests WHERE DosarID = " & dossier).ToString()
+        ' Delivered to the probation service, which takes a while to write its report: renewed meanwhile.
+        WaitFor("SELECT Status FROM EvaluationRequests WHERE Status = 1 AND RequestGUID = '" & request & "'")
+        b.Get("InteractionProbation.aspx?id_dosar=" & dossier)
+        Assert.Contains(">Transfered<", b.Html)
+        b.PostBack(F & "CourtsGridView1", "RenewRequest$0")
+        Assert.Contains("Cererea de evaluare a fost reînnoită.", b.Html)
+        Assert.Equal(1, CInt(Db.Scalar("SELECT RenewalCount FROM EvaluationRequests WHERE RenewalState = 1 AND RequestGUID = '" & request & "'")))
+        ' The report comes.
+        Dim solution As Long = CLng(WaitFor("SELECT SolutionID FROM EvaluationRequests WHERE Status = 4 AND RequestGUID = '" & request & "'"))
+        b.Get("InteractionProbation.aspx?id_dosar=" & dossier)
+        Assert.Contains(">Processed<", b.Html)
+        b.PostBack(F & "CourtsGridView1", "Details$0")
+        Assert.Contains("ReferatDeEvaluare_" & solution.ToString("000000") & ".doc", b.Html)
+        Assert.Contains("Referat de evaluare întocmit", Net.WebUtility.HtmlDecode(b.Html))
+        b.Get("lib/GetEvaluationReport.aspx?RequestGUID=" & request)
+        Dim report As String = Text.Encoding.UTF8.GetString(b.Bytes)
+        Assert.Contains("Persoana evaluată: Popescu Ion", report)
+        Assert.Contains("Obiectul cererii: evaluarea inculpatului", report)
+    End Sub
+
+    <Fact>
+    Public Sub RequestNeedsAProbationServiceAndARenewalThePartnerDoesNotKnowFails()
+        Dim dossier, party As Long
+        Dim b As Browser = Open(dossier, party)
+        b.PostBack(F & "WcComboParte$DropDownList1", "", F & "WcComboParte$DropDownList1", CStr(party))
+        b.Post(F & "btnFiltreaza", F & "ddlTemeiulCererii", "1", F & "txtObiectulCererii", "evaluare")
+        Assert.Contains("Vă rugăm să specificaţi Biroul de Probaţiune destinaţie!", b.Html)
+        Db.Exec("INSERT INTO EvaluationRequests (RequestGUID, ProbationOfficeID, ProbationOfficeNume, ParteID, DosarID, DateOfRequest, Status) " &
+                "VALUES (NEWID(), 1603, N'Serviciul de probaţiune', " & party & ", " & dossier & ", GETDATE(), 1)")
+        b.Get("InteractionProbation.aspx?id_dosar=" & dossier)
+        b.PostBack(F & "CourtsGridView1", "RenewRequest$0")
+        Assert.Contains("Eroare în comunicare. Cererea de evaluare nu a putut fi reînnoită!", b.Html)
+    End Sub
+End Class
