@@ -1523,6 +1523,13 @@ GO
 INSERT INTO Master_Config (nume_parametru, tip_valoare, valoare_int, valoare_str, descriere) VALUES
 ('id_Suspendarea_executarii_pedepsei_sub_supraveghere', 'int', 3, '3', 'Modalitatea de executare supravegheata (N_TipExecutarePedeapsa)')
 GO
+-- The document types of the warrants an execution sends to the penitentiary, as |id|id|
+-- (N_TipDocument): of final convictions, of preventive arrest, others.
+INSERT INTO Master_Config (nume_parametru, tip_valoare, valoare_int, valoare_str, descriere) VALUES
+('id_warrant_document_types_for_executions_condamnari_definitive', 'varchar', NULL, '|6|', 'Tipurile de documente ale mandatelor pentru condamnari definitive'),
+('id_warrant_document_types_for_executions_arest_preventiv', 'varchar', NULL, '', 'Tipurile de documente ale mandatelor de arestare preventiva'),
+('id_warrant_document_types_for_executions', 'varchar', NULL, '', 'Alte tipuri de documente ale mandatelor executarilor')
+GO
 
 -- The courts among the institutions (an institution of no type is a court), active or not.
 ALTER VIEW v_N_Institutie_Instanta AS

@@ -88,6 +88,9 @@ Public Module ExecutionsData
                 "DELETE FROM Document WHERE id_dosar IN " & dossiers & " " &
                 "DELETE FROM Sedinta WHERE id_sedinta IN (SELECT id_sedinta FROM Sedinta_Dosar WHERE id_dosar IN " & dossiers & ") " &
                 "DELETE FROM Sedinta_Dosar WHERE id_dosar IN " & dossiers & " " &
+                "DELETE FROM Adresa_Detalii WHERE id_adresa IN (SELECT id_adresa FROM Adresa WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar IN " & dossiers & ")) " &
+                "DELETE FROM Adresa WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar IN " & dossiers & ") " &
+                "DELETE FROM Parte_Detalii WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar IN " & dossiers & ") " &
                 "DELETE FROM Parte WHERE id_dosar IN " & dossiers & " " &
                 "DELETE FROM Dosar WHERE numar BETWEEN 1600 AND 1699")
     End Sub
@@ -327,13 +330,27 @@ Public Class ExecutionTransfersTests
     End Sub
 
     <Fact>
-    Public Sub WarrantNeedsAPenitentiary()
+    Public Sub TheWarrantGoesToThePenitentiaryHoldingTheMappedPrisoner()
+        Dim since As Long = LastPackage()
         Dim id As Long = Execution(Dossier(1623), 1)
+        Dim person As Long = CLng(Db.Scalar("SELECT Person_ID FROM Executions_Penal WHERE id_execution = " & id))
+        Db.Exec("UPDATE Executions_Penal SET DateOfStartOfExecution = '2024-04-01' WHERE id_execution = " & id & " " &
+                "INSERT INTO Parte_Detalii (id_parte, pf_nume, pf_prenume) VALUES (" & person & ", N'Popescu', N'Ion') " &
+                "INSERT INTO Adresa (id_parte, adresa) VALUES (" & person & ", N'Penitenciarul Exemplu') " &
+                "INSERT INTO Adresa_Detalii (id_adresa, tip_adresa, id_institutie_penitenciar) VALUES (SCOPE_IDENTITY(), 1, 1602)")
         Dim b As Browser = LogIn()
         b.Get("Executions_Details_ncpp.aspx?id_execution=" & id)
         b.Post(P & "TransferStatusWarrant$uxSendBTN")
         Assert.Contains("Selectaţi penitenciarul.", b.Html)
+        b.Post(P & "TransferStatusWarrant$uxSendBTN", P & "uxEVDETInstitutionWarrantNotifDDL", "1602")
+        Assert.Contains("Persoana nu este asociată unui deţinut din sistemul penitenciarelor.", b.Html)
         Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Executions_Penal_Evdet_Transfer WHERE ID = " & id)))
+        ' Prisoner 7001 is held at that penitentiary, as its register answers.
+        Db.Exec("UPDATE Parte_Detalii SET EvdetPrisonerId = 7001 WHERE id_parte = " & person)
+        b.Post(P & "TransferStatusWarrant$uxSendBTN", P & "uxEVDETInstitutionWarrantNotifDDL", "1602")
+        Assert.Contains("Transfer în curs către instituţia destinaţie.", b.Html)
+        Assert.Equal("1602|1", String.Join("|", Db.Table("SELECT s_dest_institution_id, s_NotificationStatus FROM Executions_Penal_Evdet_Transfer WHERE ID = " & id).Rows(0).ItemArray))
+        Assert.Equal("Court->EVDET:WarrantNotification:|127.0.0.1:8093|127.0.0.1:8093", String.Join("|", Packages(since).Rows(0).ItemArray))
     End Sub
 End Class
 
