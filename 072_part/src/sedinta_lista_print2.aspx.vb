@@ -115,15 +115,15 @@ Partial Class sedinta_lista_print2
         lblNumberOfPages.Text = CStr(total_count \ PAGE_SIZE + 1)
         LIST_COUNTER = (current_page - 1) * PAGE_SIZE
 
-        Repeater1.DataSource = ds
-        Repeater1.DataBind()
-
-        hiddenReportStamp.Value = Left(Math.Abs(DateTime.Now.GetHashCode).ToString(), 5)
-
         If Not IsPostBack Then
             RadioButton1.Checked = True
             RadioButton2.Checked = False
         End If
+
+        Repeater1.DataSource = ds
+        Repeater1.DataBind()
+
+        hiddenReportStamp.Value = Left(Math.Abs(DateTime.Now.GetHashCode).ToString(), 5)
 
     End Sub
 
