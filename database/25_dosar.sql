@@ -77,10 +77,8 @@ CREATE TABLE Dosar_Obiect (
 )
 GO
 CREATE VIEW v_Dosar_Obiect AS
-SELECT o.id_dosar_obiect, o.id_dosar, o.id_tipobiectdosar, o.obiectdosar, o.principal, o.obiectdosarart13cp,
-       o.family_violence, o.Closed, t.denumire
-FROM Dosar_Obiect o
-INNER JOIN N_TipObiectDosar t ON t.id_tipobiectdosar = o.id_tipobiectdosar
+SELECT id_dosar_obiect, id_dosar, id_tipobiectdosar, obiectdosar, principal, obiectdosarart13cp, family_violence, Closed
+FROM Dosar_Obiect
 GO
 -- With the matter's name and the object type's complexity; HasAttributes is 0 (no legal
 -- qualification rows are kept for a dossier's objects).
@@ -604,7 +602,7 @@ BEGIN
         + N'id_tipdecizie_finala, data_solutionare, texte_lege, continut_sesizare, cuvinte_cheie, @acum, @perioada '
         + N'FROM v_Dosar_Creare WHERE id_dosar = @id; '
         + N'INSERT INTO ' + @BD_Archive + N'.dbo.Arhiva_Dosar_Obiect (id_dosar_obiect, id_dosar, id_tipobiectdosar, denumire, obiectdosar, principal) '
-        + N'SELECT id_dosar_obiect, id_dosar, id_tipobiectdosar, denumire, obiectdosar, principal FROM v_Dosar_Obiect WHERE id_dosar = @id; '
+        + N'SELECT id_dosar_obiect, id_dosar, id_tipobiectdosar, denumire, obiectdosar, principal FROM v_Dosar_Obiect_Informatii_Complete WHERE id_dosar = @id; '
         + N'INSERT INTO ' + @BD_Archive + N'.dbo.Arhiva_Dosar_Inclus (id_dosar_inclus, id_dosar, numar, data, id_institutie) '
         + N'SELECT id_dosar_inclus, id_dosar, numar, data, id_institutie FROM Dosar_Inclus WHERE id_dosar = @id; '
         + N'INSERT INTO ' + @BD_Archive + N'.dbo.Arhiva_Document (id_document, id_dosar, id_tipdocument, numar, numar_full, data, genereaza_dosar, '

@@ -49,7 +49,3 @@ BEGIN
     SET @iErrorCode = 0
 END
 GO
--- A dossier's objects without the type's name, which the callers join themselves.
-ALTER VIEW v_Dosar_Obiect AS
-SELECT id_dosar_obiect, id_dosar, id_tipobiectdosar, obiectdosar, principal, obiectdosarart13cp, family_violence, Closed FROM Dosar_Obiect
-GO

@@ -181,6 +181,13 @@ namespace Core.Tests
         }
 
         /// <summary>
+        /// The servers started; stopped once their clients have read the replies (under Mono,
+        /// stopping one while its reply is still going out writes a second, empty response after
+        /// it, which the client reads as part of the body).
+        /// </summary>
+        static readonly System.Collections.Generic.List<HttpListener> listeners = new System.Collections.Generic.List<HttpListener>();
+
+        /// <summary>
         /// Answers one SOAP call on 127.0.0.1 with the given body and returns what was posted.
         /// </summary>
         static Task<string> Serve(string body, out string url)
@@ -190,6 +197,7 @@ namespace Core.Tests
             url = "http://127.0.0.1:" + ((IPEndPoint)probe.LocalEndpoint).Port + "/svc/";
             probe.Stop();
             HttpListener listener = new HttpListener();
+            listeners.Add(listener);
             listener.Prefixes.Add(url);
             listener.Start();
             return Task.Run(() =>
@@ -201,9 +209,6 @@ namespace Core.Tests
                 ctx.Response.ContentLength64 = reply.Length;
                 ctx.Response.OutputStream.Write(reply, 0, reply.Length);
                 ctx.Response.Close();
-                // No listener.Stop() here: under Mono, stopping while the reply is still going out
-                // writes a second, empty response after it, which the client reads as part of the
-                // body. The listener ends with the test run.
                 return posted;
             });
         }
@@ -234,6 +239,8 @@ namespace Core.Tests
             Assert.Equal(new[] { "Alfa SRL", "Beta SA" }, found.detaliiDebitor.Select(d => d.denumire));
             Assert.Equal("J1", found.detaliiDebitor[0].numarInmatriculare);
             Assert.Contains("<ReqDebitor xmlns=\"\"><denumire>Alfa</denumire></ReqDebitor>", posted.Result);
+            foreach (HttpListener listener in listeners) listener.Stop();
+            listeners.Clear();
         }
     }
 }
