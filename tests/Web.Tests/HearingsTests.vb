@@ -334,26 +334,26 @@ Public Class HearingsTests
 
     <Fact>
     Public Sub HearingListPrintsTheDossiersInOrderAndExportsThemToWord()
-        ' Two dossiers on a hearing of panel C1: the first with its parties (grouped by role, or in
-        ' the order written), a secondary object, an earlier term and a document; the second, later
+        ' Two dossiers on a hearing of panel C1: the first with its parties (in their order in the
+        ' dossier, grouped by role, or in the order written), a secondary object, an earlier term and a document; the second, later
         ' on the list, has a party under arrest.
         Dim a As Long() = NewHearing(1171, 0)
         Dim s As String = a(1).ToString()
         Dim b2 As String = NewHearing(1172, 0)(0).ToString()
         Db.Exec("UPDATE Sedinta SET ora = '10:30' WHERE id_sedinta = " & s & " UPDATE Sedinta_Dosar SET ordine = 1 WHERE id_dosar = " & a(0) &
                 " UPDATE Sedinta_Dosar SET id_sedinta = " & s & ", ordine = 2 WHERE id_dosar = " & b2 &
-                " INSERT INTO Parte (id_dosar, nume, id_tipcalitateparte) VALUES (" & a(0) & ", N'Ion1171', 1), (" & a(0) & ", N'Ana1171', 2), (" & a(0) & ", N'Vasile1171', 2)" &
+                " INSERT INTO Parte (id_dosar, nume, id_tipcalitateparte, ordine_in_dosar) VALUES (" & a(0) & ", N'Ion1171', 1, 3), (" & a(0) & ", N'Ana1171', 2, 2), (" & a(0) & ", N'Vasile1171', 2, 1)" &
                 " INSERT INTO Parte (id_dosar, nume, id_tipcalitateparte, JudecatInStareDeArestInAceastaCauza) VALUES (" & b2 & ", N'Arestat1172', 5, 1)" &
                 " INSERT INTO Dosar_Obiect (id_dosar, id_tipobiectdosar, principal) VALUES (" & a(0) & ", 2, 0)" &
-                " INSERT INTO Sedinta (data, id_complet, id_departament) VALUES (DATEADD(d, -30, CONVERT(datetime, CONVERT(varchar(10), GETDATE(), 120), 120)), 1, 1)" &
-                " INSERT INTO Sedinta_Dosar (id_sedinta, id_dosar) VALUES (SCOPE_IDENTITY(), " & a(0) & ")" &
+                " INSERT INTO Sedinta (data, id_complet, id_departament, ora) VALUES (DATEADD(d, -30, CONVERT(datetime, CONVERT(varchar(10), GETDATE(), 120), 120)), 1, 1, '07:11')" &
+                " INSERT INTO Sedinta_Dosar (id_sedinta, id_dosar) SELECT MAX(id_sedinta), " & a(0) & " FROM Sedinta WHERE ora = '07:11'" &
                 " INSERT INTO Document (id_dosar, id_tipdocument, numar_full, data) VALUES (" & a(0) & ", 3, 'C-1171', '20260101')")
         Try
             Dim b As Browser = LogIn("admin")
             Dim url As String = "sedinta_lista_print2.aspx?id_sedinta=" & s & "&id_complet=1&date=" & Date.Today.ToString("dd/MM/yyyy")
             b.Get(url)
             Assert.Contains("LISTA CAUZELOR AFLATE PE ROL LA DATA DE " & Date.Today.ToString("dd/MM/yyyy") & "<br /> C1 ORA 10:30", b.Html)
-            Assert.Matches("1\.</span></td>\s*<td>1171/2/\d+<br />Fond</td>\s*<td>pretenţii<br />furt</td>\s*<td>Pârât: Ana1171\|Vasile1171<br />Reclamant: Ion1171<br /></td>\s*<td>" &
+            Assert.Matches("1\.</span></td>\s*<td>1171/2/\d+<br />Fond</td>\s*<td>pretenţii<br />furt</td>\s*<td>Pârât: Vasile1171\|Ana1171<br />Reclamant: Ion1171<br /></td>\s*<td>" &
                            Date.Today.AddDays(-30).ToString("dd/MM/yyyy") & "<br /></td>\s*<td><table id=""table4NestedDocuments"" style=""WIDTH:100%;""><tr><td>Cerere de chemare în judecată</td><td>C-1171</td>", b.Html)
             Assert.Matches("2\.</span></td>\s*<td>1172/2/", b.Html)
             ' The Word export holds the list.
