@@ -355,8 +355,8 @@ Public Class ExecutionTransfersTests
 End Class
 
 ' Page 059 (Executions_Details.aspx): an execution kept under the former penal code, with the
-' supervision of its way of execution, its objects' solution with the administrative fine, and its
-' deletion.
+' supervision of its way of execution, its objects' solution with the administrative fine, its
+' transfer buttons and its deletion.
 Public Class ExecutionDetailsTests
     Implements IDisposable
 
@@ -414,6 +414,23 @@ Public Class ExecutionDetailsTests
         b.Post(P & "uxJFSaveObjectDetailsButton", P & "uxJFObjectPunishmentAdminFineAmmount", "500", P & "uxJFObjectPunishmentAdminFineCurrency", "2")
         Assert.Contains("Detaliile obiectului au fost salvate.", b.Html)
         Assert.Equal("500.0000|2|True", String.Join("|", Db.Table("SELECT AdministrativeFine, AdministrativeFineCurrency_ID, IsAdministrativeFineEnabled FROM Executions_Penal_Objects WHERE Execution_ID = " & id).Rows(0).ItemArray))
+    End Sub
+
+    <Fact>
+    Public Sub ItsTransferButtonsSendTheExecutionAndAskForTheirDestinations()
+        Dim since As Long = LastPackage()
+        Dim id_dosar As Long = Dossier(1635)
+        Dim id As Long = Execution(id_dosar, 1)
+        Db.Exec("INSERT INTO Dosar_Circuit_Extern (id_dosar, id_institutie_sursa, data_intrare) VALUES (" & id_dosar & ", 1601, GETDATE())")
+        Dim b As Browser = Open(id, False)
+        b.Post(P & "TransferStatusExecutionSend$uxSendBTN", P & "uxSendExecution_InstitutionCheckedList$0", "1")
+        Assert.Contains("INST.: Curtea de Apel Exemplu", b.Html)
+        Assert.Equal("Court->Court:ExecutionTransfer:", Packages(since).Rows(0)(0))
+        b.Post(P & "TransferStatusWarrant$uxSendBTN")
+        Assert.Contains("Selectaţi penitenciarul.", b.Html)
+        b.PostBack(P & "butLeft1", "")
+        b.Post(P & "TransferStatusControl1$uxSendBTN")
+        Assert.Contains("Specificaţi destinaţia şi salvaţi executarea.", b.Html)
     End Sub
 
     <Fact>
