@@ -4,7 +4,7 @@ Imports System.Web.UI
 Imports System.Web.UI.WebControls
 
 
-Partial Class complete2
+Partial Public Class complete2
     Inherits PageBase
 
     Protected rs, rs_cnt As CSQL_sql
@@ -43,6 +43,15 @@ Partial Class complete2
     Protected WithEvents pnlAdd As System.Web.UI.WebControls.Panel
     Protected WithEvents pnlMod As System.Web.UI.WebControls.Panel
     Protected WithEvents pnlDel As System.Web.UI.WebControls.Panel
+    Protected WithEvents phCampuri As System.Web.UI.WebControls.PlaceHolder
+
+    ' What the lost markup ran: the security check, here before the actions of Page_Load, and the
+    ' form written at phCampuri.
+    Protected Sub Securitate(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        libSecurity_load()
+        libSecurity_check()
+        phCampuri.SetRenderMethodDelegate(AddressOf ScrieCampuri)
+    End Sub
 
     ''' <summary>
     ''' Handles every action of the page on each load. Whenever eroare_nr is nonzero, the
@@ -109,7 +118,7 @@ Partial Class complete2
 
         pnlAdd.Visible = ControlVisibility(GetCurrentPageName, "A")
         pnlMod.Visible = ControlVisibility(GetCurrentPageName, "M")
-        pnlDel.Visible = ControlVisibility(GetCurrentPageName, "D")
+        pnlDel.Visible = ControlVisibility(GetCurrentPageName, "S")
 
         ' The stored panel is loaded only for viewing actions or "cauta". On add, modify, delete,
         ' refresh and reset, loading would overwrite the posted values before they are saved.
@@ -523,5 +532,64 @@ Partial Class complete2
         End If
         Return tipcategorii
     End Function
+
+    ' The form the lost markup wrote: the header (its script names this page to the list's frame),
+    ' the panel's fields, its vacation periods and availability for a loaded panel, and the list of
+    ' the department's panels (creaza_tabel.aspx, lst_complete).
+    Private Sub ScrieCampuri(ByVal w As HtmlTextWriter, ByVal container As Control)
+        libHeader()
+        Dim camp = Sub(titlu As String, name As String, value As Object)
+                       w.Write("<tr><td>" & titlu & "</td><td><input type=""text"" name=""" & name & """ value=""" & Inloc(value) & """ /></td></tr>")
+                   End Sub
+        Dim alege = Sub(titlu As String, name As String, value As Object, optiuni As String()())
+                        w.Write("<tr><td>" & titlu & "</td><td><select name=""" & name & """>")
+                        For Each o As String() In optiuni
+                            w.Write("<option value=""" & o(0) & """" & IIf(CStr(value) = o(0), " selected", "") & ">" & o(1) & "</option>")
+                        Next
+                        w.Write("</select></td></tr>")
+                    End Sub
+        Dim bifa = Sub(titlu As String, name As String, value As Object)
+                       w.Write("<tr><td>" & titlu & "</td><td><input type=""checkbox"" name=""" & name & """ value=""1""" & IIf(CStr(value) = "1", " checked", "") & " /></td></tr>")
+                   End Sub
+        Dim multipla = Sub(titlu As String, name As String, query As String, sel As Object)
+                           w.Write("<tr><td>" & titlu & "</td><td>") : slct.FillSelect(name, query, sel) : w.Write("</td></tr>")
+                       End Sub
+        Dim buton = Sub(act As String, text As String)
+                        w.Write("<input type=""submit"" name=""btn_" & act & """ value=""" & text & """ onclick=""this.form.actiune.value='" & act & "';"" /> ")
+                    End Sub
+        Dim personal As String = "SELECT p.id_personal, p.functie + ' - ' + p.nume + ' ' + p.prenume FROM v_Personal_Informatii_Complete p " &
+            "INNER JOIN v_local_personal_cfg c ON c.id_personal = p.id_personal WHERE c.id_departament = " & CLng(id_departament) & " AND p.activ = 1"
+        slct = New CSelectMultiple(Me)
+        w.Write("<input type=""hidden"" name=""actiune"" /><input type=""hidden"" name=""id_complet"" value=""" & CLng(Val(id_complet)) & """ /><table>")
+        w.Write("<tr><td>") : numeLabel.Scrie() : w.Write(" *</td><td><input type=""text"" name=""nume"" value=""" & Inloc(nume) & """ /></td></tr>")
+        w.Write("<tr><td>") : oraLabel.Scrie() : w.Write(" *</td><td><input type=""text"" name=""ora"" value=""" & Inloc(ora) & """ maxlength=""5"" /></td></tr>")
+        camp("Număr maxim de dosare nou intrate într-o şedinţă", "numar_dosare", numar_dosare)
+        camp("Complexitate cumulată a dosarelor nou intrate într-o şedinţă", "complexitate_cumulata", complexitate_cumulata)
+        camp("Complexitate anuală a dosarelor fără prim termen", "complexitate_premergatoare", complexitate_premergatoare)
+        w.Write("<tr><td>Preşedinte</td><td>") : cmb.FillCombo("id_presedinte", personal & " AND p.in_complet = 1 ORDER BY 2", id_presedinte) : w.Write("</td></tr>")
+        bifa("Urgenţe", "urgenta", urgenta)
+        multipla("Dosare cu", "minori_arestati", "SELECT 1, 'minori' UNION SELECT 2, 'arestaţi' UNION SELECT 3, 'urmărire penală' UNION SELECT 4, 'cameră preliminară' ORDER BY 1", Replace(CStr(minori_arestati), "|", ","))
+        alege("Condiţie", "comboOperator", IIf(minori_arestatiOROperator, "1", "0"), {New String() {"1", "oricare (SAU)"}, New String() {"0", "toate (ŞI)"}})
+        alege("Exclusiv", "comboExclusivity", IIf(minori_arestatiExclusivity, "1", "0"), {New String() {"0", "Nu"}, New String() {"1", "Da"}})
+        bifa("Exclus de la repartizarea dosarelor judecate", "ExcludeFromJudgedDossierDistribution", ExcludeFromJudgedDossierDistribution)
+        bifa("Componenţă Legea 207/2018", "componenta_lege_207_2018", componenta_lege_207_2018)
+        bifa("Complet specializat", "ISSpecialPanel", ISSpecialPanel)
+        alege("În funcţiune", "activ", activ, {New String() {"1", "Da"}, New String() {"0", "Nu"}})
+        multipla("Stadii procesuale", "id_tipstadiuprocesual", "SELECT id, nume FROM v_N_TipStadiuProcesual WHERE activ = 1 ORDER BY nume", stadiiprocesuale)
+        multipla("Obiecte", "id_tipobiectdosar", "SELECT id_tipobiectdosar, denumire FROM v_N_TipObiectDosar WHERE activ = 1" & String.Format(GetTipCategorii(), "id_tipcategoriecaz") & " ORDER BY denumire", obiectedosare)
+        multipla("Persoane alertate", "id_personal", personal & " AND p.id_functie IN (1, 2) ORDER BY 2", persoanealertabile)
+        w.Write("</table>")
+        If CLng(Val(id_complet)) <> 0 Then
+            w.Write("<h3>Perioade de vacanţă</h3><table><tr><td>Perioada</td><td>")
+            cmb.FillCombo("CompletVacantaId", "SELECT id_complet_vacanta, CONVERT(varchar(10), data_start, 103) + ' - ' + CONVERT(varchar(10), data_end, 103) FROM v_Complet_Vacanta WHERE id_complet = " & CLng(Val(id_complet)) & " ORDER BY data_start", CompletVacantaId)
+            w.Write("</td></tr><tr><td>De la</td><td>") : startDate.Write("startDate1") : w.Write("</td></tr><tr><td>Până la</td><td>") : endDate.Write("endDate1") : w.Write("</td></tr></table>")
+            buton("adaugaPerioada", "Adaugă perioada") : buton("stergePerioada", "Şterge perioada")
+            w.Write("<h3>Disponibilitate</h3>")
+            If Not IsNothing(data_disponibil) Then w.Write("<p>Disponibil de la: " & data_disponibil & "</p>")
+            If hasGap Then w.Write("<p>Perioade de pauză: " & date_pauza & "</p>")
+            buton("refreshStatus", "Actualizează statusul") : buton("resetDataDisponibila", "Resetează data disponibilă")
+        End If
+        AddTable("complete", "id_departament = " & CLng(id_departament), 10, 300)
+    End Sub
 
 End Class

@@ -17,6 +17,8 @@ Public Class Browser
     Public Bytes As Byte()
     Public Headers As WebHeaderCollection
     Public Status As Integer
+    ' Joins the values of a field sent more than once (a list of many choices): Browser.Many.
+    Public Const Many As String = ChrW(0)
 
     ' A cookie the page's script would set (the test browser runs no script).
     Public Sub Cookie(ByVal name As String, ByVal value As String)
@@ -60,6 +62,15 @@ Public Class Browser
             If name = "" OrElse Regex.IsMatch(tag, "\sdisabled(=|\s|>|/)", RegexOptions.IgnoreCase) Then Continue For
             If m.Value.StartsWith("<select", StringComparison.OrdinalIgnoreCase) Then
                 Dim options As MatchCollection = Regex.Matches(m.Value, "<option([^>]*)>([^<]*)", RegexOptions.IgnoreCase)
+                If Regex.IsMatch(tag, "\smultiple", RegexOptions.IgnoreCase) Then
+                    ' A list of many choices sends each chosen one (joined here by Many), none when none is.
+                    Dim values As New List(Of String)
+                    For Each o As Match In options
+                        If Regex.IsMatch(o.Groups(1).Value, "\sselected", RegexOptions.IgnoreCase) Then values.Add(Attr("<" & o.Groups(1).Value, "value"))
+                    Next
+                    If values.Count > 0 Then form(name) = String.Join(Many, values)
+                    Continue For
+                End If
                 Dim chosen As Match = Nothing
                 For Each o As Match In options
                     If chosen Is Nothing OrElse Regex.IsMatch(o.Groups(1).Value, "\sselected", RegexOptions.IgnoreCase) AndAlso Not Regex.IsMatch(chosen.Groups(1).Value, "\sselected", RegexOptions.IgnoreCase) Then chosen = o
@@ -92,7 +103,9 @@ Public Class Browser
         If file Is Nothing Then
             Dim body As New StringBuilder()
             For Each kv In form
-                body.Append(If(body.Length = 0, "", "&")).Append(Uri.EscapeDataString(kv.Key)).Append("=").Append(Uri.EscapeDataString(kv.Value))
+                For Each v As String In kv.Value.Split({Many}, StringSplitOptions.None)
+                    body.Append(If(body.Length = 0, "", "&")).Append(Uri.EscapeDataString(kv.Key)).Append("=").Append(Uri.EscapeDataString(v))
+                Next
             Next
             Return Send(address, Encoding.UTF8.GetBytes(body.ToString()), "application/x-www-form-urlencoded")
         End If
@@ -103,7 +116,9 @@ Public Class Browser
                       ms.Write(b, 0, b.Length)
                   End Sub
         For Each kv In form
-            put("--" & boundary & vbCrLf & "Content-Disposition: form-data; name=""" & kv.Key & """" & vbCrLf & vbCrLf & kv.Value & vbCrLf)
+            For Each v As String In kv.Value.Split({Many}, StringSplitOptions.None)
+                put("--" & boundary & vbCrLf & "Content-Disposition: form-data; name=""" & kv.Key & """" & vbCrLf & vbCrLf & v & vbCrLf)
+            Next
         Next
         put("--" & boundary & vbCrLf & "Content-Disposition: form-data; name=""" & file.Item1 & """; filename=""" & file.Item2 & """" & vbCrLf & "Content-Type: application/octet-stream" & vbCrLf & vbCrLf)
         ms.Write(file.Item3, 0, file.Item3.Length)

@@ -397,7 +397,7 @@ Public Class PartiDocumenteTests
             Assert.Contains(">Naţionalitate</span>", b.Html)
             Assert.DoesNotContain(P & "rblSex", b.Html)
             b.Get("StatisticalParte.aspx?id_dosar=" & d & "&id_parte=" & reclamant)
-            b.Post(P & "btnModifica", P & "rblSex", "0", P & "rblMinor", "0", P & "rblAsistentaJuridica", "1", P & "rblInterpret", "0")
+            b.Post(P & "btnModifica", P & "rblSex", "0", P & "rblMinor", "0", P & "rblAsistentaJuridica", "1", P & "rblInterpret", "0", P & "lbCetatenie", "2")
             Assert.Contains("Datele statistice ale părţii au fost salvate.", b.Html)
             Dim r As DataRow = Db.Table("SELECT sex, AssistentaJuridicaDinOficiu, IsCompleted, Closed FROM Parte_Detalii WHERE id_parte = " & reclamant).Rows(0)
             Assert.Equal({"False", "True", "True", "True"}, r.ItemArray.Select(Function(x) CStr(x)).ToArray())
@@ -475,5 +475,97 @@ Public Class PartiDocumenteTests
             Db.Exec("DELETE FROM Dosar_Inclus WHERE id_dosar IN (SELECT id_dosar FROM Dosar WHERE numar = 9114)")
             Clean(9114)
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub PanelsAreAddedListedModifiedGivenVacationsAndStatusAndDeleted()
+        ' complete2.aspx (003): a panel of the department is added with what it takes (checked for
+        ' its name and hour, refused under a name the department has), listed (creaza_tabel.aspx),
+        ' loaded and modified; its vacation periods are added (checked) and deleted, its availability
+        ' refreshed past the vacation and reset; it is deleted once it has no hearings.
+        Dim nume As String = "Complet T9115"
+        Dim id = Function() CLng(Db.Scalar("SELECT id_complet FROM Complet WHERE nume LIKE N'" & nume & "%'"))
+        Dim zi = Function(z As Integer) DateTime.Today.AddDays(z).ToString("dd/MM/yyyy")
+        Try
+            Dim b As Browser = LogIn("admin")
+            b.Get("complete2.aspx")
+            Assert.DoesNotContain("<option value=""2"">furt", b.Html)
+            b.Post("btn_adauga", "actiune", "adauga", "nume", "", "ora", "")
+            Assert.Contains("<span style=""color:red;"">Numele completului</span>", b.Html)
+            Assert.Contains("<span style=""color:red;"">Ora</span>", b.Html)
+            b.Post("btn_adauga", "actiune", "adauga", "nume", nume, "ora", "09:30", "numar_dosare", "7", "complexitate_cumulata", "40", "urgenta", "1",
+                   "minori_arestati", "1" & Browser.Many & "2", "comboOperator", "0", "id_tipstadiuprocesual", "1", "id_tipobiectdosar", "1" & Browser.Many & "5", "id_personal", "1")
+            Assert.Contains("Adăugare efectuată.", b.Html)
+            Dim c As Long = id()
+            Assert.Equal("09:30|7|40|True|1|2|False", CStr(Db.Scalar("SELECT ora + '|' + CAST(numar_dosare AS varchar) + '|' + CAST(complexitate_cumulata AS varchar) + '|' + " &
+                "CASE WHEN urgenta = 1 THEN 'True' ELSE 'False' END + minori_arestati + CASE WHEN minori_arestatiOROperator = 1 THEN 'True' ELSE 'False' END FROM Complet WHERE id_complet = " & c)))
+            Assert.Equal(2, CInt(Db.Scalar("SELECT COUNT(*) FROM Complet_TipObiectDosar WHERE id_complet = " & c)))
+            Assert.Equal(1, CInt(Db.Scalar("SELECT COUNT(*) FROM Complet_PersoaneAlertabile WHERE CompletId = " & c & " AND PersoanaId = 1")))
+            b.Post("btn_adauga", "actiune", "adauga", "nume", nume, "ora", "10:00")
+            Assert.Contains("Adăugare eşuată.<br/>Există deja un complet cu acest nume în secţie.", b.Html)
+            b.Cookie("URLReferer", b.Url)
+            b.Get("creaza_tabel.aspx?cmd=init&name=complete")
+            Assert.Contains("complete2.aspx?id_complet=" & c & "&amp;refresh=true');"">" & nume & "</a>", b.Html)
+            Assert.DoesNotContain("Secţia penală", b.Html)
+            b.Get("complete2.aspx?id_complet=" & c & "&refresh=true")
+            Assert.Contains("name=""nume"" value=""" & nume & """", b.Html)
+            Assert.Matches("<option selected value=""1"">minori\s*<option selected value=""2"">arestaţi", b.Html)
+            Assert.Contains("<option selected value=""5"">divorţ", b.Html)
+            b.Post("btn_modifica", "actiune", "modifica", "nume", nume & "b", "activ", "0")
+            Assert.Contains("Modificare efectuată.", b.Html)
+            Assert.Equal(0, CInt(Db.Scalar("SELECT CAST(activ AS int) FROM Complet WHERE id_complet = " & c)))
+            Assert.Equal(2, CInt(Db.Scalar("SELECT COUNT(*) FROM Complet_TipObiectDosar WHERE id_complet = " & c)))
+
+            b.Get("complete2.aspx?id_complet=" & c & "&refresh=true")
+            Dim de = DateTime.Today.AddDays(-1)
+            Dim la = DateTime.Today.AddDays(2)
+            b.Post("btn_adaugaPerioada", "actiune", "adaugaPerioada", "startDate1_z", la.Day.ToString(), "startDate1_l", la.Month.ToString(), "startDate1_a", la.Year.ToString(),
+                   "endDate1_z", de.Day.ToString(), "endDate1_l", de.Month.ToString(), "endDate1_a", de.Year.ToString())
+            Assert.Contains("Data de final a perioadei exceptate trebuie să fie mai mare decât data de început", b.Html)
+            b.Post("btn_adaugaPerioada", "actiune", "adaugaPerioada", "startDate1_z", de.Day.ToString(), "startDate1_l", de.Month.ToString(), "startDate1_a", de.Year.ToString(),
+                   "endDate1_z", la.Day.ToString(), "endDate1_l", la.Month.ToString(), "endDate1_a", la.Year.ToString())
+            Assert.Contains(">" & zi(-1) & " - " & zi(2), b.Html)
+            b.Post("btn_adaugaPerioada", "actiune", "adaugaPerioada", "startDate1_z", la.Day.ToString(), "startDate1_l", la.Month.ToString(), "startDate1_a", la.Year.ToString(),
+                   "endDate1_z", la.Day.ToString(), "endDate1_l", la.Month.ToString(), "endDate1_a", la.Year.ToString())
+            Assert.Contains("Adaugare perioadă vacanţă eşuată.", b.Html)
+            b.Post("btn_refreshStatus", "actiune", "refreshStatus")
+            Assert.Contains("Disponibil de la: " & zi(3), b.Html)
+            Assert.Equal(DateTime.Today.AddDays(3), CDate(Db.Scalar("SELECT data_disponibil FROM Complet WHERE id_complet = " & c)))
+            Assert.Contains("Perioade de pauză: " & zi(-1) & " - " & zi(2), b.Html)
+            b.Post("btn_resetDataDisponibila", "actiune", "resetDataDisponibila")
+            Assert.Contains("Status actualizat.", b.Html)
+            Assert.Equal(DBNull.Value, Db.Scalar("SELECT data_disponibil FROM Complet WHERE id_complet = " & c))
+            b.Get("complete2.aspx?id_complet=" & c & "&refresh=true")
+            b.Post("btn_stergePerioada", "actiune", "stergePerioada")
+            Assert.Contains("Trebuie selectată o perioadă de şters", b.Html)
+            b.Post("btn_stergePerioada", "actiune", "stergePerioada", "CompletVacantaId", CStr(Db.Scalar("SELECT id_complet_vacanta FROM Complet_Vacanta WHERE id_complet = " & c)))
+            Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Complet_Vacanta WHERE id_complet = " & c)))
+
+            Db.Exec("INSERT INTO Sedinta (data, id_complet, id_departament, ora) VALUES ('2030-01-10', " & c & ", 1, '09:00')")
+            b.Get("complete2.aspx?id_complet=" & c & "&refresh=true")
+            b.Post("btn_sterge", "actiune", "sterge")
+            Assert.Contains("Ştergere eşuată.", b.Html)
+            Db.Exec("DELETE FROM Sedinta WHERE id_complet = " & c)
+            b.Get("complete2.aspx?id_complet=" & c & "&refresh=true")
+            b.Post("btn_sterge", "actiune", "sterge")
+            Assert.Contains("Ştergere efectuată.", b.Html)
+            Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Complet WHERE id_complet = " & c)))
+        Finally
+            Db.Exec("DELETE FROM Sedinta WHERE id_complet IN (SELECT id_complet FROM Complet WHERE nume LIKE N'" & nume & "%')" &
+                    " DELETE FROM Complet_Vacanta WHERE id_complet IN (SELECT id_complet FROM Complet WHERE nume LIKE N'" & nume & "%')" &
+                    " DELETE FROM Complet_TipStadiuProcesual WHERE id_complet IN (SELECT id_complet FROM Complet WHERE nume LIKE N'" & nume & "%')" &
+                    " DELETE FROM Complet_TipObiectDosar WHERE id_complet IN (SELECT id_complet FROM Complet WHERE nume LIKE N'" & nume & "%')" &
+                    " DELETE FROM Complet_PersoaneAlertabile WHERE CompletId IN (SELECT id_complet FROM Complet WHERE nume LIKE N'" & nume & "%')" &
+                    " DELETE FROM Complet WHERE nume LIKE N'" & nume & "%'")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PanelsAreKeptFromAUserWithoutTheRight()
+        ' The clerk has no right on the panels: complete2.aspx says so and adds nothing.
+        Dim b As Browser = LogIn("grefier")
+        b.Get("complete2.aspx?actiune=adauga&nume=Complet%20T9116&ora=09:00")
+        Assert.Contains("Nu aveţi permisiunea de a accesa această interfaţă", b.Html)
+        Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Complet WHERE nume = N'Complet T9116'")))
     End Sub
 End Class
