@@ -123,8 +123,8 @@ Public Class DossierTransferTests
                 "DELETE FROM Dosar_Obiect WHERE id_dosar IN " & received & " " &
                 "DELETE FROM Dosar_Circuit_Extern WHERE id_dosar IN " & received & " " &
                 "DELETE FROM Dosar_Registru_Unic WHERE id_dosar IN " & received & " " &
-                "DELETE FROM ProsecutorDossiers WHERE id_dosar IN " & received & " " &
                 "DELETE FROM Dosar WHERE id_dosar IN " & received & " " &
+                "DELETE FROM ProsecutorDossiers WHERE ProsecutorNumarNational IN " & requested & " " &
                 "DELETE FROM Dosar_Transfer_Obiect WHERE id_dosar_transfer IN (SELECT id_dosar_transfer FROM Dosar_Transfer WHERE numar_national LIKE '17%') " &
                 "DELETE FROM Dosar_Transfer WHERE numar_national LIKE '17%'")
         CleanTransfers()
