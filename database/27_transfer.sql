@@ -349,3 +349,103 @@ GO
 -- The indictment, the document a dossier received from a prosecutor's office starts with.
 INSERT INTO N_TipDocument (id, nume, incoming, outgoing, se_editeaza, inchide_dosar) VALUES (3012, N'Rechizitoriu', 1, 0, 0, 0)
 GO
+
+-- An execution another court sent (ExecutionTransfer.ReceiveExecution): registered here as
+-- incoming, on the local dossier and number FindLocalForDataIncomingExecution chose, with the
+-- court it came from (HigherCourt_*); its details and objects are written after it.
+CREATE PROCEDURE Executions_Penal_Create_Incoming
+    @execution_id bigint OUTPUT,
+    @dossier_id bigint = NULL,
+    @dossier_national_number varchar(25) = NULL,
+    @execution_number int = NULL,
+    @execution_number_year smallint = NULL,
+    @stage_id int = NULL,
+    @dossier_session_document_id bigint = NULL,
+    @RegistryBook_ID int = NULL,
+    @department_id int = NULL,
+    @creatorUser_id bigint = NULL,
+    @Document_Session_Date smalldatetime = NULL,
+    @Document_number varchar(50) = NULL,
+    @Document_type_id int = NULL,
+    @minutes nvarchar(max) = NULL,
+    @HigherCourt_DossierNumarNational varchar(25) = NULL,
+    @HigherCourt_Execution_ID bigint = NULL,
+    @HigherCourt_ExecutionNumber int = NULL,
+    @HigherCourt_ExecutionNumberYear smallint = NULL,
+    @HigherCourt_Institution_ID int = NULL,
+    @HigherCourt_DossierStageID int = NULL,
+    @HigherCourt_IsSecondNotification bit = NULL,
+    @person_id bigint = NULL,
+    @person_addresses varchar(400) = NULL,
+    @Person_Name nvarchar(300) = NULL,
+    @Person_ModeOfParticipationID int = NULL,
+    @Person_ModeOfInfractionsIDs varchar(50) = NULL,
+    @Person_Profession_TXT varchar(50) = NULL,
+    @Person_Profession_id int = NULL,
+    @Person_Is_Arested bit = NULL,
+    @Person_Is_In_Army bit = NULL
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF @execution_number IS NULL OR @stage_id IS NULL OR @department_id IS NULL RETURN 1
+    INSERT INTO Executions_Penal (Dossier_ID, DossierNumarNational, ExecutionNumber, ExecutionNumberYear, Stage_ID, RegistryBook_ID,
+        RegistrationDate, IsIncoming, IsNCPP, Department_ID, CreatorUser_ID, SedintaDosarDocument_ID, DocumentType_ID, DocumentNumber,
+        SessionDate, Minutes, Person_ID, Person_FullName, Person_Addresses, Person_ModeOfParticipation_ID, Person_ModeOfInfraction_IDs,
+        Person_Proffesion_ID, Person_Proffesion_string, Person_IsArested, Person_IsInMilitaryService, HigherCourt_Execution_ID,
+        HigherCourtInstitution_ID, HigherCourtDateReceived, HigherCourtExecutionNumber, HigherCourtExecutionNumberYear,
+        HigherCourtDossierNumarNational, HigherCourtIsSecondNotification, HigherCourtDossierStageID)
+    VALUES (@dossier_id, @dossier_national_number, @execution_number, ISNULL(@execution_number_year, YEAR(GETDATE())), @stage_id, @RegistryBook_ID,
+        GETDATE(), 1, 1, @department_id, @creatorUser_id, @dossier_session_document_id, @Document_type_id, @Document_number,
+        @Document_Session_Date, @minutes, @person_id, @Person_Name, @person_addresses, @Person_ModeOfParticipationID, @Person_ModeOfInfractionsIDs,
+        @Person_Profession_id, @Person_Profession_TXT, @Person_Is_Arested, @Person_Is_In_Army, @HigherCourt_Execution_ID,
+        @HigherCourt_Institution_ID, GETDATE(), @HigherCourt_ExecutionNumber, @HigherCourt_ExecutionNumberYear,
+        @HigherCourt_DossierNumarNational, @HigherCourt_IsSecondNotification, @HigherCourt_DossierStageID)
+    SET @execution_id = SCOPE_IDENTITY()
+    RETURN 0
+END
+GO
+-- The executions' persons, by which an execution received is matched to one registered here.
+CREATE VIEW v_Executions_Penal_Persons AS
+SELECT id_execution AS ID, Person_ID, Person_FullName, Dossier_ID, DossierNumarNational, ExecutionNumber, ExecutionNumberYear,
+       RegistryBook_ID, Stage_ID, CreatorUser_ID, Department_ID
+FROM Executions_Penal
+GO
+-- An object of an execution received (its qualification follows, Executions_Penal_ObjectAttribute_Create).
+CREATE PROCEDURE Executions_Penal_Object_Create
+    @Execution_ID bigint,
+    @DossierObject_ID bigint = NULL,
+    @TipObject_ID int = NULL,
+    @ObjectExtraInfo nvarchar(200) = NULL,
+    @IsMainDossierObject bit = NULL,
+    @Art13CP bit = NULL,
+    @FamilyViolence bit = NULL,
+    @N_TypeOfSolution_ID int = NULL,
+    @SolutionText nvarchar(255) = NULL,
+    @IsImprisonmentEnabled bit = NULL,
+    @ImprisonmentDays smallint = NULL,
+    @ImprisonmentMonths smallint = NULL,
+    @ImprisonmentYears smallint = NULL,
+    @IsFineEnabled bit = NULL,
+    @Fine money = NULL,
+    @FineCurrency_ID int = NULL,
+    @IsAdministrativeFineEnabled bit = NULL,
+    @AdministrativeFine money = NULL,
+    @AdministrativeFineCurrency_ID int = NULL,
+    @ChangeComments nvarchar(255) = NULL,
+    @IsMerged bit = NULL,
+    @IsClosed bit = NULL,
+    @ObjectUniq_id bigint OUTPUT
+AS
+BEGIN
+    SET NOCOUNT ON
+    INSERT INTO Executions_Penal_Objects (Execution_ID, DossierObject_ID, TipObject_ID, ObjectExtraInfo, IsMainDossierObject, Art13CP, FamilyViolence,
+        N_TypeOfSolution_ID, SolutionText, IsImprisonmentEnabled, ImprisonmentDays, ImprisonmentMonths, ImprisonmentYears, IsFineEnabled, Fine,
+        FineCurrency_ID, IsAdministrativeFineEnabled, AdministrativeFine, AdministrativeFineCurrency_ID, ChangeComments, IsMerged, IsClosed)
+    VALUES (@Execution_ID, @DossierObject_ID, @TipObject_ID, @ObjectExtraInfo, ISNULL(@IsMainDossierObject, 0), ISNULL(@Art13CP, 0), @FamilyViolence,
+        @N_TypeOfSolution_ID, @SolutionText, ISNULL(@IsImprisonmentEnabled, 0), @ImprisonmentDays, @ImprisonmentMonths, @ImprisonmentYears,
+        ISNULL(@IsFineEnabled, 0), @Fine, @FineCurrency_ID, ISNULL(@IsAdministrativeFineEnabled, 0), @AdministrativeFine,
+        @AdministrativeFineCurrency_ID, @ChangeComments, ISNULL(@IsMerged, 0), ISNULL(@IsClosed, 0))
+    SET @ObjectUniq_id = SCOPE_IDENTITY()
+    RETURN 0
+END
+GO

@@ -27,6 +27,7 @@ Public Module TransferData
         Const dossiers As String = "(SELECT id_dosar FROM Dosar WHERE numar BETWEEN 1700 AND 1799)"
         Const executions As String = "(SELECT id_execution FROM Executions_Penal WHERE Dossier_ID IN " & dossiers & ")"
         Db.Exec("DELETE FROM Executions_Penal_Alerts WHERE ExecutionID IN " & executions & " " &
+                "DELETE FROM Executions_Penal_Actions WHERE ExecutionID IN " & executions & " " &
                 "DELETE FROM Executions_Penal_Transfers WHERE id_execution IN " & executions & " " &
                 "DELETE FROM Executions_Penal_Evdet_Transfer WHERE ID IN " & executions & " " &
                 "DELETE FROM Dosar_Circuit_Extern WHERE id_dosar IN " & dossiers & " " &
@@ -88,6 +89,39 @@ Public Class ExecutionPackagesTests
         b.Get("Executions_Details_ncpp.aspx?id_execution=" & id)
         b.PostBack(P & "butLeft1", "")
         Assert.Contains("Transferul datelor către instituţia destinaţie a eşuat.", b.Html)
+    End Sub
+    ' An execution sent to the court the dossier came from (a court of this installation): it is
+    ' registered there as incoming, with the court and execution it came from, and the sender is
+    ' told it was processed.
+    <Fact>
+    Public Sub ExecutionSentToTheLowerCourtIsRegisteredThereAndConfirmed()
+        Dim id_dosar As Long = Dossier(1741)
+        Dim id As Long = Execution(id_dosar, 7)
+        Db.Exec("INSERT INTO Dosar_Circuit_Extern (id_dosar, id_institutie_sursa, data_intrare) VALUES (" & id_dosar & ", 1601, GETDATE())")
+        Dim b As Browser = LogIn()
+        b.Get("Executions_Details_ncpp.aspx?id_execution=" & id)
+        b.Post(P & "TransferStatusExecutionSend$uxSendBTN", P & "uxSendExecution_InstitutionCheckedList$0", "1")
+        WaitFor("SELECT id FROM Executions_Penal_Transfers WHERE s_NotificationStatus = 4 AND id_execution = " & id)
+        Assert.Equal("True|2|" & id & "|7", String.Join("|", Db.Table("SELECT IsIncoming, HigherCourtInstitution_ID, HigherCourt_Execution_ID, HigherCourtExecutionNumber " &
+            "FROM Executions_Penal WHERE id_execution <> " & id & " AND Dossier_ID = " & id_dosar).Rows(0).ItemArray))
+    End Sub
+
+    ' An action sent to the court of another execution (here a court of this installation): it is
+    ' received there on the execution of the dossier and number it names, and the sender is told.
+    <Fact>
+    Public Sub ActionSentToAnotherCourtIsReceivedOnItsExecutionAndConfirmed()
+        Dim id As Long = Execution(Dossier(1731), 3)
+        Dim target As Long = Execution(Dossier(1732), 5)
+        Dim b As Browser = LogIn()
+        b.Get("Executions_Details_ncpp.aspx?id_execution=" & id)
+        b.Post(P & "uxButtonActionsOutgoing")
+        b.Post(P & "uxSaveBTN", "actiune", "adauga", P & "uxInstitutionDDL", "1601", P & "uxDosarIDTXT", "1732/2/2024", P & "uxExecutionNoTXT", "5",
+            P & "uxNumarTXT", "45", P & "uxSolutionDateTXT$date_z", "2", P & "uxSolutionDateTXT$date_l", "4", P & "uxSolutionDateTXT$date_a", "2024",
+            P & "uxSolutionInstitutionDDL", "1601", P & "uxActionTypeDDL", "2", P & "uxObservationsTXT", "trimisă")
+        b.PostBack(Regex.Match(b.Html, "__doPostBack\(&#39;([^&]*uxGridLink)&#39;").Groups(1).Value, "")
+        b.Post(P & "TransferStatusControl1$uxSendBTN")
+        WaitFor("SELECT id FROM Executions_Penal_Actions WHERE s_NotificationStatus = 7 AND ExecutionID = " & id)
+        Assert.Equal("True|trimisă|1731/2/2024", String.Join("|", Db.Table("SELECT s_IsIncoming, Observations, Source_DossierNumber FROM Executions_Penal_Actions WHERE ExecutionID = " & target).Rows(0).ItemArray))
     End Sub
 End Class
 
