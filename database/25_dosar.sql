@@ -327,15 +327,14 @@ BEGIN
 END
 GO
 
--- Seed: the court is a court (judiciary entity 2), a prosecutor's office and another court as
--- sources, object types with a family-violence one and the NCPP filter, the decisions' tree, and
--- the master-config values the creation and search read (the preliminary-referral ones serve the
--- supreme court only: 0 elsewhere).
+-- Seed: the court is a court (judiciary entity 2), another court (at the transfer service's
+-- address) as a source, object types with a family-violence one and the NCPP filter, the ways of
+-- relating dossiers, and the master-config values the creation and search read (the
+-- preliminary-referral ones serve the supreme court only: 0 elsewhere).
 UPDATE Institutie SET id_tipentitatejudiciara = 2 WHERE id = 2
 GO
-INSERT INTO Institutie (id, nume, localitate, judet, id_tipentitatejudiciara, curenta) VALUES
-(3, N'Parchetul de pe lângă Tribunalul Exemplu', N'Bucureşti', N'Bucureşti', 1, 0),
-(4, N'Judecătoria Exemplu', N'Bucureşti', N'Bucureşti', 2, 0)
+INSERT INTO Institutie (id, nume, localitate, judet, ECRIS_appserver, id_tipentitatejudiciara, curenta) VALUES
+(4, N'Judecătoria Exemplu', N'Bucureşti', N'Bucureşti', '127.0.0.1:8093', 2, 0)
 GO
 UPDATE N_TipObiectDosar SET filtru1 = 2 WHERE id_tipobiectdosar = 2
 GO
@@ -485,6 +484,19 @@ BEGIN
     SELECT @dupa = complexitate FROM Dosar WHERE id_dosar = @id_dosar
     INSERT INTO SecondaryObjectsDeletionLog (DossierId, TipObiectDosar, ComplexityOfDossierBefore, ComplexityOfDossierAfter, userID, userName, ip)
     SELECT @id_dosar, @tip, @inainte, @dupa, @userID, nume + ' ' + prenume, @ip FROM Personal WHERE id_personal = @userID
+    RETURN 0
+END
+GO
+
+-- What a court answers another that registers a dossier under a national number this court
+-- gave (Court->Court:GetCreatedDossiersNumber): how many dossiers it has under that number.
+CREATE PROCEDURE sp_GetCreatedDossiersNumber
+    @numar_national varchar(25),
+    @CreatedDossiersNumber smallint OUTPUT
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT @CreatedDossiersNumber = COUNT(*) FROM Dosar WHERE numar_national = @numar_national
     RETURN 0
 END
 GO

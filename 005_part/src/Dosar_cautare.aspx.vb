@@ -764,6 +764,10 @@ Partial Class DosarCautare
         lista("Secţia (toate: nealeasă)", "id_departament_filter", "SELECT id_departament, nume FROM v_Departament ORDER BY nume", id_departament_filter)
         lista("Stadiu procesual", "id_stadiu_procesual", "SELECT id, nume FROM v_N_TipStadiuProcesual ORDER BY nume", id_stadiu_procesual)
         lista("Materie", "id_categorie_caz", "SELECT id, nume FROM v_N_TipCategorieCaz ORDER BY nume", id_categorie_caz)
+        rand("Parte", camp("nume_parte_in_dosar", nume_parte_in_dosar) & camp("prenume_parte_in_dosar", prenume_parte_in_dosar) & camp("fathernume_parte_in_dosar", fathernume_parte_in_dosar) &
+             bifa("nume_np", nume_np, "exact") & " număr de identificare " & camp("numar_identificare", numar_identificare))
+        rand("Altă parte", camp("nume_parte_in_dosar2", nume_parte_in_dosar2) & camp("prenume_parte_in_dosar2", prenume_parte_in_dosar2) & camp("fathernume_parte_in_dosar2", fathernume_parte_in_dosar2) &
+             bifa("nume_np2", nume_np2, "exact") & " număr de identificare " & camp("numar_identificare2", numar_identificare2))
         lista("Obiect principal", "id_tipobiect", "SELECT id_tipobiectdosar, denumire FROM v_N_TipObiectDosar ORDER BY denumire", id_tipobiect)
         rand("Obiect (text)", camp("obiect", obiect) & bifa("nume_oc", nume_oc, "exact"))
         lista("Obiect secundar", "id_tipobiectsec", "SELECT id_tipobiectdosar, denumire FROM v_N_TipObiectDosar ORDER BY denumire", id_tipobiectsec)

@@ -36,6 +36,7 @@ Public Class DosarTests
                 "DELETE FROM SecondaryObjectsDeletionLog WHERE DossierId IN " & ids & " " &
                 "DELETE FROM Version_History WHERE id_dosar_src IN " & ids & " OR id_dosar_dst IN " & ids & " " &
                 "DELETE FROM Sedinta_Dosar WHERE id_dosar IN " & ids & " DELETE FROM Relatie WHERE id_sursa IN " & ids & " " &
+                "DELETE FROM Parte_Detalii WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar IN " & ids & ") DELETE FROM Parte WHERE id_dosar IN " & ids & " " &
                 "DELETE FROM Dosar_Registru_Unic WHERE id_dosar IS NULL AND CAST(numar_national AS varchar(10)) + '/2/' + CAST(an AS varchar(4)) IN (SELECT numar_national FROM Dosar_Sters WHERE motiv LIKE N'T9%') " &
                 "DELETE FROM Dosar_Sters WHERE motiv LIKE N'T9%' " &
                 "DELETE FROM ecris_cdms_arhiva.dbo.Arhiva_Dosar_Obiect WHERE id_dosar IN " & arhiva & " " &
@@ -152,6 +153,139 @@ Public Class DosarTests
             Sterge()
         End Try
     End Sub
+    <Fact>
+    Public Sub CreationFormFollowsTheChosenObjects()
+        Try
+            Dim b As Browser = FormularCivil()
+            ' Found by its code, an object of the matter is chosen; another code is not in the list.
+            b.Post("btnObjectCauta", "txtObjectId", "99", "uiSecondaryObjectsList", Nothing)
+            Assert.Contains("Obiectul cu acest cod nu există în lista materiei.", b.Html)
+            b.Post("btnObjectCauta", "txtObjectId", "4", "uiSecondaryObjectsList", Nothing)
+            Assert.Contains("<option selected=""selected"" value=""4"">ordin de protecţie</option>", b.Html)
+            ' A family-violence object asks whether the dossier is one.
+            Dim campuri() As String = {"actiune", "adauga", "id_stadiuprocesual", "1", "id_tipdocument", "3", "tip_sursa", "2", "completare_obiect", "T9 violenta", "uiSecondaryObjectsList", Nothing}
+            b.Post("btnSalveaza", campuri)
+            Assert.Contains("Specificaţi dacă este violenţă în familie.", b.Html)
+            b.Post("btnSalveaza", campuri.Concat({"violent", "ViolentYes"}).ToArray())
+            Assert.Equal("4:True", Randuri("SELECT id_tipobiectdosar, family_violence FROM Dosar WHERE obiectdosar = N'T9 violenta'"))
+            ' Penal objects under the new code (NCPP) only.
+            b = FormularCivil()
+            b.PostBack("id_tipcategoriecaz_cnt", "", "id_tipcategoriecaz_cnt", "2", "uiSecondaryObjectsList", Nothing)
+            Assert.Contains(">furt calificat</option>", b.Html)
+            b.PostBack("cbPenalCode", "", "cbPenalCode", "1", "uiSecondaryObjectsList", Nothing)
+            Assert.Contains(">furt</option>", b.Html)
+            Assert.DoesNotContain(">furt calificat</option>", b.Html)
+        Finally
+            Sterge()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DossierFromAnotherCourtKeepsItsSourceAndTheCountThere()
+        ' Registered under the national number another court gave: the dossier there, its decision,
+        ' and how many dossiers that court has under the number, asked through the transfer
+        ' service (the courts of the network answer from their own database).
+        Try
+            Dim b As Browser = FormularCivil()
+            Dim an As String = CStr(Date.Today.Year - 1)
+            b.Post("btnSalveaza", "actiune", "adauga", "id_stadiuprocesual", "2", "id_tipobiect_cnt", "1", "id_tipdocument", "3", "completare_obiect", "T9 apel",
+                   "tip_sursa", "0", "id_institutie_src", "4", "nr_dosar_src", "7709/4/" & an, "genereaza_numar_unic", "2", "numar_unic_caz", "7709/4/" & an,
+                   "data_dosar_anul", an, "data_initiala_dosar_anul", an, "dt_DC_z", "10", "dt_DC_l", "2", "dt_DC_a", an, "sectia_DC", "civilă",
+                   "id_tipstadiuprocesual_DC", "1", "numar_decizie_DC", "12", "dt_dec_DC_z", "1", "dt_dec_DC_l", "3", "dt_dec_DC_a", an, "id_tip_decizie_DC", "2",
+                   "uiSecondaryObjectsList", Nothing)
+            Assert.Contains("saved=1", b.Url)
+            Dim id As String = CStr(Db.Scalar("SELECT id_dosar FROM Dosar WHERE obiectdosar = N'T9 apel'"))
+            Assert.Equal("7709/4/" & an & ":0", Randuri("SELECT numar_national, CreatedDossiersNumber FROM Dosar WHERE id_dosar = " & id))
+            Assert.Equal("7709/4/" & an & ":4:civilă:1:2:12:" & an & "-02-10", Randuri("SELECT numar, id_institutie, sectia, id_tipstadiuprocesual, id_tip_decizie, numar_decizie, " &
+                         "CONVERT(varchar(10), data, 120) FROM Dosar_Inclus WHERE id_dosar = " & id))
+            ' The source court's number must have the court's year.
+            b = FormularCivil()
+            b.Post("btnSalveaza", "actiune", "adauga", "id_stadiuprocesual", "2", "id_tipobiect_cnt", "1", "id_tipdocument", "3", "tip_sursa", "0",
+                   "id_institutie_src", "4", "nr_dosar_src", "x", "uiSecondaryObjectsList", Nothing)
+            Assert.Contains("Numărul dosarului sursă introdus nu este în formatul corect.", b.Html)
+        Finally
+            Sterge()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ExistingDossierFillsTheForm()
+        Try
+            Dim id As Long = Dosar("T9 model", tipobiect:=3)
+            Db.Exec("EXEC Dosar_Obiect_Adauga @id_dosar = " & id & ", @id_tipobiectdosar = 5")
+            Dim numar As String = CStr(Db.Scalar("SELECT numar_national FROM Dosar WHERE id_dosar = " & id))
+            Dim b As Browser = LogIn("admin")
+            ' From the list of the department's dossiers, as from a link with its id.
+            b.Get("dosar_creare.aspx")
+            b.PostBack(Regex.Match(b.Html, "__doPostBack\(&#39;(CourtsGridView1[^&]*lnkDosar)&#39;,&#39;&#39;\)""><b>" & numar & "</b>").Groups(1).Value, "", "uiSecondaryObjectsList", Nothing)
+            For Each html As String In {b.Html, b.Get("dosar_creare.aspx?id_dosar=" & id)}
+                Assert.Contains("name=""numar_unic_caz"" value=""" & numar & """", html)
+                Assert.Contains("name=""genereaza_numar_unic"" value=""2"" checked", html)
+                Assert.Contains("name=""completare_obiect"" value=""T9 model""", html)
+                Assert.Contains("<option selected=""selected"" value=""3"">contestaţie la executare</option>", html)
+                Assert.Contains("<option selected=""selected"" value=""5"">divorţ</option>", html)
+            Next
+        Finally
+            Sterge()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub InsolvencyApplicationReceivesTheDossier()
+        ' With the address of the insolvency application set, the creation and the search send a
+        ' dossier asked of them (controlvar=1) to its sheet, with the user, session and department.
+        Dim admin As New Browser()
+        admin.Get("admin/index.aspx")
+        admin.Post("btnLogin", "utilizator", "admin", "parola", "admin")
+        Dim seteaza = Sub(url As String)
+                          admin.Get("admin/setari_avansate_aplicatie.aspx?nume_parametru=url_app_insolventa")
+                          admin.Post("btnModify", "tip", "3", "valoare_str", url, "actiune", "modifica")
+                      End Sub
+        Try
+            seteaza("http://127.0.0.1:8099/insolventa")
+            Dim b As Browser = LogIn("admin")
+            For Each pagina As String In {"dosar_creare.aspx", "Dosar_cautare.aspx"}
+                Dim html As String = b.Get(pagina & "?controlvar=1&id_dosar=905")
+                Assert.Contains("<form id='postForm' name='postForm' action=""http://127.0.0.1:8099/insolventa/FisaDosar.aspx"" method=post><input type='hidden' name='id_dosar' value=""905""", html)
+                Assert.Matches("name='id_sesiune' value='\d+'.*name='id_departament' value='1'", html)
+            Next
+        Finally
+            seteaza("")
+        End Try
+        Assert.DoesNotContain("postForm", LogIn("admin").Get("dosar_creare.aspx?controlvar=1&id_dosar=905"))
+    End Sub
+
+    <Fact>
+    Public Sub SearchFindsPartiesPagesSortsAndClears()
+        Try
+            Dim ids As New List(Of Long)
+            For i As Integer = 1 To 11
+                ids.Add(Dosar("T9 pagina " & i))
+            Next
+            Db.Exec("INSERT INTO Parte (id_dosar, nume, numar_identificare) VALUES (" & ids(3) & ", N'Popescu Ion T9', '1800101000009') " &
+                    "INSERT INTO Parte_Detalii (id_parte, pf_nume, pf_prenume) SELECT id_parte, N'Popescu', N'Ion T9' FROM Parte WHERE id_dosar = " & ids(3))
+            Dim b As Browser = LogIn("admin")
+            b.Get("Dosar_cautare.aspx")
+            Dim gasite = Function() Regex.Matches(b.Html, "dosar_info_generale.aspx\?id_dosar=(\d+)").Cast(Of Match).Select(Function(m) CLng(m.Groups(1).Value)).ToList()
+            b.Post("btnSearch", "prenume_parte_in_dosar", "Ion T9")
+            Assert.Equal({ids(3)}, gasite())
+            b.Post("btnSearch", "prenume_parte_in_dosar", "", "numar_identificare", "1800101000009")
+            Assert.Equal({ids(3)}, gasite())
+            ' Ten a page, the newest first; the next page holds the oldest; sorted by number, from the first page.
+            b.Post("btnSearch", "numar_identificare", "", "obiect", "T9 pagina")
+            Assert.Equal(Enumerable.Reverse(ids).Take(10), gasite())
+            b.PostBack("gvSearchResults", "Page$2")
+            Assert.Equal({ids(0)}, gasite())
+            b.Post("btnSearch")
+            b.PostBack("gvSearchResults", "Sort$numar_national")
+            Assert.Equal(ids.OrderBy(Function(id) CStr(Db.Scalar("SELECT numar_national FROM Dosar WHERE id_dosar = " & id)), StringComparer.Ordinal).Take(10), gasite())
+            b.Post("btnClear")
+            Assert.Empty(gasite())
+        Finally
+            Sterge()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub DossierIsOpenedAndModified()
         ' From the search's result to the general data; the date is read day first.
