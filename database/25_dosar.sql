@@ -241,6 +241,12 @@ BEGIN
     BEGIN
         SELECT @nr = ISNULL(MAX(numar_national), 0) + 1 FROM Dosar_Registru_Unic WHERE an = @an
         SET @numar_unic_caz_out = CAST(@nr AS varchar(10)) + '/' + CAST(@id_instanta AS varchar(10)) + '/' + CAST(@an AS varchar(4))
+        -- A number some dossier holds already (one the register lost) is passed over.
+        WHILE EXISTS (SELECT 1 FROM Dosar WHERE numar_national = @numar_unic_caz_out)
+        BEGIN
+            SET @nr = @nr + 1
+            SET @numar_unic_caz_out = CAST(@nr AS varchar(10)) + '/' + CAST(@id_instanta AS varchar(10)) + '/' + CAST(@an AS varchar(4))
+        END
     END
     ELSE
     BEGIN
@@ -327,13 +333,14 @@ BEGIN
 END
 GO
 
--- Seed: the court is a court (judiciary entity 2), another court (at the transfer service's
--- address) as a source, object types with a family-violence one and the NCPP filter, the ways of
+-- Seed: the court is a court (judiciary entity 2), a prosecutor's office and another court (at
+-- the transfer service's address) as sources, object types with a family-violence one and the NCPP filter, the ways of
 -- relating dossiers, and the master-config values the creation and search read (the
 -- preliminary-referral ones serve the supreme court only: 0 elsewhere).
 UPDATE Institutie SET id_tipentitatejudiciara = 2 WHERE id = 2
 GO
 INSERT INTO Institutie (id, nume, localitate, judet, ECRIS_appserver, id_tipentitatejudiciara, curenta) VALUES
+(3, N'Parchetul de pe lângă Tribunalul Exemplu', N'Bucureşti', N'Bucureşti', NULL, 1, 0),
 (4, N'Judecătoria Exemplu', N'Bucureşti', N'Bucureşti', '127.0.0.1:8093', 2, 0)
 GO
 UPDATE N_TipObiectDosar SET filtru1 = 2 WHERE id_tipobiectdosar = 2

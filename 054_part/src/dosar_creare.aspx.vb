@@ -504,6 +504,7 @@ Partial Class DosarCreare
                 resultSetFromArchive = InitiateDataTransfer.SynchronousLogic(resultSetFromArchive, "Court->Court:GetCreatedDossiersNumber", CStr(id_institutie_src))
 
             Catch ex As Exception
+                resultSetFromArchive = Nothing
                 Response.Write("<div class=""mesajAvertizare"">Eroare în comunicare. Nu s-a putut conecta la instanţa sursă pentru a obţine informaţia despre numărul de dosare asociate.</div>")
             End Try
         End If

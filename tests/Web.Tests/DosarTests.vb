@@ -185,7 +185,9 @@ Public Class DosarTests
         ' Registered under the national number another court gave: the dossier there, its decision,
         ' and how many dossiers that court has under the number, asked through the transfer
         ' service (the courts of the network answer from their own database).
+        Dim adresa As Object = Db.Scalar("SELECT ECRIS_appserver FROM Institutie WHERE id = 4")
         Try
+            Db.Exec("UPDATE Institutie SET ECRIS_appserver = (SELECT ECRIS_appserver FROM Institutie WHERE curenta = 1) WHERE id = 4")
             Dim b As Browser = FormularCivil()
             Dim an As String = CStr(Date.Today.Year - 1)
             b.Post("btnSalveaza", "actiune", "adauga", "id_stadiuprocesual", "2", "id_tipobiect_cnt", "1", "id_tipdocument", "3", "completare_obiect", "T9 apel",
@@ -198,12 +200,21 @@ Public Class DosarTests
             Assert.Equal("7709/4/" & an & ":0", Randuri("SELECT numar_national, CreatedDossiersNumber FROM Dosar WHERE id_dosar = " & id))
             Assert.Equal("7709/4/" & an & ":4:civilă:1:2:12:" & an & "-02-10", Randuri("SELECT numar, id_institutie, sectia, id_tipstadiuprocesual, id_tip_decizie, numar_decizie, " &
                          "CONVERT(varchar(10), data, 120) FROM Dosar_Inclus WHERE id_dosar = " & id))
+            ' A source court out of reach: the dossier is registered without the count.
+            Db.Exec("UPDATE Institutie SET ECRIS_appserver = NULL WHERE id = 4")
+            b = FormularCivil()
+            b.Post("btnSalveaza", "actiune", "adauga", "id_stadiuprocesual", "2", "id_tipobiect_cnt", "1", "id_tipdocument", "3", "completare_obiect", "T9 apel 2",
+                   "tip_sursa", "0", "id_institutie_src", "4", "nr_dosar_src", "7710/4/" & an, "genereaza_numar_unic", "2", "numar_unic_caz", "7710/4/" & an,
+                   "data_dosar_anul", an, "data_initiala_dosar_anul", an, "uiSecondaryObjectsList", Nothing)
+            Assert.Contains("saved=1", b.Url)
+            Assert.Equal("7710/4/" & an & ":", Randuri("SELECT numar_national, CreatedDossiersNumber FROM Dosar WHERE obiectdosar = N'T9 apel 2'"))
             ' The source court's number must have the court's year.
             b = FormularCivil()
             b.Post("btnSalveaza", "actiune", "adauga", "id_stadiuprocesual", "2", "id_tipobiect_cnt", "1", "id_tipdocument", "3", "tip_sursa", "0",
                    "id_institutie_src", "4", "nr_dosar_src", "x", "uiSecondaryObjectsList", Nothing)
             Assert.Contains("Numărul dosarului sursă introdus nu este în formatul corect.", b.Html)
         Finally
+            Db.Exec("UPDATE Institutie SET ECRIS_appserver = " & If(IsDBNull(adresa), "NULL", "'" & CStr(adresa) & "'") & " WHERE id = 4")
             Sterge()
         End Try
     End Sub
