@@ -49,3 +49,103 @@ BEGIN
     SET @iErrorCode = 0
 END
 GO
+
+-- The result of a hearing (dosar_sedinta_rezultat). The extension of a document's stored file
+-- (its type when sent to another institution).
+ALTER TABLE Document ADD Extension varchar(10) NULL
+GO
+ALTER VIEW v_Document AS
+SELECT id_document, id_dosar, id_departament, id_tipdocument, numar, numar_int, numar_full, data, descriere,
+       id_personal_redactare, data_redactare, inchis, genereaza_dosar, SedintaID, id_parte, id_cale_fisier, numar_exemplare,
+       tip, principal_penalty, complementary_penalty, ComunicareaHotarari, ConfirmareaInceperii, data_conceptei,
+       reasonForDelayedEditing, IsDocumentTransferred, RedactorID, numar_year, id_sediu, codECLI, creator_id_personal, DocumentContent, Extension
+FROM Document
+GO
+-- The solution document types offered for a dossier's matter, with the court a local type is
+-- of (id_institutie).
+ALTER FUNCTION dbo.fn_BL_GetSolutionDocumentTypes(@id_tipcategoriecaz int, @activ int)
+RETURNS TABLE
+AS
+RETURN (SELECT id, nume, activ, incoming, outgoing, se_editeaza, CAST(inchide_dosar AS int) AS mainOrder, id_institutie
+        FROM N_TipDocument
+        WHERE (inchide_dosar = 1 OR filtru4 LIKE '%|INCHEIERE|%')
+          AND (@id_tipcategoriecaz IS NULL OR id_tipcategoriecaz IS NULL OR id_tipcategoriecaz = @id_tipcategoriecaz)
+          AND (@activ IS NULL OR activ = @activ))
+GO
+-- The number a hearing's document holds in its register (the redaction register).
+CREATE VIEW v_registru_redactare_hotarare2 AS
+SELECT sdd.id_document, sdd.id_sedinta, sdd.id_dosar, d.numar, d.RedactorID, d.data_redactare
+FROM Sedinta_Dosar_Document sdd INNER JOIN Document d ON d.id_document = sdd.id_document
+GO
+CREATE VIEW v_N_Institutie_Penitenciar AS SELECT id, nume FROM Institutie WHERE id_tipentitatejudiciara = 4 AND activ = 1
+GO
+-- The dossiers received from a prosecutor's office.
+CREATE VIEW v_ProsecutorDossiers AS
+SELECT id, id_dosar, ProsecutorNumarNational, XmlContent, ProsecutorIDTransfer FROM ProsecutorDossiers
+GO
+-- Saves the result of a dossier's hearing. @data_pronuntare is day/month/year (NULL clears it;
+-- left out, as saving the minutes alone does, it stays). RETURN 1 when the dossier is not on
+-- the hearing.
+CREATE PROCEDURE Sedinta_Dosar_Salveaza
+    @id_dosar bigint,
+    @id_sedinta bigint,
+    @id_tipdecizie int,
+    @data_pronuntare varchar(10) = '',
+    @solutie_sumar varchar(max),
+    @minutes varchar(max)
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE Sedinta_Dosar
+    SET id_tipdecizie = NULLIF(@id_tipdecizie, 0), solutie_sumar = @solutie_sumar, minutes = @minutes,
+        data_pronuntare = CASE WHEN @data_pronuntare = '' THEN data_pronuntare ELSE CONVERT(datetime, @data_pronuntare, 103) END
+    WHERE id_dosar = @id_dosar AND id_sedinta = @id_sedinta
+    IF @@ROWCOUNT = 0 RETURN 1
+    RETURN 0
+END
+GO
+-- Adds (@id_document NULL) a document of a dossier's hearing, numbered in the register
+-- @RedactorID gives (Document_Adauga), or modifies one of the hearing's. Dates are
+-- day/month/year. RETURN 1 when the document is not the hearing's.
+CREATE PROCEDURE Sedinta_Dosar_Document_Salveaza
+    @id_document bigint,
+    @id_sedinta bigint,
+    @id_dosar bigint,
+    @id_tipdocument int,
+    @numar varchar(50),
+    @data_document varchar(10),
+    @data_redactare varchar(10),
+    @id_personal_redactare int,
+    @id_departament int,
+    @data_conceptei varchar(10),
+    @reasonForDelayedEditing varchar(max),
+    @RedactorID int,
+    @creator_id_personal int
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @data datetime, @redactare datetime, @conceptei datetime, @motiv nvarchar(500)
+    SET @data = CONVERT(datetime, @data_document, 103)
+    SET @redactare = CONVERT(datetime, @data_redactare, 103)
+    SET @conceptei = CONVERT(datetime, @data_conceptei, 103)
+    SET @motiv = @reasonForDelayedEditing
+    IF @id_document IS NULL
+    BEGIN
+        EXEC Document_Adauga @id_dosar = @id_dosar, @id_tipdocument = @id_tipdocument, @id_departament = @id_departament, @numar = @numar,
+            @data = @data, @genereaza_dosar = 0, @id_parte = NULL, @inchis = 0, @descriere = NULL, @data_redactare = @redactare,
+            @id_personal_redactare = @id_personal_redactare, @tip = 1, @numar_exemplare = NULL, @principal_penalty = NULL,
+            @complementary_penalty = NULL, @ComunicareaHotarari = NULL, @ConfirmareaInceperii = NULL, @data_conceptei = @conceptei,
+            @reasonForDelayedEditing = @motiv, @creator_id_personal = @creator_id_personal, @id_document = @id_document OUTPUT,
+            @redactorID = @RedactorID, @sedintaID = @id_sedinta
+        INSERT INTO Sedinta_Dosar_Document (id_sedinta, id_dosar, id_document) VALUES (@id_sedinta, @id_dosar, @id_document)
+        RETURN 0
+    END
+    IF NOT EXISTS (SELECT 1 FROM Sedinta_Dosar_Document WHERE id_document = @id_document AND id_sedinta = @id_sedinta AND id_dosar = @id_dosar)
+        RETURN 1
+    UPDATE Document
+    SET id_tipdocument = @id_tipdocument, data = @data, data_redactare = @redactare, id_personal_redactare = @id_personal_redactare,
+        data_conceptei = @conceptei, reasonForDelayedEditing = @motiv
+    WHERE id_document = @id_document
+    RETURN 0
+END
+GO

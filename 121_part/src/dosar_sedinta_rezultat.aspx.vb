@@ -53,6 +53,7 @@ Public Class DosarSedintaRezultat
     Protected WithEvents btn_modifica_minutes As Global.ECRIS.Court.Controls.CourtButton
     Protected WithEvents btn_tipareste As Global.ECRIS.Court.Controls.CourtButton
     Protected WithEvents CourtsGridView1 As EcrisControl.CourtsGridView
+    Protected WithEvents phDecizie As System.Web.UI.WebControls.PlaceHolder
 
 #End Region
 
@@ -191,6 +192,7 @@ Public Class DosarSedintaRezultat
 
         sql = New CSQL(Me)
         combo_decizie = New Combo_Tree(Me.Page)
+        phDecizie.SetRenderMethodDelegate(Sub(w, c) combo_decizie.Fill_Combo_Tree("id_tipdecizie", "v_N_TipDecizie", "id", "id_parinte", "nume", _pd.id_tipdecizie, "", 400, "", False))
         sql_temp = New CSQL(Me)
 
         c_nr_doc.Text = "Număr document"

@@ -1,4 +1,5 @@
 Imports System.Text.RegularExpressions
+Imports System.Net
 Imports Xunit
 
 ' The hearing pages (issue 11), run as a user does them over HTTP: a hearing's summary and
@@ -372,6 +373,71 @@ Public Class HearingsTests
         Finally
             Db.Exec("DELETE FROM Dosar_Obiect WHERE id_dosar = " & a(0) & " DELETE FROM Parte WHERE id_dosar IN (" & a(0) & ", " & b2 & ")")
             DropDossiers(1171, 1172)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub HearingResultSolutionMinutesAndDocumentsAreRecordedAndTheDocumentSentOn()
+        ' A civil dossier heard two days ago; a register numbers the civil first-instance decisions
+        ' of the department.
+        Dim ids As Long() = NewHearing(1180, 2)
+        Dim d As String = ids(0).ToString(), s As String = ids(1).ToString()
+        Db.Exec("INSERT INTO L_Redactors (name, departmentid) VALUES (N'Registru1180', 1) " &
+                "INSERT INTO RedactorXSolutionDocument (redactorid, tipdocumentid) SELECT id, 1 FROM L_Redactors WHERE name = N'Registru1180' " &
+                "INSERT INTO RedactorsJuridicalMatters (reactorid, id_tipcategoriecaz) SELECT id, 1 FROM L_Redactors WHERE name = N'Registru1180' " &
+                "INSERT INTO RedactorXStadiuProcesual (redactorid, tipstadiuprocesualid) SELECT id, 1 FROM L_Redactors WHERE name = N'Registru1180'")
+        Dim clerk As String = Db.Scalar("SELECT id_personal FROM Personal WHERE utilizator = 'grefier'").ToString()
+        Try
+            Dim b As Browser = LogIn("admin")
+            b.Get("dosar_sedinta_rezultat.aspx?id_dosar=" & d & "&id_sedinta=" & s)
+            ' No decision yet: no documents.
+            Assert.Matches("name=""[^""]*btn_adauga""[^>]*disabled", b.Html)
+            Dim f = Function(id As String) FieldName(b.Html, id)
+            Dim dateFields = Function(box As String, day As String) {f(box & "\$date_z"), day, f(box & "\$date_l"), "3", f(box & "\$date_a"), "2026"}
+            b.Post(f("btn_modifica"), "id_tipdecizie", "0")
+            Assert.Contains("Nu aţi specificat tipul deciziei.", b.Html)
+            b.Post(f("btn_modifica"), {"id_tipdecizie", "2", f("tbxInformatii"), "Admite acţiunea", f("tbxMinutes"), "Minuta 1180"}.Concat(dateFields("WcDateInput1", "5")).ToArray())
+            Assert.Contains("Rezultatul şedinţei de judecată a fost stabilit cu succes.", b.Html)
+            Dim result As String = "SELECT CAST(id_tipdecizie AS varchar) + '|' + CONVERT(varchar(10), data_pronuntare, 103) + '|' + solutie_sumar + '|' + minutes FROM Sedinta_Dosar WHERE id_sedinta = " & s
+            Assert.Equal("2|05/03/2026|Admite acţiunea|Minuta 1180", Db.Scalar(result))
+            ' The minutes alone: the pronouncement date stays.
+            b.Post(f("btn_modifica_minutes"), f("tbxMinutes"), "Minuta nouă")
+            Assert.Contains("Minuta a fost completată cu succes.", b.Html)
+            Assert.Equal("2|05/03/2026|Admite acţiunea|Minuta nouă", Db.Scalar(result))
+            ' A decision drafted by the clerk, numbered by the register.
+            b.Post(f("btn_adauga"), f("WcComboTipdocument\$DropDownList1"), "0")
+            Assert.Contains("Nu aţi specificat tipul documentului.", b.Html)
+            b.Post(f("btn_adauga"), {f("WcComboTipdocument\$DropDownList1"), "1", f("WcComboDactilograf\$DropDownList1"), clerk}.Concat(dateFields("WcDateInput3", "6")).ToArray())
+            Assert.Contains("Documentul a fost adăugat cu succes.", b.Html)
+            Dim doc As String = Db.Scalar("SELECT id_document FROM Sedinta_Dosar_Document WHERE id_sedinta = " & s).ToString()
+            Assert.Equal("1/2026|06/03/2026|" & clerk, Db.Scalar("SELECT numar + '|' + CONVERT(varchar(10), data, 103) + '|' + CAST(id_personal_redactare AS varchar) FROM Document WHERE id_document = " & doc))
+            Assert.Contains(">Hotărâre</a></td><td>1/2026</td><td>6/3/2026</td><td>Ionescu Maria</td>", b.Html.Replace(vbCrLf, "").Replace(vbLf, ""))
+            ' Loaded from the list, the decision gets its drafting date.
+            b.Get(WebUtility.HtmlDecode(Regex.Match(b.Html, "href=""(dosar_sedinta_rezultat\.aspx\?[^""]*id_document=" & doc & "[^""]*)""").Groups(1).Value))
+            b.Post(f("btn_adauga"), dateFields("WcDateInput2", "9"))
+            Assert.Contains("Documentul a fost modificat cu succes.", b.Html)
+            Assert.Equal("09/03/2026", Db.Scalar("SELECT CONVERT(varchar(10), data_redactare, 103) FROM Document WHERE id_document = " & doc))
+            ' Once its file is stored, it is sent to the prosecutor's office: a package in the
+            ' transfer log.
+            Db.Exec("UPDATE Document SET DocumentContent = 0x0102 WHERE id_document = " & doc)
+            b.Get("dosar_sedinta_rezultat.aspx?id_dosar=" & d & "&id_sedinta=" & s)
+            Dim before As Integer = CInt(Db.Scalar("SELECT COUNT(*) FROM WebTransactionLog WHERE DataIdentity = 'Court->Prosecutor:DocumentFromCourts'"))
+            b.Post(f("btnSend"), f("ddlParchet"), Regex.Match(b.Html, "ddlParchet""[^>]*>\s*<option value=""(\d+)"">Parchetul").Groups(1).Value)
+            Assert.Contains("Documentul a fost expediat.", b.Html)
+            Assert.Equal(before + 1, CInt(Db.Scalar("SELECT COUNT(*) FROM WebTransactionLog WHERE DataIdentity = 'Court->Prosecutor:DocumentFromCourts'")))
+            ' Only its typist may delete it; a conclusion typed by nobody, with no register for its
+            ' type, may be deleted by anyone with the right.
+            Assert.DoesNotContain("btnDelete", b.Html)
+            b.Post(f("btn_adauga"), {f("WcComboTipdocument\$DropDownList1"), "2", f("WcComboDactilograf\$DropDownList1"), "0"}.Concat(dateFields("WcDateInput3", "7")).ToArray())
+            Assert.Contains("Documentul a fost adăugat cu succes. ( Nu există redactor desemnat pentru acest document!)", b.Html)
+            b.Post(f("btnDelete"))
+            Assert.Contains("Ştergere efectuată.", b.Html)
+            Assert.Equal(doc, Db.Scalar("SELECT id_document FROM Document WHERE id_dosar = " & d).ToString())
+        Finally
+            Db.Exec("DELETE FROM Sedinta_Dosar_Document WHERE id_sedinta = " & s & " DELETE FROM RedactorXSolutionDocument WHERE redactorid IN (SELECT id FROM L_Redactors WHERE name = N'Registru1180') " &
+                    "DELETE FROM RedactorsJuridicalMatters WHERE reactorid IN (SELECT id FROM L_Redactors WHERE name = N'Registru1180') " &
+                    "DELETE FROM RedactorXStadiuProcesual WHERE redactorid IN (SELECT id FROM L_Redactors WHERE name = N'Registru1180') DELETE FROM L_Redactors WHERE name = N'Registru1180'")
+            DropDossiers(1180, 1180)
         End Try
     End Sub
 End Class
