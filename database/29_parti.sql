@@ -1,8 +1,9 @@
 -- Objects of a dossier's parties (pop_dosar_parti.aspx 012, the statistical form 009/010, the
 -- bulk import 110): the parties' roles that keep statistics, their addresses with the details, the
 -- statistical details of a party and its citizenships, the nomenclatures the form offers, the
--- search of parties by name, the procedures that save the details and import parties; and the
--- components (joined dossiers) of a dossier (dosar_componente.aspx 006).
+-- search of parties by name, the procedures that save the details and import parties (with the
+-- nomenclatures the import names); and the components (joined dossiers) of a dossier
+-- (dosar_componente.aspx 006).
 USE ecris_cdms_2007
 GO
 
@@ -317,6 +318,77 @@ AS
 BEGIN
     SET NOCOUNT ON
     DELETE FROM Dosar_Inclus WHERE id_dosar_inclus = @id_comp
+    RETURN 0
+END
+GO
+
+-- The bulk import of parties (bulkparte.aspx, 110) names a party's kind, country and county as
+-- the nomenclatures do: the kinds of party (1 natural person, 2 legal person), the countries
+-- ("Romania" asks for the county) and the counties.
+CREATE TABLE N_TipOrganizatieParte (id int NOT NULL PRIMARY KEY, nume nvarchar(100) NOT NULL, activ bit NOT NULL DEFAULT 1)
+GO
+CREATE VIEW v_N_TipOrganizatieParte AS SELECT id, nume, activ FROM N_TipOrganizatieParte
+GO
+INSERT INTO N_TipOrganizatieParte (id, nume) VALUES (1, N'Persoană fizică'), (2, N'Persoană juridică')
+GO
+CREATE VIEW v_N_Tara AS SELECT id, nume FROM N_Tara
+GO
+INSERT INTO N_Tara (id, nume) VALUES (1, N'Romania'), (2, N'Republica Moldova'), (3, N'Ungaria'), (4, N'Bulgaria'), (5, N'Serbia'),
+(6, N'Ucraina'), (7, N'Italia'), (8, N'Spania'), (9, N'Germania'), (10, N'Franţa'), (11, N'Austria'), (12, N'Marea Britanie')
+GO
+INSERT INTO N_Judet (id, nume, prefix) VALUES (1, N'Alba', 'AB'), (2, N'Arad', 'AR'), (3, N'Argeş', 'AG'), (4, N'Bacău', 'BC'),
+(5, N'Bihor', 'BH'), (6, N'Bistriţa-Năsăud', 'BN'), (7, N'Botoşani', 'BT'), (8, N'Braşov', 'BV'), (9, N'Brăila', 'BR'),
+(10, N'Bucureşti', 'B'), (11, N'Buzău', 'BZ'), (12, N'Caraş-Severin', 'CS'), (13, N'Călăraşi', 'CL'), (14, N'Cluj', 'CJ'),
+(15, N'Constanţa', 'CT'), (16, N'Covasna', 'CV'), (17, N'Dâmboviţa', 'DB'), (18, N'Dolj', 'DJ'), (19, N'Galaţi', 'GL'),
+(20, N'Giurgiu', 'GR'), (21, N'Gorj', 'GJ'), (22, N'Harghita', 'HR'), (23, N'Hunedoara', 'HD'), (24, N'Ialomiţa', 'IL'),
+(25, N'Iaşi', 'IS'), (26, N'Ilfov', 'IF'), (27, N'Maramureş', 'MM'), (28, N'Mehedinţi', 'MH'), (29, N'Mureş', 'MS'),
+(30, N'Neamţ', 'NT'), (31, N'Olt', 'OT'), (32, N'Prahova', 'PH'), (33, N'Satu Mare', 'SM'), (34, N'Sălaj', 'SJ'),
+(35, N'Sibiu', 'SB'), (36, N'Suceava', 'SV'), (37, N'Teleorman', 'TR'), (38, N'Timiş', 'TM'), (39, N'Tulcea', 'TL'),
+(40, N'Vaslui', 'VS'), (41, N'Vâlcea', 'VL'), (42, N'Vrancea', 'VN')
+GO
+-- One party of the import with its details and address, within the import's transaction
+-- (SqlClientParte.Insert): @firstName is the family name, @lastName the given name, @village the
+-- commune or sector; the party comes last in the dossier's order. RETURN 0.
+CREATE PROCEDURE BulkParteInsert
+    @id_dosar bigint,
+    @nume nvarchar(300),
+    @id_TipCalitateParte int = NULL,
+    @Id_tipclass_fond int = NULL,
+    @firstName nvarchar(100) = NULL,
+    @lastName nvarchar(100) = NULL,
+    @fatherinitial nvarchar(10) = NULL,
+    @TipParteId int = NULL,
+    @Completare_tipcalitateparte nvarchar(200) = NULL,
+    @este_domiciliu bit = NULL,
+    @emite_citatii bit = NULL,
+    @tip_adresa int = NULL,
+    @id_tara int = NULL,
+    @id_judet int = NULL,
+    @locality nvarchar(100) = NULL,
+    @village nvarchar(50) = NULL,
+    @zip nvarchar(20) = NULL,
+    @street nvarchar(200) = NULL,
+    @block nvarchar(20) = NULL,
+    @ap nvarchar(20) = NULL,
+    @no nvarchar(20) = NULL,
+    @stairs nvarchar(20) = NULL,
+    @floor nvarchar(20) = NULL,
+    @adresa nvarchar(500) = NULL
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @p bigint, @a bigint
+    INSERT INTO Parte (id_dosar, nume, id_tipcalitateparte, completare_tipcalitateparte, id_tipclass_fond, ordine, id_tiporganizatieparte)
+    SELECT @id_dosar, @nume, @id_TipCalitateParte, @Completare_tipcalitateparte, @Id_tipclass_fond, ISNULL(MAX(ordine), 0) + 1, @TipParteId
+    FROM Parte WHERE id_dosar = @id_dosar
+    SET @p = SCOPE_IDENTITY()
+    INSERT INTO Parte_Detalii (id_parte, pf_nume, pf_prenume, pf_initiala, id_tiporganizatieparte)
+    VALUES (@p, @firstName, @lastName, @fatherinitial, @TipParteId)
+    INSERT INTO Adresa (id_parte, adresa, este_domiciliu, se_emit_citatii, id_judet)
+    VALUES (@p, @adresa, ISNULL(@este_domiciliu, 0), ISNULL(@emite_citatii, 0), NULLIF(@id_judet, -1))
+    SET @a = SCOPE_IDENTITY()
+    INSERT INTO Adresa_Detalii (id_adresa, tip_adresa, id_tara, localitate, sector, cod_postal, strada, numar, bloc, scara, etaj, apartament)
+    VALUES (@a, ISNULL(@tip_adresa, 0), @id_tara, @locality, @village, @zip, @street, @no, @block, @stairs, @floor, @ap)
     RETURN 0
 END
 GO

@@ -207,7 +207,7 @@ Partial Public Class BulkParte
         Dim sbdup As New StringBuilder
         sbdup.Append("SELECT count(id_parte) ")
         sbdup.Append("FROM v_Parte ")
-        sbdup.AppendFormat("WHERE id_dosar={0} AND nume=@nume AND id_tipcalitateparte={1}", id_dosar, tipcalitateID)
+        sbdup.AppendFormat("WHERE id_dosar={0} AND nume=@nume AND id_tipcalitateparte={1}", _id_dosar, tipcalitateID)
         Return Convert.ToBoolean(Convert.ToInt32(SqlHelper.ExecuteScalar(ConnectionString, CommandType.Text, sbdup.ToString(), New SqlParameter("@nume", nume))))
 
     End Function
@@ -878,6 +878,9 @@ Partial Public Class BulkParte
         _errorFileContent = ""
         Dim oleConnection As OleDbConnection
         Try
+            ' Mono's System.Data has no OleDb: its OleDbConnection throws when made and again when the
+            ' collector finalizes it, which ends the server's process. Under Mono the import says so.
+            If Type.GetType("Mono.Runtime") IsNot Nothing Then Throw New NotSupportedException("Fişierul Excel nu poate fi citit: serverul nu are OleDb (Microsoft.Jet.OLEDB.4.0).")
             oleConnection = New OleDbConnection(ExcelConnection)
             oleConnection.Open()
 
@@ -917,7 +920,7 @@ Partial Public Class BulkParte
             'Divert to session
             Session.Item("errorFileContent") = _errorFileContent
         Catch ex As Exception
-            oleConnection.Close()
+            If oleConnection IsNot Nothing Then oleConnection.Close()
             My.Computer.FileSystem.DeleteFile(Server.MapPath("~/" + _uploadedFileName))
             divError.InnerHtml = HttpUtility.HtmlEncode(ex.Message)
             DisplayError()

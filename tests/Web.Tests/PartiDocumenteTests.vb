@@ -568,4 +568,37 @@ Public Class PartiDocumenteTests
         Assert.Contains("Nu aveţi permisiunea de a accesa această interfaţă", b.Html)
         Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Complet WHERE nume = N'Complet T9116'")))
     End Sub
+
+    <Fact>
+    Public Sub BulkImportOffersItsTemplateChecksTheFileAndSaysWhyItCannotReadIt()
+        ' bulkparte.aspx (110): the Excel template is downloaded (its two sheets); an import needs an
+        ' .xls file, and under Mono, which has no OleDb to read it, says so; the clerk may not import.
+        Dim d As Long = NewDossier(9116)
+        Try
+            Dim b As Browser = LogIn("admin")
+            b.Get("bulkparte.aspx?id_dosar=" & d)
+            Dim form As String = b.Html
+            b.PostBack("btnDownloadFile", "")
+            Assert.Equal("attachment; filename=ImportParti.xls", b.Headers("Content-Disposition"))
+            Assert.Equal({&HD0, &HCF, &H11, &HE0}, b.Bytes.Take(4).Select(Function(x) CInt(x)).ToArray())
+            Dim text As String = System.Text.Encoding.ASCII.GetString(b.Bytes)
+            Assert.Contains("parte fizica", text)
+            Assert.Contains("parte juridica", text)
+            b.Html = form
+            b.Post("btnImport")
+            Assert.Contains("Selectaţi fişierul.", b.Html)
+            b.Upload("btnImport", "fuImport", "parti.txt", System.Text.Encoding.UTF8.GetBytes("Nume"))
+            Assert.Contains("Formatul fişierului nu este valid.", b.Html)
+            b.Upload("btnImport", "fuImport", "parti.xls", {&HD0, &HCF, &H11, &HE0})
+            Assert.Contains("Fişierul Excel nu poate fi citit: serverul nu are OleDb (Microsoft.Jet.OLEDB.4.0).", b.Html)
+            Assert.DoesNotContain("btnErrorListHTML", b.Html)
+            Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Parte WHERE id_dosar = " & d)))
+            b = LogIn("grefier")
+            b.Get("bulkparte.aspx?id_dosar=" & d)
+            b.Upload("btnImport", "fuImport", "parti.xls", {&HD0, &HCF, &H11, &HE0})
+            Assert.Contains("Nu aveţi permisiunea de a accesa această interfaţă", b.Html)
+        Finally
+            Clean(9116)
+        End Try
+    End Sub
 End Class
