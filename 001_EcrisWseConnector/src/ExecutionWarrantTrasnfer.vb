@@ -578,9 +578,8 @@ Public Class ExecutionWarrantTrasnfer
         Dim LocalID As Long
         Dim ReturnValue As Integer = 1
 
-        ' The transfer row id is taken from the first row of the "RequestInfo" table in the
-        ' unpacked reply.
-        LocalID = CLng(BodyData.UnpackedDataSet.Tables("RequestInfo").Rows(0)("record_id"))
+        ' The transfer row id is the execution's, from the warrant table of the package sent.
+        LocalID = CLng(BodyData.UnpackedDataSet.Tables("WarrantData").Rows(0)("ExecutionID"))
 
         ReturnValue = UpdateWarrantOutgoingTransferStatus(LocalID, Utilities.GetNotificationStatusFromTransferMechanism(TransferMechanismStatus))
         Return ReturnValue

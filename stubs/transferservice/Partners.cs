@@ -4,7 +4,7 @@
 //                            a renewal of a request it holds is counted and dated (synchronous),
 //                            an execution's supervision request is registered and confirmed;
 //   the penitentiary         tells whether a prisoner of its register (detinuti.txt) is held and
-//                            where (synchronous);
+//                            where (synchronous), registers and confirms a prisoner's warrant;
 //   the prosecutor's office  a court's request for the file of one of its dossiers
 //                            (dosare_parchet.txt) gets the dossier, its parties and its indictment
 //                            (Dossier), or the reason it can't (Error).
@@ -27,7 +27,7 @@ namespace TransferService
         static readonly List<Tuple<string, string, string, DataSet, DateTime>> answers = new List<Tuple<string, string, string, DataSet, DateTime>>();
         // A probation service takes this long to write an evaluation report.
         static readonly TimeSpan ReportTime = TimeSpan.FromSeconds(10);
-        static int reports, transfers, supervisions;
+        static int reports, transfers, supervisions, warrants;
 
         public static bool Answers(string institution)
         {
@@ -51,6 +51,9 @@ namespace TransferService
                     return null;
                 case "Court->Probation:RenewEvaluationRequest:":
                     return Renewal((Guid)ds.Tables[0].Rows[0]["RequestGUID"]);
+                case "Court->EVDET:WarrantNotification:":
+                    Answer(meta, "EVDET->Court:WarrantConfirmation:", WarrantConfirmation(ds.Tables[0].Rows[0]));
+                    return null;
                 case "Court->EVDET:PrisonerInfo:":
                     return Prisoner(Convert.ToInt32(ds.Tables[0].Rows[0]["PrisonerID"]));
                 case "Court->Prosecutor:GetFisaDosar":
@@ -163,6 +166,22 @@ namespace TransferService
         {
             return File.ReadAllLines(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, file), Encoding.UTF8)
                 .Where(l => l.Length > 0 && l[0] != '#').Select(l => l.Split('\t'));
+        }
+
+        // The penitentiary registers the warrant of a prisoner it holds and confirms it (4, confirmed
+        // and processed) with its record's number.
+        static DataSet WarrantConfirmation(DataRow warrant)
+        {
+            int number;
+            lock (renewals) number = ++warrants;
+            var ds = new DataSet("dsWarrantConfirmation");
+            DataTable t = ds.Tables.Add("dtWarrantConfirmation");
+            t.Columns.Add("ExecutionId", typeof(long));
+            t.Columns.Add("N_Institution_PrisonId", typeof(int));
+            t.Columns.Add("NotificationStatus", typeof(int));
+            t.Columns.Add("PrisonerWarrantId", typeof(int));
+            t.Rows.Add(warrant["ExecutionID"], warrant["PenitentiaryId"], 4, number);
+            return ds;
         }
 
         // The penitentiary's register: PrisonerID, PrisonerStateId (1 held), PenitentiaryId.

@@ -27,6 +27,10 @@ Public Module TransferData
         Const dossiers As String = "(SELECT id_dosar FROM Dosar WHERE numar BETWEEN 1700 AND 1799)"
         Const executions As String = "(SELECT id_execution FROM Executions_Penal WHERE Dossier_ID IN " & dossiers & ")"
         Db.Exec("DELETE FROM Executions_Penal_Alerts WHERE ExecutionID IN " & executions & " " &
+                "DELETE FROM Document_Executions_Penal WHERE id_execution IN " & executions & " " &
+                "DELETE FROM Adresa_Detalii WHERE id_adresa IN (SELECT id_adresa FROM Adresa WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar IN " & dossiers & ")) " &
+                "DELETE FROM Adresa WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar IN " & dossiers & ") " &
+                "DELETE FROM Parte_Detalii WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar IN " & dossiers & ") " &
                 "DELETE FROM Executions_Penal_Actions WHERE ExecutionID IN " & executions & " " &
                 "DELETE FROM Executions_Penal_Transfers WHERE id_execution IN " & executions & " " &
                 "DELETE FROM Executions_Penal_Evdet_Transfer WHERE ID IN " & executions & " " &
@@ -104,6 +108,29 @@ Public Class ExecutionPackagesTests
         WaitFor("SELECT id FROM Executions_Penal_Transfers WHERE s_NotificationStatus = 4 AND id_execution = " & id)
         Assert.Equal("True|2|" & id & "|7", String.Join("|", Db.Table("SELECT IsIncoming, HigherCourtInstitution_ID, HigherCourt_Execution_ID, HigherCourtExecutionNumber " &
             "FROM Executions_Penal WHERE id_execution <> " & id & " AND Dossier_ID = " & id_dosar).Rows(0).ItemArray))
+    End Sub
+
+    ' The warrant of a prisoner the penitentiary holds (its register's 7001, at 1602): the court
+    ' checks him with the penitentiary (a synchronous call), sends the warrant, and the
+    ' penitentiary confirms it with its record.
+    <Fact>
+    Public Sub WarrantOfAPrisonerIsConfirmedByThePenitentiary()
+        Dim id_dosar As Long = Dossier(1751)
+        Dim id As Long = Execution(id_dosar, 8)
+        Db.Exec("UPDATE Executions_Penal SET DateOfStartOfExecution = '2024-04-10' WHERE id_execution = " & id)
+        Dim party As Long = CLng(Db.Scalar("SELECT id_parte FROM Parte WHERE id_dosar = " & id_dosar))
+        Dim warrant As Long = CLng(Db.Scalar(
+            "INSERT INTO Parte_Detalii (id_parte, pf_nume, pf_prenume, EvdetPrisonerId) VALUES (" & party & ", N'Popescu', N'Ion', 7001) " &
+            "INSERT INTO Adresa (id_parte, adresa) VALUES (" & party & ", N'Penitenciarul Exemplu') " &
+            "INSERT INTO Adresa_Detalii (id_adresa, tip_adresa, id_institutie_penitenciar) VALUES (SCOPE_IDENTITY(), 1, 1602) " &
+            "INSERT INTO Document (id_dosar, id_departament, id_tipdocument, numar, numar_full, data, id_parte) VALUES (" & id_dosar & ", 1, 6, '12', '12/2024', '2024-04-02', '|" & party & "|') " &
+            "DECLARE @d bigint SET @d = SCOPE_IDENTITY() " &
+            "INSERT INTO Document_Executions_Penal (id_execution, id_document) VALUES (" & id & ", @d) SELECT @d"))
+        Dim b As Browser = LogIn()
+        b.Get("Executions_Details_ncpp.aspx?id_execution=" & id)
+        b.Post(P & "TransferStatusWarrant$uxSendBTN", P & "uxEVDETInstitutionWarrantNotifDDL", "1602", P & "uxEVDETWarantDocumentList", CStr(warrant))
+        Dim record As Object = WaitFor("SELECT v_evdet_Record_ID FROM Executions_Penal_Evdet_Transfer WHERE s_NotificationStatus = 4 AND ID = " & id)
+        Assert.True(CInt(record) > 0)
     End Sub
 
     ' An action sent to the court of another execution (here a court of this installation): it is
@@ -261,6 +288,37 @@ Public Class DossierTransferTests
 
     Private Shared Sub Dosar(ByVal number As String)
         Db.Exec("INSERT INTO Dosar (numar, numar_national, data, id_departament, id_tipcategoriecaz, id_tipstadiuprocesual, creator) VALUES (1799, '" & number & "', GETDATE(), 1, 2, 1, 1)")
+    End Sub
+End Class
+
+' A dossier registered under the national number another court gave it (dosar_creare.aspx): the
+' court asks that court (a synchronous call) how many dossiers it made of the number.
+Public Class CreatedDossiersNumberTests
+    Implements IDisposable
+
+    Public Sub New()
+        CleanTransfers()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Db.Exec("DELETE FROM Dosar_Registru_Unic WHERE id_dosar IN (SELECT id_dosar FROM Dosar WHERE numar_national LIKE '1761/1601/2024%') " &
+                "DELETE FROM Dosar_Obiect WHERE id_dosar IN (SELECT id_dosar FROM Dosar WHERE numar_national LIKE '1761/1601/2024%') " &
+                "DELETE FROM Dosar_Inclus WHERE id_dosar IN (SELECT id_dosar FROM Dosar WHERE numar_national LIKE '1761/1601/2024%') " &
+                "DELETE FROM Document_Flux_Extern WHERE id_document IN (SELECT id_document FROM Document WHERE id_dosar IN (SELECT id_dosar FROM Dosar WHERE numar_national LIKE '1761/1601/2024%')) " &
+                "DELETE FROM Document WHERE id_dosar IN (SELECT id_dosar FROM Dosar WHERE numar_national LIKE '1761/1601/2024%') " &
+                "DELETE FROM Dosar WHERE numar_national LIKE '1761/1601/2024%'")
+        CleanTransfers()
+    End Sub
+
+    <Fact>
+    Public Sub DossierUnderTheNumberOfAnotherCourtNotesHowManyItMadeOfIt()
+        Dim b As Browser = LogIn()
+        b.Get("dosar_creare.aspx")
+        b.PostBack("id_tipcategoriecaz_cnt", "", "id_tipcategoriecaz_cnt", "1", "uiSecondaryObjectsList", Nothing)
+        b.Post("btnSalveaza", "actiune", "adauga", "id_stadiuprocesual", "2", "id_tipobiect_cnt", "1", "completare_obiect", "T17 apel", "uiSecondaryObjectsList", Nothing,
+               "id_tipdocument", "3", "tip_sursa", "0", "id_institutie_src", "1601", "nr_dosar_src", "1761/1601/2024", "genereaza_numar_unic", "2", "numar_unic_caz", "1761/1601/2024")
+        ' The court answered (none made by it: it is this installation, which holds the new one only).
+        Assert.Equal(0, CInt(Db.Scalar("SELECT CreatedDossiersNumber FROM Dosar WHERE numar_national = '1761/1601/2024'")))
     End Sub
 End Class
 
