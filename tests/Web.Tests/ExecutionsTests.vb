@@ -43,9 +43,10 @@ Public Module ExecutionsData
             "SELECT @id"))
     End Function
 
-    ' The packages put into the transfer log after the one numbered since.
+    ' The packages put into the transfer log after the one numbered since (not the confirmations
+    ' that earlier packages, delivered meanwhile, bring back).
     Public Function Packages(ByVal since As Long) As DataTable
-        Return Db.Table("SELECT DataIdentity, SourceIP, TargetIP FROM WebTransactionLog WHERE LogType = 'Output' AND id > " & since & " ORDER BY id")
+        Return Db.Table("SELECT DataIdentity, SourceIP, TargetIP FROM WebTransactionLog WHERE LogType = 'Output' AND DataIdentity NOT LIKE '%Confirmation:' AND id > " & since & " ORDER BY id")
     End Function
 
     Public Function LastPackage() As Long
