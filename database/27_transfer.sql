@@ -449,3 +449,28 @@ BEGIN
     RETURN 0
 END
 GO
+
+-- A solution another court sent about a dossier it had from this court (SolutionTransferObj's
+-- incoming handler): 0 once it is kept.
+CREATE PROCEDURE SolutionsFromOtherCourts_Insert
+    @source_dosar_id bigint = NULL,
+    @source_document_id bigint = NULL,
+    @source_numar_national varchar(25) = NULL,
+    @source_institute_id bigint = NULL,
+    @source_session_date smalldatetime = NULL,
+    @source_solution_type_id int = NULL,
+    @source_minutes varchar(max) = NULL,
+    @source_solution_document_number varchar(50) = NULL,
+    @source_procedural_stage_id int = NULL,
+    @d_dosar_id bigint = NULL,
+    @d_numar_national varchar(25) = NULL
+AS
+BEGIN
+    SET NOCOUNT ON
+    INSERT INTO SolutionsFromOtherCourts (source_dosar_id, source_document_id, source_numar_national, source_institute_id, source_session_date,
+        source_solution_type_id, source_minutes, source_solution_document_number, source_procedural_stage_id, d_dosar_id, d_numar_national)
+    VALUES (@source_dosar_id, @source_document_id, @source_numar_national, @source_institute_id, @source_session_date,
+        @source_solution_type_id, @source_minutes, @source_solution_document_number, @source_procedural_stage_id, @d_dosar_id, @d_numar_national)
+    RETURN 0
+END
+GO

@@ -40,6 +40,8 @@ Public Module TransferData
                 "DELETE FROM Executions_Penal_Objects WHERE Execution_ID IN " & executions & " " &
                 "DELETE FROM Executions_Penal WHERE id_execution IN " & executions & " " &
                 "DELETE FROM Sedinta_Dosar_Document WHERE id_dosar IN " & dossiers & " " &
+                "DELETE FROM SolutionsFromOtherCourts WHERE source_dosar_id IN " & dossiers & " " &
+                "DELETE FROM DocumentReopeningHistory WHERE id_document IN (SELECT id_document FROM Document WHERE id_dosar IN " & dossiers & ") " &
                 "DELETE FROM Document WHERE id_dosar IN " & dossiers & " " &
                 "DELETE FROM Sedinta WHERE id_sedinta IN (SELECT id_sedinta FROM Sedinta_Dosar WHERE id_dosar IN " & dossiers & ") " &
                 "DELETE FROM Sedinta_Dosar WHERE id_dosar IN " & dossiers & " " &
@@ -149,6 +151,36 @@ Public Class ExecutionPackagesTests
         b.Post(P & "TransferStatusControl1$uxSendBTN")
         WaitFor("SELECT id FROM Executions_Penal_Actions WHERE s_NotificationStatus = 7 AND ExecutionID = " & id)
         Assert.Equal("True|trimisă|1731/2/2024", String.Join("|", Db.Table("SELECT s_IsIncoming, Observations, Source_DossierNumber FROM Executions_Penal_Actions WHERE ExecutionID = " & target).Rows(0).ItemArray))
+    End Sub
+End Class
+
+' A solution closed from its document (dosar_documente.aspx, 074) goes to the courts the dossier
+' came through; the court it came from (one of this installation) keeps it among the solutions
+' from other courts, on its dossier of that number.
+Public Class SolutionNotificationTests
+    Implements IDisposable
+
+    Public Sub New()
+        CleanTransfers()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        CleanTransfers()
+    End Sub
+
+    <Fact>
+    Public Sub ClosedSolutionIsKeptByTheCourtTheDossierCameFrom()
+        Dim id_dosar As Long = Dossier(1761)
+        Dim doc As Long = CLng(Db.Scalar("SELECT id_document FROM Document WHERE id_dosar = " & id_dosar))
+        Db.Exec("UPDATE Document SET tip = 1 WHERE id_document = " & doc & " " &
+                "INSERT INTO Dosar_Circuit_Extern (id_dosar, id_institutie_sursa, data_intrare) VALUES (" & id_dosar & ", 1601, '2024-01-10')")
+        Dim b As Browser = LogIn()
+        b.Get("dosar_documente.aspx?id_dosar=" & id_dosar & "&id_document=" & doc)
+        b.Post(P & "btnEditDocument", P & "chkInchis", "on")
+        Assert.Contains("Documentul a fost modificat.", b.Html)
+        WaitFor("SELECT id FROM SolutionsFromOtherCourts WHERE source_document_id = " & doc)
+        Assert.Equal("1761/2/2024|" & id_dosar & "|1761/2/2024|2024-03-05", String.Join("|", Db.Table(
+            "SELECT source_numar_national, d_dosar_id, d_numar_national, CONVERT(varchar(10), source_session_date, 120) FROM SolutionsFromOtherCourts WHERE source_document_id = " & doc).Rows(0).ItemArray))
     End Sub
 End Class
 
