@@ -152,6 +152,27 @@ Public Class ExecutionPackagesTests
         WaitFor("SELECT id FROM Executions_Penal_Actions WHERE s_NotificationStatus = 7 AND ExecutionID = " & id)
         Assert.Equal("True|trimisă|1731/2/2024", String.Join("|", Db.Table("SELECT s_IsIncoming, Observations, Source_DossierNumber FROM Executions_Penal_Actions WHERE ExecutionID = " & target).Rows(0).ItemArray))
     End Sub
+
+    ' An action received on an execution whose person is held in a penitentiary (Executions_Actions.aspx,
+    ' 090) is sent on to that penitentiary, which receives it; the action notes when it was sent.
+    <Fact>
+    Public Sub ReceivedActionIsSentOnToThePenitentiaryHoldingThePerson()
+        Dim id_dosar As Long = Dossier(1733)
+        Dim id As Long = Execution(id_dosar, 6)
+        Dim since As Long = LastPackage()
+        Dim action As Long = CLng(Db.Scalar(
+            "INSERT INTO Adresa (id_parte, adresa) SELECT id_parte, N'Penitenciarul Exemplu' FROM Parte WHERE id_dosar = " & id_dosar & " " &
+            "INSERT INTO Adresa_Detalii (id_adresa, tip_adresa, id_institutie_penitenciar) VALUES (SCOPE_IDENTITY(), 1, 1602) " &
+            "DECLARE @a bigint EXEC Executions_Penal_Actions_Create_Incoming 1601, '45', '2024-04-02', '1733/2/2024', 6, " & id & ", 2, NULL, 6, NULL, NULL, NULL, NULL, NULL, " &
+            "NULL, NULL, NULL, NULL, NULL, NULL, N'intrerupere', 1601, 7, '77/1601/2024', 70, 1601, '2024-04-01', '9', 2, @a OUTPUT SELECT @a"))
+        Dim b As Browser = LogIn()
+        b.Get("Executions_Details_ncpp.aspx?id_execution=" & id)
+        b.Post(P & "uxButtonActionsIncomming")
+        b.PostBack(Regex.Match(b.Html, "__doPostBack\(&#39;([^&]*uxGridLink)&#39;").Groups(1).Value, "")
+        b.Post(P & "btnSendAction")
+        WaitFor("SELECT id FROM WebTransactionLog WHERE LogType = 'Output' AND Status = 1 AND DataIdentity = 'Court->EVDET:WarrantAction:' AND id > " & since)
+        Assert.False(Db.Scalar("SELECT EVDETTransferDate FROM Executions_Penal_Actions WHERE id = " & action) Is DBNull.Value)
+    End Sub
 End Class
 
 ' A solution closed from its document (dosar_documente.aspx, 074) goes to the courts the dossier
@@ -268,6 +289,19 @@ Public Class DossierTransferTests
         Assert.NotEqual("", button)
         b.Post(button)
         Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Dosar_Transfer WHERE id_dosar_transfer = " & id)))
+    End Sub
+
+    ' A prosecutor's office whose address does not answer: once the delivery gives up, the request
+    ' fails.
+    <Fact>
+    Public Sub RequestToAProsecutorsOfficeOutOfReachFails()
+        Db.Exec("INSERT INTO Institutie (id, nume, ECRIS_appserver, id_tipentitatejudiciara, curenta) VALUES (1702, N'Parchetul nelegat', '127.0.0.1:1', 1, 0)")
+        Try
+            Request("1702", "1798/P/2026")
+            Assert.Equal("Error in communication", WaitFor("SELECT mesaj FROM Dosar_Transfer WHERE stare = 2 AND numar_national = '1798/P/2026'"))
+        Finally
+            Db.Exec("DELETE FROM WebTransactionLog WHERE TargetIP = '127.0.0.1:1'")
+        End Try
     End Sub
 
     <Fact>
