@@ -46,7 +46,7 @@ Partial Public Class _controls_wcRaportExport
 
     Protected _usernameKey As String = "nume_user"
 
-    Protected _destinationURL As String = "Report_Export.aspx"
+    Protected _destinationURL As String = "export.aspx"
     Property reportGenerator() As String
         Get
             Return _destinationURL

@@ -3,7 +3,7 @@ Imports System.Web.UI
 Imports System.Web.UI.WebControls
 
 '----------------------------------------------------------------------------------
-Partial Class AdminRAPShow
+Partial Public Class AdminRAPShow
     Inherits PageBase
     Implements System.Web.SessionState.IRequiresSessionState
 

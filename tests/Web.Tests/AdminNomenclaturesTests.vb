@@ -110,7 +110,7 @@ Public Class AdminNomenclaturesTests
         Assert.Contains("""nume"",""id_locatie_intern""" & vbCrLf & """Registratură"",""1""", b.Get("export/export_sql_csv.aspx"))
         Assert.Contains("attachment; filename=export.csv", b.Headers("Content-Disposition"))
         Assert.Contains("<nume>Arhivă</nume>", b.Get("export/export_sql_xml.aspx"))
-        Assert.Contains("<th>nume</th><th>id_locatie_intern</th></tr><tr><td>Registratură</td><td>1</td>", b.Get("export/export_sql_html.aspx"))
+        Assert.Matches("<b>nume</b></td><td bgcolor=#d6dff7><b>id_locatie_intern</b></td></tr>\s*<tr>\s*<td class=""xlsText"">&nbsp;Registratură</td>\s*<td>&nbsp;1</td>", b.Get("export/export_sql_html.aspx"))
     End Sub
 
     <Fact>

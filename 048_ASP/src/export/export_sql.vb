@@ -3,9 +3,12 @@ Imports System.Data
 Imports Microsoft.ApplicationBlocks.Data
 
 ' The export pages the grids' export links open (CourtsGridView, CTable): export_sql_html.aspx,
-' export_sql_csv.aspx and export_sql_xml.aspx write the list the user last saw, whose query (or
-' DataSet) its page left in Session("dataSetExport"), as a table, CSV or XML. The query runs on the
-' connection string the link names by cs (CourtsGridView.ExportCustomCS), else on the courts database.
+' export_sql_csv.aspx, export_sql_xml.aspx, export_sql_xls.aspx and export_sql_doc.aspx write the
+' list the user last saw, whose query (or DataSet, as RAP_show.SetDataSetForExport leaves it) its
+' page left in Session("dataSetExport"): CSV and XML here, a table for the browser, Excel or Word
+' through the reports' own table (ReportsUtilities.DataSetToHtmlTable) and download
+' (Utilities.exportReport). The query runs on the connection string the link names by cs
+' (CourtsGridView.ExportCustomCS), else on the courts database.
 Public Class export_sql
     Inherits PageBase
 
@@ -22,8 +25,9 @@ Public Class export_sql
             Response.End()
         End If
         Dim t As DataTable = ds.Tables(0)
-        Dim format As String = IO.Path.GetFileNameWithoutExtension(Request.Path).ToLowerInvariant()
-        If format.EndsWith("_csv") Then
+        ' html, csv, xml, xls or doc, from the page's name.
+        Dim format As String = IO.Path.GetFileNameWithoutExtension(Request.Path).ToLowerInvariant().Substring("export_sql_".Length)
+        If format = "csv" Then
             Response.ContentType = "text/csv"
             Response.AddHeader("Content-Disposition", "attachment; filename=export.csv")
             Dim camp = Function(v As Object) """" & Convert.ToString(v).Replace("""", """""") & """"
@@ -31,22 +35,13 @@ Public Class export_sql
             For Each r As DataRow In t.Rows
                 Response.Write(String.Join(",", r.ItemArray.Select(camp)) & vbCrLf)
             Next
-        ElseIf format.EndsWith("_xml") Then
+        ElseIf format = "xml" Then
             Response.ContentType = "text/xml"
             Response.AddHeader("Content-Disposition", "attachment; filename=export.xml")
             ds.WriteXml(Response.Output)
         Else
-            Response.Write("<html><body><table border=""1""><tr>")
-            For Each c As DataColumn In t.Columns
-                Response.Write("<th>" & Server.HtmlEncode(c.ColumnName) & "</th>")
-            Next
-            For Each r As DataRow In t.Rows
-                Response.Write("</tr><tr>")
-                For Each v As Object In r.ItemArray
-                    Response.Write("<td>" & Server.HtmlEncode(Convert.ToString(v)) & "</td>")
-                Next
-            Next
-            Response.Write("</tr></table></body></html>")
+            ' The reports' output types: radioHTM, radioXLS, radioDOC.
+            Utilities.exportReport(Me, "radio" & Left(format, 3).ToUpperInvariant(), "export", ReportsUtilities.DataSetToHtmlTable(ds, "border=""1"""), CStr(Session("nume_user")), Nothing)
         End If
         Response.End()
     End Sub

@@ -1,0 +1,10 @@
+<%@ Page Language="C#" Inherits="AdminRAPParametrii" %>
+<%@ Register TagPrefix="uc" TagName="TopMenu" Src="~/controls/TopMenu.ascx" %>
+<html>
+<head runat="server"><title>Parametrii rapoartelor</title></head>
+<body>
+<form id="frmRaport" runat="server">
+<uc:TopMenu ID="TopMenu1" runat="server" SiteMapProviderName="AdminSiteMap" />
+</form>
+</body>
+</html>
