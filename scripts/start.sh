@@ -28,6 +28,8 @@ fi
 
 # .run/backup is the folder of the database backups (Backup.aspx, master config db_backup_location).
 mkdir -p "$RUN/backup"
+# The reports write their Word files here (and delete those older than ten minutes).
+mkdir -p "$SITE/Templates/Reports"
 [ -f "$SITE/bin/App.dll" ] || dotnet build Courts.slnx -nologo -v q || exit 1
 bash stubs/sqlserver/db.sh start || exit 1
 

@@ -26,7 +26,7 @@ Public Class ProsecutorFisa
         parameters(0).Value = _id_dosar
 
         Dim sqlText As String = "SELECT XmlContent FROM v_ProsecutorDossiers WHERE id_dosar = @id_dosar"
-        Dim str As String = SqlHelper.ExecuteScalar(ConnectionString, CommandType.Text, sqlText, parameters).ToString
+        Dim str As String = Convert.ToString(SqlHelper.ExecuteScalar(ConnectionString, CommandType.Text, sqlText, parameters))
         str = Utilities.GetHtmlDecodeString(str)
         divContent.InnerHtml = str
     End Sub

@@ -1,6 +1,6 @@
 Imports System.Text
 
-Partial Class rap_institutie
+Partial Public Class rap_institutie
     Inherits PageBase
     Implements System.Web.SessionState.IRequiresSessionState
 

@@ -249,11 +249,12 @@ Partial Public Class Rap_ExecutareIncheierilorPenalePronuntate
     ''' "|12|34|" gives the ids 12 and 34.
     ''' </summary>
     Protected Function GetNumelePenumele(ByVal id_dosar As Int64, ByVal id_parte As Object) As String
+        Field_NumelePrenumele = String.Empty
+        Field_Adresa = String.Empty
         If id_parte Is DBNull.Value Then Return String.Empty
 
         Dim str_arr() As String = CStr(id_parte).Split("|"c)
-        ' With fewer than three pieces there is no inner id, so the accumulated names are returned
-        ' unchanged.
+        ' With fewer than three pieces there is no inner id, so no name is returned.
         If str_arr.Length < 3 Then Return Field_NumelePrenumele
 
         Dim my_query As Text.StringBuilder
@@ -274,9 +275,9 @@ Partial Public Class Rap_ExecutareIncheierilorPenalePronuntate
             SqlHelper.FillDataset(ConnectionString, CommandType.Text, my_query.ToString, my_ds, New String() {}, New SqlClient.SqlParameter("@id_parte", str_arr(i)))
 
             If my_ds.Tables(0).Rows.Count > 0 Then
-                ' Names are appended to Field_NumelePrenumele, which is never cleared in this
-                ' function. Field_Adresa is overwritten on each match, so it holds only the last
-                ' address found.
+                ' Names are appended to Field_NumelePrenumele, cleared above for each row.
+                ' Field_Adresa is overwritten on each match, so it holds only the last address
+                ' found in the row.
                 Field_NumelePrenumele = Field_NumelePrenumele & delim & ReportsUtilities.FormatHelper(my_ds.Tables(0).Rows(0)("FullName"), "")
                 Field_Adresa = delim & ReportsUtilities.FormatHelper(my_ds.Tables(0).Rows(0)("adresa"), "")
 

@@ -552,6 +552,7 @@ Public Class RapPar13_REPEHP
         CH3 = String.Empty
         Dim attackPeriodStartType
 
+        If ds.Tables(0).Rows.Count = 0 Then Exit Sub
         attackPeriodStartType = ds.Tables(0).Rows(0)("AttackPeriodStartType")
         If attackPeriodStartType Is DBNull.Value Then
             CH1 = "Nu se comunică"
@@ -568,7 +569,7 @@ Public Class RapPar13_REPEHP
 
         '3. Se completeaza cu 1 in cazul in care exista data confirmarii intocmirii procesului verbal de comunicare, 
         '	iar in cazul in care exista data retrimiterii hotararii se completeaza cu 2
-        If CLng(attackPeriodStartType) = 1 Then
+        If CBool(attackPeriodStartType) Then
             DateTemp = ds.Tables(0).Rows(0)("DateOfConfirmationOfDesicionCommunication")
             If Not DateTemp Is DBNull.Value Then
                 CH3 = CDate(ds.Tables(0).Rows(0)("DateOfConfirmationOfDesicionCommunication")).ToString("dd/MM/yyyy")

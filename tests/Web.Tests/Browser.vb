@@ -104,7 +104,7 @@ Public Class Browser
             Dim body As New StringBuilder()
             For Each kv In form
                 For Each v As String In kv.Value.Split({Many}, StringSplitOptions.None)
-                    body.Append(If(body.Length = 0, "", "&")).Append(Uri.EscapeDataString(kv.Key)).Append("=").Append(Uri.EscapeDataString(v))
+                    body.Append(If(body.Length = 0, "", "&")).Append(Escape(kv.Key)).Append("=").Append(Escape(v))
                 Next
             Next
             Return Send(address, Encoding.UTF8.GetBytes(body.ToString()), "application/x-www-form-urlencoded")
@@ -124,6 +124,15 @@ Public Class Browser
         ms.Write(file.Item3, 0, file.Item3.Length)
         put(vbCrLf & "--" & boundary & "--" & vbCrLf)
         Return Send(address, ms.ToArray(), "multipart/form-data; boundary=" & boundary)
+    End Function
+
+    ' Uri.EscapeDataString refuses long texts (a large __VIEWSTATE): they are escaped in pieces.
+    Private Shared Function Escape(ByVal s As String) As String
+        Dim sb As New StringBuilder()
+        For i As Integer = 0 To s.Length - 1 Step 30000
+            sb.Append(Uri.EscapeDataString(s.Substring(i, Math.Min(30000, s.Length - i))))
+        Next
+        Return sb.ToString()
     End Function
 
     Private Shared Function Attr(ByVal tag As String, ByVal name As String) As String
