@@ -37,7 +37,7 @@ Public Class ComunicariTests
     End Function
 
     Private Shared Sub DropDossiers()
-        For Each folder As String In IO.Directory.GetDirectories(IO.Path.GetTempPath(), "i15ixridex*")
+        For Each folder As String In IO.Directory.GetDirectories(AppDomain.CurrentDomain.BaseDirectory, "i15ixridex*")
             IO.Directory.Delete(folder, True)
         Next
         Db.Exec("DELETE FROM Parte_Detalii WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar IN (SELECT id_dosar FROM Dosar WHERE numar BETWEEN 1500 AND 1599))")
@@ -356,7 +356,7 @@ Public Class ComunicariTests
 
     ' The folder where the communications' (tip 1) or the summons' (tip 0) files are kept.
     Private Shared Function Folder(ByVal tip As Integer) As Integer
-        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "i15ixridex" & tip)
+        Dim path As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "i15ixridex" & tip)
         IO.Directory.CreateDirectory(path)
         Return CInt(Db.Scalar("INSERT INTO L_Cale_Fisier (cale_fisier, tip) VALUES ('" & path & "', " & tip & ") SELECT SCOPE_IDENTITY()"))
     End Function
