@@ -145,7 +145,7 @@ Public Class dosar_istoric_mail
         sqlString += "WHERE id_dosar=" & CLng(id_dosar) & " and id_document = " & id_document
         If Not sDate.Is_null AndAlso sDate.IsValid Then
             ' Both sides count whole days from the zero date, so only the calendar day is compared
-            ' and the time of day is ignored. Style 104 reads the entered text as dd.mm.yyyy.
+            ' and the time of day is ignored. Style 104 reads ToStr's dd/mm/yyyy day first (any separator).
             sqlString += " AND datediff(d,data_creare,0) = datediff(d, convert(datetime, '" & sDate.ToStr & "', 104), 0)"
         End If
         Return sqlString

@@ -362,7 +362,8 @@ Public Class PartiDocumenteTests
             b.PostBack(P & "rblInterpret$0", "", P & "rblInterpret", "1")
             Assert.Contains("name=""" & P & "ddlLimba""", b.Html)
             Dim answers() As String = {P & "rblSex", "1", P & "rblMinor", "0", P & "rblAsistentaJuridica", "0", P & "rblJudecatAltaCauza", "0",
-                P & "rblJudecatCauzaCurenta", "1", P & "ddlOcupatieMandatory", "2", P & "ddlStudiiMandatory", "2", P & "ddlAntecedente", "1", P & "lbCetatenie", "109"}
+                P & "rblJudecatCauzaCurenta", "1", P & "ddlOcupatieMandatory", "2", P & "ddlStudiiMandatory", "2", P & "ddlAntecedente", "1", P & "lbCetatenie", "109",
+                P & "wcDataNasterii$date_z", "25", P & "wcDataNasterii$date_l", "12", P & "wcDataNasterii$date_a", "1980"}
             b.Post(P & "btnModifica", answers)
             Assert.Contains("Alegeţi limba.", b.Html)
             b.Post(P & "btnModifica", answers.Concat({P & "ddlLimba", "1"}).ToArray())
@@ -370,6 +371,7 @@ Public Class PartiDocumenteTests
             Dim r As DataRow = Db.Table("SELECT sex, judecat_in_arest, Interpret, Limba, Professions, StudiesId, id_tipantecedente, IsCompleted, Closed FROM Parte_Detalii WHERE id_parte = " & parte).Rows(0)
             Assert.Equal({"True", "True", "True", "1", "2", "2", "1", "True", "False"}, r.ItemArray.Select(Function(x) CStr(x)).ToArray())
             Assert.Equal(109, CInt(Db.Scalar("SELECT id_tipcetatenie FROM Parte_Cetatenie WHERE id_parte = " & parte)))
+            Assert.Equal(New Date(1980, 12, 25), CDate(Db.Scalar("SELECT data_nastere FROM Parte_Detalii WHERE id_parte = " & parte)))
             b.Get("pop_dosar_parti.aspx?id_dosar=" & d & "&ordine=1")
             Assert.Contains("images/green_doc.gif", b.Html)
         Finally
@@ -387,6 +389,7 @@ Public Class PartiDocumenteTests
             Dim reclamant As Long = NewParty(d, "Georgescu Vlad", 1, 1)
             Dim firma As Long = NewParty(d, "SC Exemplu SRL", 2, 2, clasa:=5, tip:=2)
             NewParty(d, "Martorescu Ion", 8, 1)
+            Db.Exec("UPDATE Parte_Detalii SET data_nastere = '1975-11-23' WHERE id_parte = " & reclamant)
             Dim b As Browser = LogIn("admin")
             b.Get("StatisticalParte.aspx?id_dosar=" & d)
             Assert.Contains(">Georgescu Vlad</a>", b.Html)
@@ -399,8 +402,8 @@ Public Class PartiDocumenteTests
             b.Get("StatisticalParte.aspx?id_dosar=" & d & "&id_parte=" & reclamant)
             b.Post(P & "btnModifica", P & "rblSex", "0", P & "rblMinor", "0", P & "rblAsistentaJuridica", "1", P & "rblInterpret", "0", P & "lbCetatenie", "2")
             Assert.Contains("Datele statistice ale părţii au fost salvate.", b.Html)
-            Dim r As DataRow = Db.Table("SELECT sex, AssistentaJuridicaDinOficiu, IsCompleted, Closed FROM Parte_Detalii WHERE id_parte = " & reclamant).Rows(0)
-            Assert.Equal({"False", "True", "True", "True"}, r.ItemArray.Select(Function(x) CStr(x)).ToArray())
+            Dim r As DataRow = Db.Table("SELECT sex, AssistentaJuridicaDinOficiu, IsCompleted, Closed, data_nastere FROM Parte_Detalii WHERE id_parte = " & reclamant).Rows(0)
+            Assert.Equal({"False", "True", "True", "True", CStr(New Date(1975, 11, 23))}, r.ItemArray.Select(Function(x) CStr(x)).ToArray())
             Assert.Equal(2, CInt(Db.Scalar("SELECT id_tipcetatenie FROM Parte_Cetatenie WHERE id_parte = " & reclamant)))
         Finally
             Clean(9112)
