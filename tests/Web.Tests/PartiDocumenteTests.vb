@@ -344,6 +344,27 @@ Public Class PartiDocumenteTests
     End Sub
 
     <Fact>
+    Public Sub PartiesOfASideArePagedAndTheListKeepsItsPage()
+        ' pop_dosar_parti.aspx (012): ten parties a page; the page chosen is kept for the side's
+        ' list when it is opened again.
+        Dim d As Long = NewDossier(9115)
+        Try
+            For i As Integer = 1 To 12
+                NewParty(d, "Parte" & i.ToString("00"), 1, 1)
+            Next
+            Dim b As Browser = LogIn("admin")
+            b.Get("pop_dosar_parti.aspx?id_dosar=" & d & "&ordine=1")
+            Assert.Equal(10, Regex.Matches(b.Html, "Parte\d\d").Count)
+            b.PostBack("CourtsGridView1", "Page$2")
+            Assert.Equal(2, Regex.Matches(b.Html, "Parte\d\d").Count)
+            b.Get("pop_dosar_parti.aspx?id_dosar=" & d & "&ordine=1")
+            Assert.Equal(2, Regex.Matches(b.Html, "Parte\d\d").Count)
+        Finally
+            Clean(9115)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub StatisticalFormOfAnAccusedIsCheckedAndSaved()
         ' dosar_parte_statistica.aspx (009), from the parties' list: an accused of a penal dossier
         ' must give every mandatory answer; asking for an interpreter asks for the language too;
