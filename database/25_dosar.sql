@@ -625,8 +625,8 @@ BEGIN
         + N'INSERT INTO ' + @BD_Archive + N'.dbo.Arhiva_Dosar_Inclus (id_dosar_inclus, id_dosar, numar, data, id_institutie) '
         + N'SELECT id_dosar_inclus, id_dosar, numar, data, id_institutie FROM Dosar_Inclus WHERE id_dosar = @id; '
         + N'INSERT INTO ' + @BD_Archive + N'.dbo.Arhiva_Document (id_document, id_dosar, id_tipdocument, numar, numar_full, data, genereaza_dosar, '
-        + N'id_institutie, denumire) SELECT d.id_document, d.id_dosar, d.id_tipdocument, d.numar, d.numar_full, d.data, d.genereaza_dosar, '
-        + N'f.id_institutie, f.denumire FROM Document d LEFT OUTER JOIN Document_Flux_Extern f ON f.id_document = d.id_document WHERE d.id_dosar = @id; '
+        + N'id_institutie, denumire, RedactorID, numar_int, numar_year) SELECT d.id_document, d.id_dosar, d.id_tipdocument, d.numar, d.numar_full, d.data, d.genereaza_dosar, '
+        + N'f.id_institutie, f.denumire, d.RedactorID, d.numar_int, d.numar_year FROM Document d LEFT OUTER JOIN Document_Flux_Extern f ON f.id_document = d.id_document WHERE d.id_dosar = @id; '
         + N'INSERT INTO ' + @BD_Archive + N'.dbo.Arhiva_Dosar_Associated (numar_national, ParentNumarNational, Identical) '
         + N'SELECT a.numar_national, a.ParentNumarNational, a.Identical FROM Dosar_Associated a INNER JOIN Dosar d ON d.numar_national = a.numar_national '
         + N'WHERE d.id_dosar = @id'
@@ -867,7 +867,10 @@ CREATE TABLE Arhiva_Document (
     data datetime NULL,
     genereaza_dosar bit NOT NULL DEFAULT 0,
     id_institutie int NULL,
-    denumire nvarchar(200) NULL
+    denumire nvarchar(200) NULL,
+    RedactorID int NULL,
+    numar_int int NULL,
+    numar_year int NULL
 )
 GO
 CREATE VIEW v_Arhiva_Document AS

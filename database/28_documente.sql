@@ -199,31 +199,34 @@ END
 GO
 
 -- The registers (redactors) of a department that number the documents of some types, of some
--- matters and procedural stages; Redactors_Counters holds the last number each gave in a year.
+-- matters and procedural stages; Redactors_Counters holds the last number each gave in a year,
+-- TheCounter the number a register proposes next (refreshed from the numbers given in the year).
 CREATE TABLE L_Redactors (
     id int IDENTITY(1,1) PRIMARY KEY,
     name nvarchar(100) NOT NULL,
     departmentid int NOT NULL,
-    activ bit NOT NULL DEFAULT 1
+    activ bit NOT NULL DEFAULT 1,
+    TheCounter int NOT NULL DEFAULT 1
 )
 GO
-CREATE VIEW v_L_Redactors AS SELECT id, name, departmentid, activ FROM L_Redactors
+CREATE VIEW v_L_Redactors AS SELECT id, name, departmentid, activ, TheCounter FROM L_Redactors
 GO
-CREATE TABLE RedactorXSolutionDocument (redactorid int NOT NULL, tipdocumentid int NOT NULL)
+CREATE TABLE RedactorXSolutionDocument (redactorid int NOT NULL, tipdocumentid int NOT NULL, id int IDENTITY(1,1) PRIMARY KEY)
 GO
-CREATE VIEW v_RedactorXSolutionDocument AS SELECT redactorid, tipdocumentid FROM RedactorXSolutionDocument
+CREATE VIEW v_RedactorXSolutionDocument AS SELECT id, redactorid, tipdocumentid FROM RedactorXSolutionDocument
 GO
-CREATE TABLE RedactorsJuridicalMatters (reactorid int NOT NULL, id_tipcategoriecaz int NOT NULL)
+CREATE TABLE RedactorsJuridicalMatters (reactorid int NOT NULL, id_tipcategoriecaz int NOT NULL, id int IDENTITY(1,1) PRIMARY KEY)
 GO
-CREATE VIEW v_RedactorsJuridicalMatters AS SELECT reactorid, id_tipcategoriecaz FROM RedactorsJuridicalMatters
+CREATE VIEW v_RedactorsJuridicalMatters AS SELECT id, reactorid, id_tipcategoriecaz FROM RedactorsJuridicalMatters
 GO
-CREATE TABLE RedactorXStadiuProcesual (redactorid int NOT NULL, tipstadiuprocesualid int NOT NULL)
+CREATE TABLE RedactorXStadiuProcesual (redactorid int NOT NULL, tipstadiuprocesualid int NOT NULL, id int IDENTITY(1,1) PRIMARY KEY)
 GO
-CREATE VIEW v_RedactorXStadiuProcesual AS SELECT redactorid, tipstadiuprocesualid FROM RedactorXStadiuProcesual
+CREATE VIEW v_RedactorXStadiuProcesual AS SELECT id, redactorid, tipstadiuprocesualid FROM RedactorXStadiuProcesual
 GO
 CREATE TABLE Redactors_Counters (RedactorID int NOT NULL, an int NOT NULL, numar int NOT NULL)
 GO
--- Sets each register's counter of @Year to the highest number its documents of that year hold.
+-- Sets each register's counter of @Year to the highest number its documents of that year hold,
+-- and the number it proposes next to the one after it.
 CREATE PROCEDURE Redactors_RefreshCounters
     @Year int,
     @iErrorCode int OUTPUT
@@ -233,6 +236,7 @@ BEGIN
     DELETE FROM Redactors_Counters WHERE an = @Year
     INSERT INTO Redactors_Counters (RedactorID, an, numar)
     SELECT RedactorID, @Year, MAX(numar_int) FROM Document WHERE RedactorID IS NOT NULL AND numar_year = @Year AND numar_int IS NOT NULL GROUP BY RedactorID
+    UPDATE L_Redactors SET TheCounter = c.numar + 1 FROM L_Redactors INNER JOIN Redactors_Counters c ON c.RedactorID = L_Redactors.id AND c.an = @Year
     SET @iErrorCode = @@ERROR
 END
 GO

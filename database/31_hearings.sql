@@ -7,9 +7,10 @@ GO
 -- The hearing list print (sedinta_lista_print2). A dossier's place on the list of its hearing.
 ALTER TABLE Sedinta_Dosar ADD ordine int NULL
 GO
--- The hearings of the dossiers (the earlier terms the list prints).
+-- The hearings of the dossiers (the earlier terms the list prints): the day, hour and panel.
 CREATE VIEW v_Sedinta_Dosar_Simplu AS
-SELECT sd.id_sedinta, sd.id_dosar, s.data, s.id_departament FROM Sedinta_Dosar sd INNER JOIN Sedinta s ON s.id_sedinta = sd.id_sedinta
+SELECT sd.id_sedinta, sd.id_dosar, s.data, s.id_departament, s.ora, s.id_complet, c.nume AS complet
+FROM Sedinta_Dosar sd INNER JOIN Sedinta s ON s.id_sedinta = sd.id_sedinta INNER JOIN Complet c ON c.id_complet = s.id_complet
 GO
 -- The dossiers on the list of a hearing: number, stage, object, matter (nume), whether a party
 -- is judged under arrest (arested), where the dossier stands on the list (ordine).

@@ -107,6 +107,7 @@ Partial Class rap_registru_warrants
     Dim dsReports As DataSet = getWarrantsDocuments(GetFilterString())
     dsReports.EnforceConstraints = True
     dsReports.Namespace = "EcrisRegistry"
+    total_count = dsReports.Tables(0).Rows.Count
 
     ' Integer division plus one. For example, 2500 rows give 3 pages.
     Me.lblNumberOfPages.Text = total_count \ PAGE_SIZE + 1
@@ -115,7 +116,7 @@ Partial Class rap_registru_warrants
     'nr_crt initial = nr_crt_curent - 1
     LIST_COUNTER = (current_page - 1) * PAGE_SIZE
 
-    Me.Repeater1.DataSource = dsReports
+    Me.Repeater1.DataSource = New PagedDataSource With {.DataSource = dsReports.Tables(0).DefaultView, .AllowPaging = True, .PageSize = PAGE_SIZE, .CurrentPageIndex = current_page - 1}
     Me.Repeater1.DataBind()
 
     Me.divBasic.Visible = False
@@ -196,19 +197,17 @@ Partial Class rap_registru_warrants
       Return
     End If
 
-    ' The selected value is the page number that GetRegistryDataSet fetches.
+    ' The selected value is the page number shown.
     current_page = Integer.Parse(Me.comboPages.SelectedValue)
 
-    Dim iCount As Integer = 0
-
-    Dim dsReports As DataSet = ReportsUtilities.GetRegistryDataSet(ConnectionString, RapPar_STORED_PROCEDURE, filterstring, current_page, CInt(PAGE_SIZE), total_count, iCount)
+    Dim dsReports As DataSet = getWarrantsDocuments(filterstring)
     dsReports.EnforceConstraints = True
     dsReports.Namespace = "EcrisRegistry"
 
     ' Same offset rule as the preview: page n starts numbering at (n - 1) * 1000 + 1.
     LIST_COUNTER = (current_page - 1) * PAGE_SIZE
 
-    Me.Repeater1.DataSource = dsReports
+    Me.Repeater1.DataSource = New PagedDataSource With {.DataSource = dsReports.Tables(0).DefaultView, .AllowPaging = True, .PageSize = PAGE_SIZE, .CurrentPageIndex = current_page - 1}
     Me.Repeater1.DataBind()
 
     Me.lblCurrentPage.Text = Me.comboPages.SelectedIndex + 1 & " [" & Me.comboPages.SelectedItem.Text & "]"
@@ -604,7 +603,7 @@ Partial Class rap_registru_warrants
     Dim ConnectionString As String = System.Configuration.ConfigurationManager.ConnectionStrings("ConnectionString").ConnectionString
     '---------------------
     Dim sSql As New System.Text.StringBuilder
-    sSql.Append("SELECT ")
+    sSql.Append("SELECT * FROM (SELECT ")
     sSql.Append(vbTab & "id_document, ")
     sSql.Append(vbTab & "v_Document.numar, numar_int, numar_year, ")
     ' A proposal is shown only for documents with a redactor and no assigned number; other rows
@@ -618,18 +617,19 @@ Partial Class rap_registru_warrants
     sSql.Append(vbTab & "0 as ordine, ")
     sSql.Append(vbTab & "0 as redactare_days, ")
     sSql.Append(vbTab & "0 as DaysToGo, ")
-    sSql.Append(vbTab & "v_L_Redactors.Name as RedactorName, numar_full ")
+    sSql.Append(vbTab & "v_L_Redactors.Name as RedactorName, numar_full, v_Document.id_tipdocument, id_tipstadiuprocesual, id_personal_redactare, ")
+    sSql.Append(vbTab & "v_Sedinta.id_complet, cast(NULL as datetime) as EndDate ")
     sSql.Append("FROM v_Document WITH (NOLOCK) ")
     sSql.Append("JOIN v_L_Redactors WITH (NOLOCK) on v_document.RedactorID = v_L_Redactors.ID ")
     sSql.Append("JOIN v_Dosar WITH (NOLOCK) on v_Dosar.id_dosar = v_Document.id_dosar ")
     sSql.Append("JOIN v_N_TipDocument WITH (NOLOCK) on v_Document.id_tipdocument = v_N_TipDocument.id ")
     sSql.Append("JOIN [dbo].fn_BL_GetWarrantDocumentTypes(NULL, 1) WT ON WT.id = v_Document.id_tipdocument ")
-    ' The filter is appended with AND to the ON clause of the last join. Because all joins are
-    ' inner joins, it limits rows just as a WHERE clause would.
+    sSql.Append("LEFT JOIN v_Sedinta WITH (NOLOCK) on v_Sedinta.id_sedinta = v_Document.SedintaID) W ")
+    ' The filter is a condition on the columns above, the constants among them included.
     If Not filterstring.Trim.Equals(String.Empty) Then
-      sSql.Append("AND " & filterstring & " ")
+      sSql.Append("WHERE " & filterstring & " ")
     End If
-    sSql.Append("ORDER BY v_Document.data DESC")
+    sSql.Append("ORDER BY data DESC")
 
 
     Dim ds As New DataSet

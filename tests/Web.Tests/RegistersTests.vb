@@ -1,0 +1,305 @@
+Imports System.Text.RegularExpressions
+Imports System.Net
+Imports Xunit
+
+' The registers exported to Word and the drafters that number documents (issue 18), run as a user
+' does them over HTTP. Each test makes its own dossiers (numbers 1800 to 1899 of this group) and
+' drafters (named "... 18nn") through the pages or the database, and removes what it made.
+Public Class RegistersTests
+
+    Private Shared Function LogIn(ByVal user As String, Optional ByVal page As String = "index.aspx") As Browser
+        Dim b As New Browser()
+        b.Get(page)
+        b.Post("btnLogin", "utilizator", user, "parola", user)
+        Return b
+    End Function
+
+    ' The name of the form field whose id ends in id (a control inside the master page or a grid).
+    Private Shared Function FieldName(ByVal html As String, ByVal id As String) As String
+        Return Regex.Match(html, "name=""([^""]*\$" & Regex.Escape(id) & ")""").Groups(1).Value
+    End Function
+
+    Private Shared Sub CleanDrafters(ByVal name As String)
+        Dim r As String = "(SELECT id FROM L_Redactors WHERE name LIKE N'" & name & "%')"
+        Db.Exec("DELETE FROM RedactorXSolutionDocument WHERE redactorid IN " & r & " DELETE FROM RedactorsJuridicalMatters WHERE reactorid IN " & r &
+                " DELETE FROM RedactorXStadiuProcesual WHERE redactorid IN " & r & " DELETE FROM L_Redactors WHERE id IN " & r)
+    End Sub
+
+    <Fact>
+    Public Sub DrafterIsAddedChosenModifiedAndDeleted()
+        ' The drafters' administration: a drafter of the civil department for judgments at first
+        ' instance, chosen in the list, moved to appeals under another name, then deleted.
+        Dim b As Browser = LogIn("admin", "admin/index.aspx")
+        Try
+            b.Get("admin/redactorAdmin.aspx")
+            b.Post("btnAdauga", "txtNume", "Redactor 1801", "WcComboDepartment$DropDownList1", "1", "lstMatter", "1", "lstStadiuProcesual", "1", "lstTipDocument", "1", "chkActiv", "on")
+            Assert.Contains("Adăugare efectuată.", b.Html)
+            Dim id As String = Db.Scalar("SELECT id FROM L_Redactors WHERE name = N'Redactor 1801' AND departmentid = 1").ToString()
+            Assert.Equal(1, CInt(Db.Scalar("SELECT COUNT(*) FROM RedactorXSolutionDocument WHERE redactorid = " & id & " AND tipdocumentid = 1")))
+            Assert.Matches("<td>" & id & "</td><td>\s*<a[^>]*>Redactor 1801</a></td><td>\s*<span[^>]*>1</span>", b.Html)
+            b.PostBack(Regex.Match(b.Html, "__doPostBack\(&#39;([^&]*NameLink)&#39;,&#39;&#39;\)"">Redactor 1801<").Groups(1).Value, "")
+            Assert.Contains("value=""Redactor 1801""", b.Html)
+            b.Post("btnModifica", "txtNume", "Redactor 1801 apel", "lstStadiuProcesual", "2")
+            Assert.Contains("Modificare efectuată.", b.Html)
+            Assert.Equal("Redactor 1801 apel", Db.Scalar("SELECT name FROM L_Redactors WHERE id = " & id))
+            Assert.Equal(2, CInt(Db.Scalar("SELECT tipstadiuprocesualid FROM RedactorXStadiuProcesual WHERE redactorid = " & id)))
+            b.PostBack(Regex.Match(b.Html, "__doPostBack\(&#39;([^&]*NameLink)&#39;,&#39;&#39;\)"">Redactor 1801 apel<").Groups(1).Value, "")
+            b.Post("btnSterge")
+            Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM L_Redactors WHERE id = " & id)))
+            Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM RedactorXStadiuProcesual WHERE redactorid = " & id)))
+            Assert.DoesNotContain("Redactor 1801", b.Html)
+        Finally
+            CleanDrafters("Redactor 1801")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DraftersAreSearchedShownAllAndExported()
+        ' Two drafters; the search by name and department finds one, "all" lists both and empties
+        ' the form; the list goes out as Word, Excel, XML and HTML files.
+        Dim r1 As Integer = CInt(Db.Scalar("INSERT INTO L_Redactors (name, departmentid) VALUES (N'Redactor 1802 civil', 1) SELECT SCOPE_IDENTITY()"))
+        Dim r2 As Integer = CInt(Db.Scalar("INSERT INTO L_Redactors (name, departmentid) VALUES (N'Redactor 1802 penal', 2) SELECT SCOPE_IDENTITY()"))
+        Db.Exec("INSERT INTO RedactorXSolutionDocument (redactorid, tipdocumentid) VALUES (" & r1 & ", 1), (" & r1 & ", 2), (" & r2 & ", 6) " &
+                "INSERT INTO RedactorXStadiuProcesual (redactorid, tipstadiuprocesualid) VALUES (" & r1 & ", 1), (" & r2 & ", 2)")
+        Try
+            Dim b As Browser = LogIn("admin", "admin/index.aspx")
+            b.Get("admin/redactorAdmin.aspx")
+            ' A list box with nothing chosen sends nothing.
+            Dim none() As String = {"lstMatter", Nothing, "lstStadiuProcesual", Nothing, "lstTipDocument", Nothing}
+            b.Post("btnCauta", none.Concat({"txtNume", "1802", "WcComboDepartment$DropDownList1", "2"}).ToArray())
+            Assert.Contains(">Redactor 1802 penal</a>", b.Html)
+            Assert.DoesNotContain(">Redactor 1802 civil</a>", b.Html)
+            b.Post("btnCauta", none.Concat({"txtNume", "1802", "WcComboDepartment$DropDownList1", "0", "lstTipDocument", "2"}).ToArray())
+            Assert.Contains(">Redactor 1802 civil</a>", b.Html)
+            Assert.DoesNotContain(">Redactor 1802 penal</a>", b.Html)
+            b.Post("btnShowAll", none)
+            Assert.Contains(">Redactor 1802 civil</a>", b.Html)
+            Assert.Contains(">Redactor 1802 penal</a>", b.Html)
+            Assert.Contains("name=""txtNume"" id=""txtNume"" />", b.Html)
+            ' The files of the list: each drafter with its stages and document types.
+            Dim doc As New Browser()
+            For Each link As String In {"hypDownloadDocument", "hypDownloadExcel", "hypDownloadXML"}
+                doc.Get(Regex.Match(b.Html, "id=""" & link & """ href=""([^""]+)""").Groups(1).Value.Replace("\", "/").TrimStart("/"c))
+                Assert.Equal(200, doc.Status)
+                If link = "hypDownloadXML" Then
+                    Assert.Contains("<Nume>Redactor 1802 civil</Nume>", doc.Html)
+                    Assert.Contains("<TipDocument>Hotărâre / Încheiere</TipDocument>", doc.Html)
+                Else
+                    Dim file As String = System.Text.Encoding.Default.GetString(doc.Bytes)
+                    Assert.Contains("<td>" & r1 & ".</td><td>Redactor 1802 civil</td><td>Fond</td><td>Hotărâre / Încheiere</td><td>Secţia I civilă</td><td>activ</td>", file)
+                    Assert.Contains("<td>Redactor 1802 penal</td><td>Apel</td><td>Mandat de executare a pedepsei</td><td>Secţia penală</td>", file)
+                End If
+            Next
+        Finally
+            CleanDrafters("Redactor 1802")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DrafterIsRefusedWhenIncompleteRepeatedNotPenalForWarrantsOrInUse()
+        Dim r As Integer = CInt(Db.Scalar("INSERT INTO L_Redactors (name, departmentid) VALUES (N'Redactor 1803', 1) SELECT SCOPE_IDENTITY()"))
+        Db.Exec("INSERT INTO RedactorXSolutionDocument (redactorid, tipdocumentid) VALUES (" & r & ", 1) INSERT INTO RedactorsJuridicalMatters (reactorid, id_tipcategoriecaz) VALUES (" & r & ", 1) " &
+                "INSERT INTO RedactorXStadiuProcesual (redactorid, tipstadiuprocesualid) VALUES (" & r & ", 1)")
+        Dim d As Long = 0
+        Try
+            Dim b As Browser = LogIn("admin", "admin/index.aspx")
+            b.Get("admin/redactorAdmin.aspx")
+            Dim form() As String = {"WcComboDepartment$DropDownList1", "1", "lstMatter", "1", "lstStadiuProcesual", "1", "lstTipDocument", "1", "chkActiv", "on"}
+            b.Post("btnAdauga", form.Concat({"txtNume", " "}).ToArray())
+            Assert.Contains("Numele redactorului este câmp obligatoriu.", b.Html)
+            b.Post("btnAdauga", form.Concat({"txtNume", "Redactor 1803 bis", "lstStadiuProcesual", Nothing}).ToArray())
+            Assert.Contains("Stadiu procesual este câmp obligatoriu.", b.Html)
+            ' Another drafter of the department already numbers civil judgments at first instance.
+            b.Post("btnAdauga", form.Concat({"txtNume", "Redactor 1803 bis"}).ToArray())
+            Assert.Contains("Un redactor cu aceiaşi parametri există deja!<br />Redactor nume: Redactor 1803<br />", b.Html)
+            ' A warrant needs the penal matter (the first matter's id, Utilities.GetPenalID) alone.
+            b.Post("btnAdauga", form.Concat({"txtNume", "Redactor 1803 bis", "lstMatter", "2", "lstTipDocument", "6"}).ToArray())
+            Assert.Contains("Pentru documentele de tip mandat selectaţi materia penală.", b.Html)
+            Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM L_Redactors WHERE name = N'Redactor 1803 bis'")))
+            ' A drafter that numbers a document stays.
+            d = CLng(Db.Scalar("INSERT INTO Dosar (numar, numar_national, data, id_departament, id_tipcategoriecaz, id_tipstadiuprocesual) VALUES (1803, '1803/2/2024', GETDATE(), 1, 1, 1) SELECT SCOPE_IDENTITY()"))
+            Db.Exec("INSERT INTO Document (id_dosar, id_tipdocument, data, RedactorID, numar_int, numar_year) VALUES (" & d & ", 1, GETDATE(), " & r & ", 1, 2024)")
+            b.Get("admin/redactorAdmin.aspx")
+            b.PostBack(Regex.Match(b.Html, "__doPostBack\(&#39;([^&]*NameLink)&#39;,&#39;&#39;\)"">Redactor 1803<").Groups(1).Value, "")
+            b.Post("btnSterge")
+            Assert.Contains("Redactorul nu poate fi şters deoarece are documente active.", b.Html)
+            Assert.Equal(1, CInt(Db.Scalar("SELECT COUNT(*) FROM L_Redactors WHERE id = " & r)))
+        Finally
+            Db.Exec("DELETE FROM Document WHERE id_dosar = " & d & " DELETE FROM Dosar WHERE id_dosar = " & d)
+            CleanDrafters("Redactor 1803")
+        End Try
+    End Sub
+
+    ' A dossier numbered numar/court/year of the department (civil, at first instance); its id.
+    Private Shared Function NewDossier(ByVal numar As Integer, Optional ByVal departament As Integer = 1, Optional ByVal data As String = "GETDATE()") As Long
+        Return CLng(Db.Scalar(
+            "INSERT INTO Dosar (numar, numar_national, data, data_initiala, id_departament, id_tipcategoriecaz, id_tipstadiuprocesual, id_tipobiectdosar, obiect, creator) " &
+            "SELECT " & numar & ", '" & numar & "/' + CAST(id AS varchar) + '/' + CAST(YEAR(GETDATE()) AS varchar), " & data & ", " & data & ", " & departament & ", 1, 1, 1, N'obiect " & numar & "', 1 " &
+            "FROM Institutie WHERE curenta = 1 SELECT SCOPE_IDENTITY()"))
+    End Function
+
+    ' A hearing of a new panel "C<numar>" of the department on the day; the panel's and the hearing's ids.
+    Private Shared Function NewHearing(ByVal numar As Integer, ByVal data As String, Optional ByVal departament As Integer = 1) As Long()
+        Dim c As Long = CLng(Db.Scalar("INSERT INTO Complet (nume, id_departament) VALUES (N'C" & numar & "', " & departament & ") SELECT SCOPE_IDENTITY()"))
+        Return {c, CLng(Db.Scalar("INSERT INTO Sedinta (data, id_complet, id_departament, ora) VALUES (" & data & ", " & c & ", " & departament & ", '09:00') SELECT SCOPE_IDENTITY()"))}
+    End Function
+
+    ' Everything a test made for dossiers numbered from..to and panels named C<from>..C<to>.
+    Private Shared Sub Clean(ByVal from As Integer, ByVal [to] As Integer)
+        Dim d As String = "(SELECT id_dosar FROM Dosar WHERE numar BETWEEN " & from & " AND " & [to] & ")"
+        Dim c As String = "(SELECT id_complet FROM Complet WHERE nume IN (" & String.Join(", ", Enumerable.Range(from, [to] - from + 1).Select(Function(n) "N'C" & n & "'")) & "))"
+        Db.Exec("DELETE FROM ecris_cdms_arhiva.dbo.Arhiva_Document WHERE id_dosar IN " & d & " DELETE FROM Sedinta_Dosar_Document WHERE id_dosar IN " & d & " DELETE FROM Document WHERE id_dosar IN " & d &
+                " DELETE FROM Adresa WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar IN " & d & ") DELETE FROM Parte WHERE id_dosar IN " & d &
+                " DELETE FROM Sedinta_Dosar WHERE id_dosar IN " & d & " DELETE FROM Dosar_Inclus WHERE id_dosar IN " & d &
+                " DELETE FROM Dosar_Circuit_Extern WHERE id_dosar IN " & d & " DELETE FROM Department_Movement WHERE id_dosar IN " & d &
+                " DELETE FROM Relatie WHERE id_sursa IN " & d & " DELETE FROM Dosar WHERE id_dosar IN " & d &
+                " DELETE FROM Sedinta WHERE id_complet IN " & c & " DELETE FROM Complet WHERE id_complet IN " & c)
+    End Sub
+
+    ' The downloaded Word file the preview's link names (a browser reads its "\" as "/").
+    Private Shared Function WordFile(ByVal html As String) As String
+        Dim doc As New Browser()
+        doc.Get(Regex.Match(html, "id=""[^""]*hypDownloadDocument"" href=""([^""]+)""").Groups(1).Value.Replace("\", "/").TrimStart("/"c))
+        Assert.Equal(200, doc.Status)
+        Return System.Text.Encoding.Default.GetString(doc.Bytes)
+    End Function
+
+    <Fact>
+    Public Sub DraftingRegisterProposesAndSavesTheFirstFreeNumberAndExportsToWord()
+        ' A judgment given today in a hearing of panel C1811, numbered by register "Redactor 1811",
+        ' which gave number 1 to another judgment this year and number 2 to one now archived.
+        Dim h As Long() = NewHearing(1811, "CONVERT(datetime, CONVERT(varchar(10), GETDATE(), 120), 120)")
+        Dim d As Long = NewDossier(1811)
+        Dim r As Integer = CInt(Db.Scalar("INSERT INTO L_Redactors (name, departmentid) VALUES (N'Redactor 1811', 1) SELECT SCOPE_IDENTITY()"))
+        Dim doc As Long = CLng(Db.Scalar("INSERT INTO Document (id_dosar, id_tipdocument, data, RedactorID, descriere) VALUES (" & d & ", 1, GETDATE(), " & r & ", N'admite acţiunea 1811') SELECT SCOPE_IDENTITY()"))
+        Db.Exec("INSERT INTO Sedinta_Dosar (id_sedinta, id_dosar, data_pronuntare) VALUES (" & h(1) & ", " & d & ", CONVERT(datetime, CONVERT(varchar(10), GETDATE(), 120), 120)) " &
+                "INSERT INTO Sedinta_Dosar_Document (id_sedinta, id_dosar, id_document) VALUES (" & h(1) & ", " & d & ", " & doc & ")")
+        Db.Exec("INSERT INTO Document (id_dosar, id_tipdocument, data, RedactorID, numar_int, numar_year) VALUES (" & d & ", 2, '20200101', " & r & ", 1, YEAR(GETDATE())) " &
+                "INSERT INTO ecris_cdms_arhiva.dbo.Arhiva_Document (id_document, id_dosar, id_tipdocument, data, RedactorID, numar_int, numar_year) VALUES (-1811, " & d & ", 1, GETDATE(), " & r & ", 2, YEAR(GETDATE()))")
+        Try
+            Dim b As Browser = LogIn("admin")
+            b.Get("rap_registru_redactare.aspx")
+            Dim today As String = Date.Today.ToString("dd/MM/yyyy")
+            Assert.Matches("<td>" & today & "</td><td>1811/2/\d+</td><td>&nbsp;</td><td>&nbsp;</td><td>&nbsp;</td><td>Redactor 1811</td><td>" & today & "</td><td>C1811</td><td>Fond</td><td>&nbsp;</td><td>admite acţiunea 1811</td><td>30</td>", b.Html)
+            ' The first number of the register free this year, in the live and in the archived dossiers.
+            Dim grid As String = Regex.Match(b.Html, "__doPostBack\(&#39;([^&]*CourtsGridView1)&#39;,&#39;EditButtonField\$0&#39;").Groups(1).Value
+            b.PostBack(grid, "EditButtonField$0")
+            Dim numar As String = FieldName(b.Html, "txbNumar")
+            Assert.Contains("value=""3"" name=""" & numar & """", b.Html)
+            Threading.Thread.Sleep(1100)
+            b.PostBack(grid, "SaveButtonField$0", numar, "1")
+            Assert.Contains("Numar: 1<br />Redactor: Redactor 1811<br />An: " & Date.Today.Year & "<br />e folosit deja.", b.Html)
+            Threading.Thread.Sleep(1100)
+            b.PostBack(grid, "SaveButtonField$0", numar, "3")
+            Assert.Contains("Modificarea numărului de hotarâre a fost salvată.", b.Html)
+            Assert.Equal("3/" & Date.Today.Year, Db.Scalar("SELECT numar_full FROM Document WHERE id_document = " & doc))
+            Assert.Matches("value=""3"" [^>]*/><span[^>]*>/" & Date.Today.Year & "</span>", b.Html)
+            ' The register for Word: the preview of the rows and the file it writes.
+            b.Post(FieldName(b.Html, "btnPreview"))
+            Assert.Matches("1\.</span></td>\s*<td>3/" & Date.Today.Year & "</td><td>1811/2/\d+</td><td>Hotărâre</td>\s*<td>" & Date.Today.ToString("dd.MM.yyyy") & "</td><td>C1811</td>", b.Html)
+            Dim word As String = WordFile(b.Html)
+            Assert.Contains("<td>3/" & Date.Today.Year & "</td>", word)
+            Assert.Contains("Registrul de evidenţă a redactării hotărârilor", word)
+            Assert.Contains("size:21cm 29.7cm; mso-page-orientation:portrait", word)
+            b.Post(FieldName(b.Html, "btnInapoi"))
+            Assert.Contains("value=""Previzualizare""", b.Html)
+        Finally
+            Db.Exec("DELETE FROM L_Redactors WHERE id = " & r)
+            Clean(1811, 1811)
+        End Try
+    End Sub
+
+    Private Const Thousand As String = "(VALUES (0),(1),(2),(3),(4),(5),(6),(7),(8),(9)) a(n) CROSS JOIN (VALUES (0),(1),(2),(3),(4),(5),(6),(7),(8),(9)) b(n) " &
+        "CROSS JOIN (VALUES (0),(1),(2),(3),(4),(5),(6),(7),(8),(9)) c(n)"
+
+    <Fact>
+    Public Sub WarrantsRegisterNumbersAWarrantAndExportsItsPages()
+        ' Two warrants of a penal dossier numbered by register "Redactor 1821": one holds number 1
+        ' of this year, the other none; the register proposes 2.
+        Dim d As Long = NewDossier(1821, 2)
+        Dim r As Integer = CInt(Db.Scalar("INSERT INTO L_Redactors (name, departmentid) VALUES (N'Redactor 1821', 2) SELECT SCOPE_IDENTITY()"))
+        Dim w As Long = CLng(Db.Scalar("INSERT INTO Document (id_dosar, id_tipdocument, data, RedactorID) VALUES (" & d & ", 6, '20250302', " & r & ") SELECT SCOPE_IDENTITY()"))
+        Db.Exec("INSERT INTO Document (id_dosar, id_tipdocument, data, RedactorID, numar_int, numar_year, numar) VALUES (" & d & ", 6, '20250301', " & r & ", 1, YEAR(GETDATE()), '1/' + CAST(YEAR(GETDATE()) AS varchar))")
+        Try
+            Dim b As Browser = LogIn("admin")
+            b.Get("rap_registru_warrants.aspx")
+            Dim grid As String = Regex.Match(b.Html, "__doPostBack\(&#39;([^&]*CourtsGridView1)&#39;,&#39;EditButtonField\$0&#39;").Groups(1).Value
+            Assert.Matches("1821/2/\d+</td><td>Mandat de executare a pedepsei</td><td>02/03/2025</td><td>Redactor 1821</td>", b.Html)
+            b.PostBack(grid, "EditButtonField$0")
+            Dim numar As String = FieldName(b.Html, "txbNumar")
+            Assert.Contains("value=""2"" name=""" & numar & """", b.Html)
+            Threading.Thread.Sleep(1100)
+            b.PostBack(grid, "SaveButtonField$0", numar, "1")
+            Assert.Contains("Numar:'1' Redactor:" & r & " Year:" & Date.Today.Year & " is already in use!", b.Html)
+            Threading.Thread.Sleep(1100)
+            b.PostBack(grid, "SaveButtonField$0", numar, "2")
+            Assert.Equal("2/" & Date.Today.Year, Db.Scalar("SELECT numar_full FROM Document WHERE id_document = " & w))
+            ' The preview counts the warrants it shows, in pages of a thousand, and each page
+            ' goes to Word: the thousand and first warrant is the second page's first.
+            Db.Exec("INSERT INTO Document (id_dosar, id_tipdocument, data, RedactorID) SELECT " & d & ", 6, DATEADD(day, -(a.n * 100 + b.n * 10 + c.n), '20250201'), " & r & " FROM " & Thousand)
+            b.Post(FieldName(b.Html, "btnPreview"))
+            Assert.Contains("<option selected=""selected"" value=""1"">1-1000</option>", b.Html)
+            Assert.Contains("<option value=""2"">1001-1002</option>", b.Html)
+            Assert.Matches("1\.</span></td>\s*<td>2/" & Date.Today.Year & "</td><td>1821/2/\d+</td><td>Mandat de executare a pedepsei</td>\s*<td>02.03.2025</td>", b.Html)
+            b.PostBack(FieldName(b.Html, "comboPages"), "", FieldName(b.Html, "comboPages"), "2")
+            Assert.Matches("1001\.</span></td>\s*<td>[^<]*</td><td>1821/2/\d+</td><td>Mandat de executare a pedepsei</td>\s*<td>" & New Date(2025, 2, 1).AddDays(-998).ToString("dd.MM.yyyy") & "</td>", b.Html)
+            Assert.Matches("1002\.</span>", b.Html)
+            Dim word As String = WordFile(b.Html)
+            Assert.Contains("GetRedactorsDocuments_(1001-1002).doc", b.Html)
+            Assert.Contains("Registrul de evidenţă a mandatelor", word)
+            Assert.Contains("1001.</span></td>", word)
+            Assert.DoesNotContain(">1000.</span>", word)
+        Finally
+            Db.Exec("DELETE FROM L_Redactors WHERE id = " & r)
+            Clean(1821, 1821)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DraftingRegisterFiltersTheSolutionsByTheirDraftingPeriod()
+        ' The legal period for drafting a civil judgment at first instance is 30 days. Solutions
+        ' pronounced 1 (in drafting), 28 (in drafting, 2 days left), 40 days ago (one drafted on time
+        ' 35 days ago, one late 2 days ago).
+        Dim d As Long = NewDossier(1831)
+        Dim ago As Func(Of Integer, String) = Function(n) "DATEADD(day, -" & n & ", CONVERT(datetime, CONVERT(varchar(10), GETDATE(), 120), 120))"
+        For Each s As String() In {({"1", "NULL", "1831-a"}), ({"28", "NULL", "1831-b"}), ({"40", ago(35), "1831-c"}), ({"40", ago(2), "1831-d"})}
+            Db.Exec("INSERT INTO Document (id_dosar, id_tipdocument, data, data_redactare, descriere) VALUES (" & d & ", 1, " & ago(CInt(s(0))) & ", " & s(1) & ", N'" & s(2) & "')")
+        Next
+        Try
+            Dim b As Browser = LogIn("admin")
+            b.Get("rap_registru_redactare.aspx")
+            Dim rbl As String = FieldName(b.Html, "rblSolutionEditingTimes")
+            Dim start As String = FieldName(b.Html, "WcDataStart$date_z").Replace("$date_z", "")
+            Dim noStart() As String = {start & "$date_z", "", start & "$date_l", "", start & "$date_a", ""}
+            Assert.DoesNotContain("diEditingDateFrom", b.Html)
+            ' The period of reference is asked for the drafted solutions only.
+            b.PostBack(Regex.Match(b.Html, "__doPostBack\(\\&#39;([^\\]*rblSolutionEditingTimes_1)").Groups(1).Value, "", noStart.Concat({rbl, "1"}).ToArray())
+            Assert.Contains("diEditingDateFrom", b.Html)
+            Dim from As String = FieldName(b.Html, "diEditingDateFrom$date_z").Replace("$date_z", "")
+            Dim [to] As String = FieldName(b.Html, "diEditingDateTo$date_z").Replace("$date_z", "")
+            b.Post(FieldName(b.Html, "btnFiltreaza"), noStart.Concat({rbl, "0"}).ToArray())
+            Assert.Contains("1831-a", b.Html)
+            Assert.Contains("1831-b", b.Html)
+            Assert.DoesNotContain("1831-c", b.Html)
+            b.Post(FieldName(b.Html, "btnFiltreaza"), noStart.Concat({rbl, "0", FieldName(b.Html, "chk3DaysExpiration"), "on"}).ToArray())
+            Assert.DoesNotContain("1831-a", b.Html)
+            Assert.Contains("1831-b", b.Html)
+            Dim before As Date = Date.Today.AddDays(-60)
+            Dim period() As String = {from & "$date_z", before.Day.ToString(), from & "$date_l", before.Month.ToString(), from & "$date_a", before.Year.ToString(),
+                                      [to] & "$date_z", Date.Today.Day.ToString(), [to] & "$date_l", Date.Today.Month.ToString(), [to] & "$date_a", Date.Today.Year.ToString()}
+            b.PostBack(Regex.Match(b.Html, "__doPostBack\(\\&#39;([^\\]*rblSolutionEditingTimes_1)").Groups(1).Value, "", noStart.Concat({rbl, "1", FieldName(b.Html, "chk3DaysExpiration"), Nothing}).ToArray())
+            b.Post(FieldName(b.Html, "btnFiltreaza"), noStart.Concat(period).Concat({rbl, "1"}).ToArray())
+            Assert.Contains("1831-c", b.Html)
+            Assert.DoesNotContain("1831-d", b.Html)
+            Assert.DoesNotContain("1831-b", b.Html)
+            b.Post(FieldName(b.Html, "btnFiltreaza"), noStart.Concat(period).Concat({rbl, "2"}).ToArray())
+            Assert.Contains("1831-d", b.Html)
+            Assert.DoesNotContain("1831-c", b.Html)
+            ' The period must be made of real dates.
+            b.Post(FieldName(b.Html, "btnFiltreaza"), noStart.Concat(period).Concat({rbl, "2", from & "$date_l", "13"}).ToArray())
+            Assert.Contains("Datele filtrului nu sunt specificate corect.", b.Html)
+        Finally
+            Clean(1831, 1831)
+        End Try
+    End Sub
+End Class
