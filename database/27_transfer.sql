@@ -474,3 +474,74 @@ BEGIN
     RETURN 0
 END
 GO
+
+-- The hearings' subpoenas sent to the penitentiaries and probation services, under the hearing's
+-- GUID, with what became of them; a document sent to a penitentiary goes with its prisoner's.
+CREATE TABLE SubpoenaTransfer (
+    id bigint IDENTITY(1,1) PRIMARY KEY,
+    SedintaGUID uniqueidentifier NOT NULL,
+    id_dosar bigint NOT NULL,
+    id_sedinta bigint NOT NULL,
+    id_parte bigint NOT NULL,
+    id_tipentitatejudiciara int NOT NULL,
+    TransferStatus int NOT NULL DEFAULT 0
+)
+GO
+CREATE VIEW v_SubpoenaTransfer AS
+SELECT SedintaGUID, id_dosar, id_sedinta, id_parte, id_tipentitatejudiciara, TransferStatus FROM SubpoenaTransfer
+GO
+
+-- The documents of a hearing sent to a penitentiary for a prisoner (InitiateDataTransfer's
+-- CourtEVDET_Attachment), under the subpoena's GUID when the prisoner had one, else pending.
+CREATE TABLE EVDETAttachment (
+    id bigint IDENTITY(1,1) PRIMARY KEY,
+    AttachmentGUID uniqueidentifier NOT NULL,
+    SedintaGUID uniqueidentifier NULL,
+    DocumentType int NOT NULL,
+    DataType int NOT NULL,
+    DocumentText nvarchar(max) NULL,
+    DocumentImage varbinary(max) NULL,
+    TransferStatus int NOT NULL DEFAULT 0,
+    TransferDate datetime NULL,
+    id_sedinta bigint NULL,
+    id_parte bigint NULL,
+    TargetInstitutieID bigint NULL
+)
+GO
+CREATE PROCEDURE EVDETAttachmentInsert
+    @DocumentType int,
+    @DataType int,
+    @DocumentText nvarchar(max) = NULL,
+    @DocumentImage varbinary(max) = NULL,
+    @SedintaGUID uniqueidentifier = NULL,
+    @AttachmentGUID uniqueidentifier,
+    @TransferStatus int = 0,
+    @TransferDate datetime = NULL,
+    @id_sedinta bigint = NULL,
+    @id_parte bigint = NULL,
+    @TargetInstitutieID bigint = NULL
+AS
+BEGIN
+    SET NOCOUNT ON
+    INSERT INTO EVDETAttachment (AttachmentGUID, SedintaGUID, DocumentType, DataType, DocumentText, DocumentImage, TransferStatus, TransferDate,
+        id_sedinta, id_parte, TargetInstitutieID)
+    VALUES (@AttachmentGUID, @SedintaGUID, @DocumentType, @DataType, @DocumentText, @DocumentImage, @TransferStatus, @TransferDate,
+        @id_sedinta, @id_parte, @TargetInstitutieID)
+    RETURN 0
+END
+GO
+CREATE VIEW v_EVDETAttachmentTransfer AS
+SELECT AttachmentGUID, SedintaGUID, DocumentType, DataType, TransferStatus, TransferDate, id_sedinta, id_parte, TargetInstitutieID FROM EVDETAttachment
+GO
+
+-- A party whose prisoner the penitentiary does not hold (any more) is no longer linked to him.
+CREATE PROCEDURE sp_UnmapParty
+    @id_parte bigint,
+    @EvdetPrisonerId int
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE Parte_Detalii SET EvdetPrisonerId = NULL WHERE id_parte = @id_parte AND EvdetPrisonerId = @EvdetPrisonerId
+    RETURN 0
+END
+GO

@@ -40,6 +40,7 @@ Public Module TransferData
                 "DELETE FROM Executions_Penal_Objects WHERE Execution_ID IN " & executions & " " &
                 "DELETE FROM Executions_Penal WHERE id_execution IN " & executions & " " &
                 "DELETE FROM Sedinta_Dosar_Document WHERE id_dosar IN " & dossiers & " " &
+                "DELETE FROM EVDETAttachment WHERE id_sedinta IN (SELECT id_sedinta FROM Sedinta_Dosar WHERE id_dosar IN " & dossiers & ") " &
                 "DELETE FROM SolutionsFromOtherCourts WHERE source_dosar_id IN " & dossiers & " " &
                 "DELETE FROM DocumentReopeningHistory WHERE id_document IN (SELECT id_document FROM Document WHERE id_dosar IN " & dossiers & ") " &
                 "DELETE FROM Document WHERE id_dosar IN " & dossiers & " " &
@@ -202,6 +203,64 @@ Public Class SolutionNotificationTests
         WaitFor("SELECT id FROM SolutionsFromOtherCourts WHERE source_document_id = " & doc)
         Assert.Equal("1761/2/2024|" & id_dosar & "|1761/2/2024|2024-03-05", String.Join("|", Db.Table(
             "SELECT source_numar_national, d_dosar_id, d_numar_national, CONVERT(varchar(10), source_session_date, 120) FROM SolutionsFromOtherCourts WHERE source_document_id = " & doc).Rows(0).ItemArray))
+    End Sub
+End Class
+
+' A hearing's decision sent for its party to the penitentiary holding him (dosar_sedinta_rezultat.aspx,
+' 121): the court checks the prisoner with the penitentiary (a synchronous call) and sends the
+' document, which the penitentiary receives.
+Public Class DocumentToThePenitentiaryTests
+    Implements IDisposable
+
+    Public Sub New()
+        CleanTransfers()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        CleanTransfers()
+    End Sub
+
+    ' The decision of dossier numar, its file stored, whose party is the prisoner numbered prisoner
+    ' in the penitentiary's register, with his address at that penitentiary (1602): the page opened
+    ' on the decision, the party chosen and the penitentiary asked for.
+    Private Shared Function Send(ByVal numar As Integer, ByVal prisoner As Integer, ByRef party As Long) As Browser
+        Dim id_dosar As Long = Dossier(numar)
+        party = CLng(Db.Scalar("SELECT id_parte FROM Parte WHERE id_dosar = " & id_dosar))
+        Db.Exec("UPDATE Document SET DocumentContent = 0x0102 WHERE id_dosar = " & id_dosar & " UPDATE Parte SET ordine = 1 WHERE id_parte = " & party & " " &
+                "INSERT INTO Parte_Detalii (id_parte, pf_nume, pf_prenume, EvdetPrisonerId, IsCompleted) VALUES (" & party & ", N'Popescu', N'Ion', " & prisoner & ", 1) " &
+                "INSERT INTO Adresa (id_parte, adresa) VALUES (" & party & ", N'Penitenciarul Exemplu') " &
+                "INSERT INTO Adresa_Detalii (id_adresa, tip_adresa, id_institutie_penitenciar) VALUES (SCOPE_IDENTITY(), 1, 1602)")
+        Dim row As DataRow = Db.Table("SELECT id_sedinta, id_document FROM Sedinta_Dosar_Document WHERE id_dosar = " & id_dosar).Rows(0)
+        Dim b As Browser = LogIn()
+        b.Get("dosar_sedinta_rezultat.aspx?id_dosar=" & id_dosar & "&id_sedinta=" & CStr(row(0)) & "&id_document=" & CStr(row(1)) & "&id_tipdocument=1")
+        Dim combo As String = Regex.Match(b.Html, "name=""([^""]*WcComboParte\$DropDownList1)""").Groups(1).Value
+        b.PostBack(combo, "", combo, CStr(party))
+        Assert.Contains("<option selected=""selected"" value=""1602"">", b.Html)
+        b.Post(Regex.Match(b.Html, "name=""([^""]*btn_SendDocToEVDET)""").Groups(1).Value)
+        Return b
+    End Function
+
+    <Fact>
+    Public Sub DecisionIsSentToThePenitentiaryHoldingThePrisoner()
+        Dim since As Long = LastPackage()
+        Dim party As Long
+        Dim b As Browser = Send(1771, 7001, party)
+        Assert.Contains("Documentul a fost expediat!", b.Html)
+        Assert.Equal("1602|2", String.Join("|", Db.Table("SELECT TargetInstitutieID, DATALENGTH(DocumentImage) FROM EVDETAttachment WHERE id_parte = " & party).Rows(0).ItemArray))
+        WaitFor("SELECT id FROM WebTransactionLog WHERE LogType = 'Output' AND Status = 1 AND DataIdentity = 'Court->EVDET:Attachment:' AND id > " & since)
+    End Sub
+
+    ' A prisoner the penitentiary has released: the party is no longer linked to him and nothing
+    ' is sent.
+    <Fact>
+    Public Sub DecisionForAReleasedPrisonerIsNotSentAndThePartyUnlinked()
+        Dim since As Long = LastPackage()
+        Dim party As Long
+        Dim b As Browser = Send(1772, 7002, party)
+        Assert.Contains("Persoana nu este asociată unui deţinut din sistemul penitenciarelor.", b.Html)
+        Assert.True(Db.Scalar("SELECT EvdetPrisonerId FROM Parte_Detalii WHERE id_parte = " & party) Is DBNull.Value)
+        Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM EVDETAttachment WHERE id_parte = " & party)))
+        Assert.Equal(0, Packages(since).Rows.Count)
     End Sub
 End Class
 
