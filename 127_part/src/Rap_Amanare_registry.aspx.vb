@@ -188,7 +188,7 @@ Public Class Rap_Amanare_Registry
 
         Me.current_page = Integer.Parse(Me.comboPages.SelectedValue)
         Dim readCount As Integer = 0
-        Dim ds As New DataSet
+        Dim ds As DataSet = GetDataSource(Me.ConnectionString, sFilter, current_page, PAGE_SIZE, total_count, readCount)
         ds.EnforceConstraints = True
         'Set Namespace property to avoid error during Serialization:
         ds.Namespace = "EcrisRegistry"

@@ -302,4 +302,44 @@ Public Class RegistersTests
             Clean(1831, 1831)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub PostponementsRegisterListsTheNumberedPostponementsInPagesAndExportsThem()
+        ' A penal execution (41) of dossier 1841 with the postponements of 2001 its register
+        ' numbered: number 1 suspends it for 6 months; a thousand more fill a second page.
+        Dim ex As Long = ExecutionsData.Execution(ExecutionsData.Dossier(1841), 41)
+        Db.Exec("INSERT INTO Executions_Penal_Actions (ExecutionID, N_ActionTypeID, SuspensionPeriod_Months, ActionDate, Observations, s_DateCreated, Amanare_registry_number, Amanare_Year) " &
+                "VALUES (" & ex & ", 1, 6, '20010105', N'amânare 1841', '20010103', 1, 2001) " &
+                "INSERT INTO Executions_Penal_Actions (ExecutionID, N_ActionTypeID, s_DateCreated, Amanare_registry_number, Amanare_Year) " &
+                "SELECT " & ex & ", 1, '20010104', 2 + a.n * 100 + b.n * 10 + c.n, 2001 FROM " & Thousand)
+        Try
+            Dim b As Browser = LogIn("admin")
+            b.Get("Rap_Amanare_registry.aspx")
+            Dim from As String = FieldName(b.Html, "WcDateFrom$date_z").Replace("$date_z", "")
+            Dim [to] As String = FieldName(b.Html, "WcDateTo$date_z").Replace("$date_z", "")
+            Dim period = Function(day As String) {from & "$date_z", day, from & "$date_l", "1", from & "$date_a", "2001", [to] & "$date_z", "4", [to] & "$date_l", "1", [to] & "$date_a", "2001"}
+            b.Post(FieldName(b.Html, "btnFiltreaza"), period("5"))
+            Assert.Contains("Data de început trebuie să fie înaintea datei de sfârşit.", b.Html)
+            b.Post(FieldName(b.Html, "btnFiltreaza"), period("3").Concat({FieldName(b.Html, "uxSortOrderList"), "ASC"}).ToArray())
+            Assert.Matches("<td><span[^>]*>1/2001</span></td><td>03.01.2001</td><td><span[^>]*>41/2024</span></td>\s*<td>1841/2/2024</td><td>[^<]*</td><td><span[^>]*>6 luni</span></td>\s*<td>05.01.2001</td>", b.Html)
+            Assert.Contains("<option value=""2"">1001-1001</option>", b.Html)
+            ' The second page holds the thousand and first postponement, and its Word file too.
+            b.PostBack(FieldName(b.Html, "comboPages"), "", FieldName(b.Html, "comboPages"), "2")
+            Assert.Matches("<td><span[^>]*>1001/2001</span></td>", b.Html)
+            Assert.DoesNotContain(">1/2001<", b.Html)
+            Dim word As String = WordFile(b.Html)
+            Assert.Contains("AMANARE_(1001-1001).doc", b.Html)
+            Assert.Contains("Registrul de amânare a executărilor", word)
+            Assert.Matches(">1001/2001</span>", word)
+            Assert.Contains("size:29.7cm 21cm; mso-page-orientation:landscape", word)
+            b.Post(FieldName(b.Html, "btnInapoi"))
+            Assert.Contains("value=""Previzualizare""", b.Html)
+        Finally
+            Dim hearing As Object = Db.Scalar("SELECT id_sedinta FROM Sedinta_Dosar WHERE id_dosar IN (SELECT id_dosar FROM Dosar WHERE numar = 1841)")
+            Db.Exec("DELETE FROM Executions_Penal_Actions WHERE ExecutionID = " & ex & " DELETE FROM Executions_Penal_Objects WHERE Execution_ID = " & ex &
+                    " DELETE FROM Executions_Penal WHERE id_execution = " & ex)
+            Clean(1841, 1841)
+            Db.Exec("DELETE FROM Sedinta WHERE id_sedinta = " & hearing.ToString())
+        End Try
+    End Sub
 End Class
