@@ -342,4 +342,65 @@ Public Class RegistersTests
             Db.Exec("DELETE FROM Sedinta WHERE id_sedinta = " & hearing.ToString())
         End Try
     End Sub
+
+    ' The postback target of a link button (its id ends in id).
+    Private Shared Function LinkTarget(ByVal html As String, ByVal id As String) As String
+        Return Regex.Match(html, "__doPostBack\(&#39;([^&]*\$" & Regex.Escape(id) & ")&#39;").Groups(1).Value
+    End Function
+
+    ' Dossier numar registered on the day (civil department) with a plaintiff and the defendant of
+    ' its name and address, heard by panel C<numar> on hearing, where a judgment (its number numar)
+    ' closed it; the dossier's id.
+    Private Shared Function HeardDossier(ByVal numar As Integer, ByVal registered As String, ByVal hearing As String) As Long
+        Dim d As Long = NewDossier(numar, 1, registered)
+        Dim h As Long() = NewHearing(numar, hearing)
+        Db.Exec("INSERT INTO Parte (id_dosar, nume, id_tipcalitateparte, ordine) VALUES (" & d & ", N'Ionescu " & numar & "', 1, 1), (" & d & ", N'Popa " & numar & "', 2, 2) " &
+                "INSERT INTO Adresa (id_parte, adresa, este_domiciliu) SELECT id_parte, N'Str. Lungă " & numar & "', 1 FROM Parte WHERE id_dosar = " & d & " AND id_tipcalitateparte = 1 " &
+                "INSERT INTO Sedinta_Dosar (id_sedinta, id_dosar, solutie_sumar) VALUES (" & h(1) & ", " & d & ", N'admite " & numar & "') " &
+                "INSERT INTO Document (id_dosar, id_tipdocument, data, numar, numar_full) VALUES (" & d & ", 1, " & hearing & ", '" & numar & "', '" & numar & "/2001')")
+        Return d
+    End Function
+
+    ' The period fields of the two date inputs from..to (day, month, year each).
+    Private Shared Function DateFields(ByVal html As String, ByVal from As Date, ByVal [to] As Date) As String()
+        Dim f As String = FieldName(html, "WcDateFrom$date_z").Replace("$date_z", ""), t As String = FieldName(html, "WcDateTo$date_z").Replace("$date_z", "")
+        Return {f & "$date_z", from.Day.ToString(), f & "$date_l", from.Month.ToString(), f & "$date_a", from.Year.ToString(),
+                t & "$date_z", [to].Day.ToString(), t & "$date_l", [to].Month.ToString(), t & "$date_a", [to].Year.ToString()}
+    End Function
+
+    ' The Word file the preview's link button writes and sends.
+    Private Shared Function WordFileOfLink(ByVal b As Browser) As String
+        b.PostBack(LinkTarget(b.Html, "hypDownloadDocument"), "")
+        Assert.Equal(200, b.Status)
+        Return System.Text.Encoding.Default.GetString(b.Bytes)
+    End Function
+
+    <Fact>
+    Public Sub GeneralRegisterListsTheDossiersOfThePeriodAndDepartmentAndExportsThem()
+        ' Dossier 1851, registered on 5 February 2001, came from a court and went out on appeal.
+        Dim d As Long = HeardDossier(1851, "'20010205'", "'20010301'")
+        Dim court As String = Db.Scalar("SELECT TOP 1 nume FROM v_N_Institutie_InstantaParchetOrganCercetare ORDER BY id").ToString()
+        Db.Exec("INSERT INTO Dosar_Circuit_Extern (id_dosar, id_institutie_sursa, data_intrare) SELECT TOP 1 " & d & ", id, '20010204' FROM v_N_Institutie_InstantaParchetOrganCercetare ORDER BY id " &
+                "INSERT INTO Dosar_Circuit_Extern (id_dosar, id_institutie_sursa, id_cale_atac, motiv, data_iesire) SELECT TOP 1 " & d & ", id, 2, N'Popa 1851', '20010320' FROM v_N_Institutie_InstantaParchetOrganCercetare ORDER BY id")
+        Try
+            Dim b As Browser = LogIn("admin")
+            b.Get("rap_registru_intern.aspx")
+            Dim period() As String = DateFields(b.Html, New Date(2001, 2, 5), New Date(2001, 2, 5))
+            b.Post(FieldName(b.Html, "btnFiltreaza"), period.Concat({FieldName(b.Html, "lstDepartment"), Nothing}).ToArray())
+            Assert.Contains("Specificaţi departamentul", b.Html)
+            b.Post(FieldName(b.Html, "btnFiltreaza"), period.Concat({FieldName(b.Html, "lstDepartment"), "1"}).ToArray())
+            Assert.Matches("1\.</span>.*</td>\s*<td>1851/\d+/\d+</td><td>05.02.2001</td>", b.Html)
+            Assert.Contains("- " & court & "</td>", b.Html)
+            Assert.Matches("1\.</span> Ionescu 1851 \(Reclamant\) Str. Lungă 1851<br />", b.Html)
+            Assert.Contains("01.03.2001 C1851 ORA 09:00<br />", b.Html)
+            Assert.Matches("1\.</span> Hotărâre 1851 01.03.2001<br />", b.Html)
+            Assert.Contains("- Apel<br /><br />- Popa 1851<br /><br />- 20/03/2001", b.Html)
+            Dim word As String = WordFileOfLink(b)
+            Assert.Contains("Registrul general", word)
+            Assert.Contains("01.03.2001 C1851 ORA 09:00", word)
+            Assert.Contains("size:21cm 29.7cm; mso-page-orientation:portrait", word)
+        Finally
+            Clean(1851, 1851)
+        End Try
+    End Sub
 End Class
