@@ -403,4 +403,32 @@ Public Class RegistersTests
             Clean(1851, 1851)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub InformationRegisterListsTheDossiersWithTheirHearingsCircuitsAndRelationsAndExportsThem()
+        ' Dossier 1852 with six plaintiffs (the sixth is shown as "and other parties"), heard and
+        ' closed by judgment 1852, moved to the penal department, related to another dossier.
+        Dim d As Long = HeardDossier(1852, "'20010206'", "'20010302'")
+        Db.Exec("INSERT INTO Parte (id_dosar, nume, id_tipcalitateparte) VALUES (" & d & ", N'Ionescu 1852 b', 1), (" & d & ", N'Ionescu 1852 c', 1), (" & d & ", N'Ionescu 1852 d', 1), " &
+                "(" & d & ", N'Ionescu 1852 e', 1), (" & d & ", N'Ionescu 1852 f', 1) " &
+                "INSERT INTO Department_Movement (id_dosar, numar_national, id_departament_sursa, id_departament_destinatie, id_institutie, data, id_personal) " &
+                "SELECT id_dosar, numar_national, 1, 2, 1, '20010310', 1 FROM Dosar WHERE id_dosar = " & d & " " &
+                "INSERT INTO Relatie (id_sursa, numar_sursa, tip_sursa, numar_destinatie, tip_destinatie, tiprelatie) VALUES (" & d & ", '1852', 1, '99/1852/2000', 1, N'conexat')")
+        Try
+            Dim b As Browser = LogIn("admin")
+            b.Get("rap_registru_informativ.aspx")
+            b.Post(FieldName(b.Html, "btnFiltreaza"), DateFields(b.Html, New Date(2001, 2, 6), New Date(2001, 2, 6)).Concat({FieldName(b.Html, "lstDepartment"), "1"}).ToArray())
+            Assert.Matches("1\.</span>.*</td>\s*<td>1852/\d+/\d+</td><td>06.02.2001</td>", b.Html)
+            Assert.Contains("Ionescu 1852 (Reclamant)<br />Ionescu 1852 b (Reclamant)<br />Ionescu 1852 c (Reclamant)<br />Ionescu 1852 d (Reclamant)<br />Ionescu 1852 e (Reclamant)<br />şi alte părţi (Reclamant)<br />Popa 1852 (Pârât)<br />", b.Html)
+            Assert.Contains("02.03.2001 C1852 admite 1852<br />", b.Html)
+            Assert.Contains("1852/2001 / 02.03.2001<br />", b.Html)
+            Assert.Contains("- ieşit de la Secţia I civilă către Secţia penală în 10.03.2001", b.Html)
+            Assert.Contains("conexat 99/1852/2000<br />", b.Html)
+            Dim word As String = WordFileOfLink(b)
+            Assert.Contains("Registrul informativ", word)
+            Assert.Contains("conexat 99/1852/2000", word)
+        Finally
+            Clean(1852, 1852)
+        End Try
+    End Sub
 End Class
