@@ -431,4 +431,34 @@ Public Class RegistersTests
             Clean(1852, 1852)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub AlphabeticalIndexListsThePartiesOfALetterOrNameByNameAndExportsThem()
+        ' Parties of dossiers 1861 and 1862 of the department; dossier 1863 is confidential.
+        Dim d1 As Long = NewDossier(1861, 1, "'20010207'"), d2 As Long = NewDossier(1862, 1, "'20010208'"), d3 As Long = NewDossier(1863, 1, "'20010208'")
+        Db.Exec("UPDATE Dosar SET confidential = 1 WHERE id_dosar = " & d3 & " " &
+                "INSERT INTO Parte (id_dosar, nume, id_tipcalitateparte) VALUES (" & d1 & ", N'Zamfir 1861', 1), (" & d2 & ", N'Barbu 1861', 2), (" & d2 & ", N'Avram 1861', 1), (" & d3 & ", N'Albu 1861', 1)")
+        Try
+            Dim b As Browser = LogIn("admin")
+            b.Get("rap_opis_alfabetic.aspx")
+            Dim letter As String = FieldName(b.Html, "cmbOpis")
+            b.Post(FieldName(b.Html, "btnFiltreaza"), letter, "Toate", FieldName(b.Html, "txtNumeParte"), "1861")
+            Assert.Matches("1\.</span>.*</td>\s*<td>Avram 1861</td><td>Reclamant</td><td>1862/\d+/\d+</td>\s*<td>08.02.2001</td>", b.Html)
+            Assert.Matches("2\.</span>.*</td>\s*<td>Barbu 1861</td>", b.Html)
+            Assert.Matches("3\.</span>.*</td>\s*<td>Zamfir 1861</td>", b.Html)
+            Assert.DoesNotContain("Albu 1861", b.Html)
+            Dim word As String = WordFile(b.Html)
+            Assert.Contains("Opis alfabetic", word)
+            Assert.Contains("<td>Zamfir 1861</td>", word)
+            ' A letter's link chooses the letter; only its parties are listed.
+            b.Post(FieldName(b.Html, "btnInapoi"))
+            b.PostBack(Regex.Match(b.Html, "__doPostBack\(&#39;([^&]*)&#39;,&#39;&#39;\)""[^>]*>Z</a>").Groups(1).Value, "")
+            Assert.Contains("<option selected=""selected"" value=""Z"">Z</option>", b.Html)
+            b.Post(FieldName(b.Html, "btnFiltreaza"), FieldName(b.Html, "txtNumeParte"), "1861")
+            Assert.Contains("<td>Zamfir 1861</td>", b.Html)
+            Assert.DoesNotContain("Avram 1861", b.Html)
+        Finally
+            Clean(1861, 1863)
+        End Try
+    End Sub
 End Class
