@@ -396,3 +396,10 @@ BEGIN
     RETURN 0
 END
 GO
+
+-- The hearings with their panel, whether it is private and whether it is active (the terms
+-- register offers the active panels first).
+ALTER VIEW v_Sedinta_Informatii_Complete AS
+SELECT s.id_sedinta, s.data, s.ora, s.id_complet, c.nume AS complet, c.private, c.activ, s.id_departament
+FROM Sedinta s INNER JOIN Complet c ON c.id_complet = s.id_complet
+GO

@@ -461,4 +461,31 @@ Public Class RegistersTests
             Clean(1861, 1863)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub TermsRegisterListsTheDossiersOfAHearingChosenByDateAndPanelAndExportsThem()
+        ' Dossier 1871 heard on 10 March 2001 by panel C1871, and earlier on 10 February by C1872.
+        Dim d As Long = HeardDossier(1871, "'20010115'", "'20010310'")
+        Dim earlier As Long() = NewHearing(1872, "'20010210'")
+        Db.Exec("INSERT INTO Sedinta_Dosar (id_sedinta, id_dosar) VALUES (" & earlier(1) & ", " & d & ")")
+        Dim hearing As String = Db.Scalar("SELECT id_sedinta FROM Sedinta WHERE id_complet = (SELECT id_complet FROM Complet WHERE nume = N'C1871')").ToString()
+        Try
+            Dim b As Browser = LogIn("admin")
+            b.Get("rap_registru_termene.aspx")
+            Dim day As String = FieldName(b.Html, "WcData$date_z").Replace("$date_z", "")
+            Dim march10() As String = {day & "$date_z", "10", day & "$date_l", "3", day & "$date_a", "2001"}
+            b.Post(FieldName(b.Html, "btnAlege"), march10)
+            Dim panel As String = FieldName(b.Html, "WcComboIdComplet$DropDownList1")
+            Assert.Contains("<option value=""" & hearing & """>C1871</option>", b.Html)
+            b.Post(FieldName(b.Html, "btnFiltreaza"), march10.Concat({panel, "0"}).ToArray())
+            Assert.Contains("Selectaţi un complet.", b.Html)
+            b.Post(FieldName(b.Html, "btnFiltreaza"), march10.Concat({panel, hearing}).ToArray())
+            Assert.Matches("1\.</span>.*</td>\s*<td>1871/\d+/\d+</td><td>15.01.2001</td><td>Ionescu 1871</td>\s*<td>[^<]*</td><td>Fond</td>\s*<td>10.02.2001[^<]* - C1872</td><td>admite 1871</td>", b.Html)
+            Dim word As String = WordFile(b.Html)
+            Assert.Contains("Registrul de termene", word)
+            Assert.Contains("<td>admite 1871</td>", word)
+        Finally
+            Clean(1871, 1872)
+        End Try
+    End Sub
 End Class
