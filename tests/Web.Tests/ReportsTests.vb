@@ -163,6 +163,11 @@ Public Class ReportsTests
         b.Post("btnFiltreaza", "tbxNrDosar", "19201/2/2098")
         Assert.Contains("<td>19201/2/2098</td><td>15/01/2098</td><td>Registratură</td><td>Arhivă</td>", b.Html)
         Assert.Contains("<td>19201/2/2098</td><td>20/01/2098</td><td>Arhivă</td><td>Registratură</td>", b.Html)
+        ' Sorted by date one way then the other.
+        b.PostBack("CourtsGridView1", "Sort$DataInregistrarii")
+        Assert.Matches("<td>15/01/2098</td>[\s\S]*<td>20/01/2098</td>", b.Html)
+        b.PostBack("CourtsGridView1", "Sort$DataInregistrarii")
+        Assert.Matches("<td>20/01/2098</td>[\s\S]*<td>15/01/2098</td>", b.Html)
         ' Out of the archive, then into it.
         b.Post("btnFiltreaza", "ddlLocatie", archive, "rbDirectie", "1")
         Assert.Contains("<td>20/01/2098</td>", b.Html)
@@ -188,7 +193,7 @@ Public Class ReportsTests
         b.Post("btn_adauga", "actiune", "adauga", "data_ziua", "11", "data_luna", "3", "data_anul", "2098", "valoare", "50", "nume", "T19 Popescu")
         Db.Exec("UPDATE Sedinta_Dosar_Taxa SET id_temeilegal = 2, id_facilitate = 2 WHERE id_sedinta_dosar_taxa = " & fee)
         ' Eleven fees of another dossier, of the other legal basis.
-        Dim d2 As Long = Dossier(19302, 1, 2, "20980120")
+        Dim d2 As Long = Dossier(19302, 1, 2, "20980120", 3)
         For i As Integer = 1 To 11
             Db.Exec("INSERT INTO Sedinta_Dosar_Taxa (id_dosar, id_tiptaxa, data, valoare, id_temeilegal) VALUES (" & d2 & ", 1, '20980301', " & i & ", 1)")
         Next
@@ -205,6 +210,17 @@ Public Class ReportsTests
         Assert.Contains("<td>19302/2/2098</td>", b.Html)
         b.Post("btnSearch", "ddlStadiuProc", "1")
         Assert.Contains("Nu există inregistrări care să respecte condiţiile specificate.", b.Html)
+        ' The subjects found by a piece of their name; the one chosen narrows the list.
+        b.Post("btnCauta", "ddlStadiuProc", "-1", "txtObject", "executare")
+        Assert.Contains("<option value=""3"">contestaţie la executare -&gt; Civil</option>", b.Html)
+        Assert.DoesNotContain("pretenţii -&gt;", b.Html)
+        b.Post("btnSearch", "ddlObiectulPrincipal", "3")
+        Assert.Contains("<td>19302/2/2098</td>", b.Html)
+        b.Post("btnCauta", "txtObject", "")
+        b.Post("btnSearch", {"ddlObiectulPrincipal", "1"}.Concat(DateBoxes("dpDateFrom", "01/01/2098")).ToArray())
+        Assert.Contains("<td>19301/2/2098</td>", b.Html)
+        Assert.DoesNotContain("<td>19302/2/2098</td>", b.Html)
+        b.Post("btnSearch", "ddlObiectulPrincipal", "-1")
         ' Ten fees a page: the eleventh is on the second page.
         b.Post("btnSearch", "ddlStadiuProc", "-1", "txbNumarNational", "19302/2/2098")
         Assert.Equal(10, Regex.Matches(b.Html, "<td>19302/2/2098</td>").Count)
