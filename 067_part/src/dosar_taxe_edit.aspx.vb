@@ -32,7 +32,7 @@ Public Class DosarTaxePlati
 	' What the page runs where it stands: the security check, the action asked for (actiune), the
 	' fee whose payments are shown (id_parinte), the form and the list of fees or payments.
 	Private Sub ScrieCampuri(ByVal w As HtmlTextWriter, ByVal container As Control)
-		libSecurity_load() : libSecurity_check()
+		libSecurity_load() : libSecurity_check() : libHeader()
 		GetParamsAndInit() : IfActionCreate() : IfActionModify() : IfActionDelete() : IfParentExists()
 		Dim combo As New CCombo(Me), camp = Sub(titlu As String, name As String, value As Object) w.Write(titlu & " <input name=""" & name & """ value=""" & Inloc(value) & """ /> ")
 		w.Write("<form method=""post"" action=""dosar_taxe_edit.aspx""><input type=""hidden"" name=""actiune"" /><input type=""hidden"" name=""id_dosar"" value=""" & id_dosar & """ />" & _

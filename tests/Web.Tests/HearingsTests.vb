@@ -119,7 +119,12 @@ Public Class HearingsTests
             Assert.Contains("Adăugarea a fost efectuată cu succes.", b.Html)
             Dim fee As String = Db.Scalar("SELECT id_sedinta_dosar_taxa FROM Sedinta_Dosar_Taxa WHERE id_dosar = " & d).ToString()
             Assert.Equal("150.50|10/03/2025|" & ids(1), Db.Scalar("SELECT CAST(valoare AS varchar) + '|' + CONVERT(varchar(10), data, 103) + '|' + CAST(id_sedinta AS varchar) FROM Sedinta_Dosar_Taxa WHERE id_sedinta_dosar_taxa = " & fee))
-            ' The list's link loads the fee into the form; it is modified.
+            ' The list of the dossier's fees (the page's frame), and its link that loads the fee
+            ' into the form; it is modified.
+            b.Cookie("URLReferer", b.Url)
+            b.Get("creaza_tabel.aspx?cmd=init&name=dosar_taxe")
+            Assert.Contains("dosar_taxe_edit.aspx?id_dosar=" & d & "&id_sedinta_dosar_taxa=" & fee & "');""><b>Popescu Ion</b></a>", b.Html)
+            Assert.Contains("<TD> Taxă judiciară de timbru</TD>", b.Html)
             b.Get("dosar_taxe_edit.aspx?id_dosar=" & d & "&id_sedinta_dosar_taxa=" & fee)
             Assert.Contains("name=""nume"" value=""Popescu Ion""", b.Html)
             b.Post("btn_modifica", "actiune", "modifica", "valoare", "200")
