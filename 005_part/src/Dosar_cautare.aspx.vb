@@ -790,6 +790,8 @@ Partial Class DosarCautare
         rand("Număr document", camp("numar_document", numar_document))
         lista("Tip document", "id_tip_document", "SELECT id, nume FROM v_N_TipDocument ORDER BY nume", id_tip_document)
         lista("Redactor", "redactor_id", "SELECT id_personal, nume + ' ' + prenume FROM v_Personal ORDER BY nume", redactor_id)
+        rand("Cuvânt din documente", camp("document_keyword", document_keyword))
+        rand("Cuvânt din ataşamente", camp("attachment_keyword", attachment_keyword))
         w.Write("</table>")
     End Sub
 

@@ -444,6 +444,9 @@ sealed class Sql
                 return Id(Sql.DbOf(f.SchemaObject, sc.Db)) + "." + Id(f.SchemaObject.BaseIdentifier.Value) + "(" + string.Join(", ", f.Parameters.Where(x => x is not DefaultLiteral).Select(E)) + ")"
                     + AliasCols(f.Alias ?? f.SchemaObject.BaseIdentifier, f.Columns);
             case VariableTableReference v: return sc.TableVar(v.Variable.Name) + (v.Alias != null ? " AS " + Id(v.Alias.Value) : "");
+            case FullTextTableReference ft when ft.FullTextFunctionType == FullTextFunctionType.Contains && ft.Columns.Count == 1:
+                return "public.containstable(" + Lit(Table(ft.TableName)) + "::regclass, " + Lit(ft.Columns[0].MultiPartIdentifier.Identifiers[^1].Value) + ", " + E(ft.SearchCondition) + ")"
+                    + AliasCols(ft.Alias, null);
         }
         throw No(t);
     }

@@ -246,3 +246,19 @@ CREATE OR REPLACE FUNCTION public.sys_columns(d text) RETURNS TABLE (object_id i
   FROM public.tsql_modules m JOIN pg_namespace n ON n.nspname = m.db JOIN pg_class c ON c.relnamespace = n.oid AND c.relname = m.name
   JOIN pg_attribute a ON a.attrelid = c.oid AND a.attnum > 0 AND NOT a.attisdropped LEFT JOIN public.tsql_names nm ON nm.lname = a.attname
   WHERE m.db = d $$;
+-- CONTAINSTABLE(table, column, 'condition'): the rows whose column holds any of the condition's
+-- words ("word", "prefix*"; AND, OR, NOT are read as or), KEY being the table's primary key and
+-- RANK 1000. A text column is searched in its text, a binary one in its bytes (the words' UTF-8);
+-- letters of either case match. No full-text index is kept: the words are looked for as written.
+CREATE OR REPLACE FUNCTION public.containstable(tbl regclass, col text, cond text) RETURNS TABLE("key" bigint, "rank" integer) LANGUAGE plpgsql STABLE AS $$
+DECLARE k text; c text; is_bin boolean; w text; pred text := 'false';
+BEGIN
+  SELECT a.attname INTO k FROM pg_index i JOIN pg_attribute a ON a.attrelid = i.indrelid AND a.attnum = i.indkey[0] WHERE i.indrelid = tbl AND i.indisprimary;
+  SELECT a.attname, a.atttypid = 'bytea'::regtype INTO c, is_bin FROM pg_attribute a WHERE a.attrelid = tbl AND lower(a.attname) = lower(col) AND a.attnum > 0;
+  FOR w IN SELECT trim(trailing '*' FROM coalesce(m[1], m[2])) FROM regexp_matches(coalesce(cond, ''), '"([^"]+)"|([^\s"()]+)', 'g') AS m LOOP
+    CONTINUE WHEN upper(w) IN ('AND', 'OR', 'NOT', '') OR w = '&' OR w = '|';
+    pred := pred || CASE WHEN is_bin THEN format(' OR strpos(lower(encode(%I, ''escape'')), lower(encode(convert_to(%L, ''UTF8''), ''escape''))) > 0', c, w)
+                         ELSE format(' OR strpos(lower(%I::text), lower(%L)) > 0', c, w) END;
+  END LOOP;
+  RETURN QUERY EXECUTE format('SELECT %I::bigint, 1000 FROM %s WHERE %s', k, tbl, pred);
+END $$;

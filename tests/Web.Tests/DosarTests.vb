@@ -267,6 +267,31 @@ Public Class DosarTests
     End Sub
 
     <Fact>
+    Public Sub SearchFindsWordsOfDocumentsAndAttachmentsAndTheProsecutorsNumber()
+        Try
+            Dim unu As Long = Dosar("T9 cuvinte unu"), doi As Long = Dosar("T9 cuvinte doi"), trei As Long = Dosar("T9 cuvinte trei")
+            Db.Exec("INSERT INTO Document (id_dosar, id_departament, id_tipdocument, DocumentContent) VALUES (" & unu & ", 1, 2, CAST(N'Încheiere: contractul T9uzufruct se reziliază' AS varbinary(max))) " &
+                    "INSERT INTO Document (id_dosar, id_departament, id_tipdocument) VALUES (" & doi & ", 1, 3) " &
+                    "INSERT INTO Attachment (DocumentId, AttachmentName, AttachmentSize, AttachmentContent) SELECT id_document, 'cerere.txt', 20, CAST('cerere T9ipoteca' AS varbinary(max)) FROM Document WHERE id_dosar = " & doi & " " &
+                    "INSERT INTO ProsecutorDossiers (id_dosar, ProsecutorNumarNational) VALUES (" & trei & ", '9009/P/2025')")
+            Dim b As Browser = LogIn("admin")
+            b.Get("Dosar_cautare.aspx")
+            Dim gasite = Function() String.Join(",", Regex.Matches(b.Html, "dosar_info_generale.aspx\?id_dosar=(\d+)").Cast(Of Match).Select(Function(m) m.Groups(1).Value))
+            ' A word's beginning is enough; its letters' case does not count.
+            b.Post("btnSearch", "document_keyword", "t9uzufr")
+            Assert.Equal(unu.ToString(), gasite())
+            b.Post("btnSearch", "document_keyword", "", "attachment_keyword", "T9ipoteca")
+            Assert.Equal(doi.ToString(), gasite())
+            b.Post("btnSearch", "attachment_keyword", "", "txtProsecutorNumarNational", "9009/P/2025")
+            Assert.Equal(trei.ToString(), gasite())
+        Finally
+            Db.Exec("DELETE FROM ProsecutorDossiers WHERE ProsecutorNumarNational = '9009/P/2025' " &
+                    "DELETE FROM Attachment WHERE DocumentId IN (SELECT id_document FROM Document WHERE id_dosar IN (SELECT id_dosar FROM Dosar WHERE obiectdosar LIKE N'T9%'))")
+            Sterge()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SearchFindsPartiesPagesSortsAndClears()
         Try
             Dim ids As New List(Of Long)
