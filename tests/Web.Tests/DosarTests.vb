@@ -122,6 +122,30 @@ Public Class DosarTests
     End Sub
 
     <Fact>
+    Public Sub OldFormatNumberInUseIsKeptOnlyWhenConfirmed()
+        Try
+            Dim an As String = CStr(Date.Today.Year)
+            Db.Exec("UPDATE Dosar SET numar_chr = '9901/" & an & "' WHERE id_dosar = " & Dosar("T9 vechi"))
+            Dim b As Browser = FormularCivil()
+            Dim campuri() As String = {"actiune", "adauga", "id_stadiuprocesual", "1", "id_tipobiect_cnt", "1", "id_tipdocument", "3", "tip_sursa", "2",
+                                       "completare_obiect", "T9 numar vechi", "uiSecondaryObjectsList", Nothing}
+            ' The old-format number has the dossier's year.
+            b.Post("btnSalveaza", campuri.Concat({"numar_chr", "9901/1999"}).ToArray())
+            Assert.Contains("Anul din componenţa numărului de dosar diferă de cel din data dosarului.", b.Html)
+            ' One another dossier has: the user is asked to keep it, and the dossier is saved once asked.
+            b.Post("btnSalveaza", campuri.Concat({"numar_chr", "9901/" & an}).ToArray())
+            Assert.Contains("Numărul vechi de dosar există deja.", b.Html)
+            Assert.Contains("name=""uxOverrideNumarChar""", b.Html)
+            Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Dosar WHERE obiectdosar = N'T9 numar vechi'")))
+            b.Post("btnSalveaza", campuri.Concat({"numar_chr", "9901/" & an, "uxOverrideNumarChar", "on"}).ToArray())
+            Assert.Contains("saved=1", b.Url)
+            Assert.Equal("9901/" & an & ":9901", Randuri("SELECT numar_chr, numar FROM Dosar WHERE obiectdosar = N'T9 numar vechi'"))
+        Finally
+            Sterge()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SearchFindsDossiersByTheirCriteria()
         Try
             Dim unu As Long = Dosar("T9 cautare unu", data:="02/03/2025")
@@ -427,6 +451,39 @@ Public Class DosarTests
             Sterge()
         End Try
     End Sub
+    <Fact>
+    Public Sub MatterAndPenalCodeChangeTheDossiersObject()
+        ' Another matter lists its own objects; the main object found among them by its code is saved
+        ' with the dossier and its main object row. Under the matter the code filters by penal code, the
+        ' new code (NCPP) keeps the objects marked for it.
+        Try
+            Dim id As Long = Dosar("T9 materie")
+            Db.Exec("INSERT INTO N_TipObiectDosar (id_tipobiectdosar, denumire, id_tipcategoriecaz, filtru1) VALUES (9901, N'T9 obiect NCPP', 1, 2)")
+            Dim b As Browser = LogIn("admin")
+            Deschide(b, id)
+            b.PostBack("WcComboIdCategorieCaz$DropDownList1", "", Liste.Concat({"WcComboIdCategorieCaz$DropDownList1", "2"}).ToArray())
+            Assert.Contains(">furt calificat</option>", b.Html)
+            Assert.DoesNotContain(">pretenţii</option>", b.Html)
+            ' Found by its code among the matter's objects.
+            b.Post("btnCauta", Liste.Concat({"txtObjectId", "1"}).ToArray())
+            Assert.Contains("Obiectul cu acest cod nu există în lista materiei.", b.Html)
+            b.Post("btnCauta", Liste.Concat({"txtObjectId", "6"}).ToArray())
+            Assert.Contains("<option selected=""selected"" value=""6"">furt calificat</option>", b.Html)
+            b.Post("btnDosarModifica", Liste.Concat({"tbxCompletareObiect", "T9 materie penala"}).ToArray())
+            Assert.Contains("Informaţiile au fost salvate.", b.Html)
+            Assert.Equal("2:6", Randuri("SELECT id_tipcategoriecaz, id_tipobiectdosar FROM Dosar WHERE id_dosar = " & id))
+            Assert.Equal("6:T9 materie penala", Randuri("SELECT id_tipobiectdosar, obiectdosar FROM Dosar_Obiect WHERE principal = 1 AND id_dosar = " & id))
+            b.PostBack("WcComboIdCategorieCaz$DropDownList1", "", Liste.Concat({"WcComboIdCategorieCaz$DropDownList1", "1"}).ToArray())
+            Assert.Contains(">pretenţii</option>", b.Html)
+            b.PostBack("cbPenalCode", "", Liste.Concat({"cbPenalCode", "1"}).ToArray())
+            Assert.Contains(">T9 obiect NCPP</option>", b.Html)
+            Assert.DoesNotContain(">pretenţii</option>", b.Html)
+        Finally
+            Sterge()
+            Db.Exec("DELETE FROM N_TipObiectDosar WHERE id_tipobiectdosar = 9901")
+        End Try
+    End Sub
+
     <Fact>
     Public Sub AssociatedAndIdenticalDossiersAreListed()
         Try
