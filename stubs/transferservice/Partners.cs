@@ -4,7 +4,9 @@
 //                            a renewal of a request it holds is counted and dated (synchronous),
 //                            an execution's supervision request is registered and confirmed;
 //   the penitentiary         tells whether a prisoner of its register (detinuti.txt) is held and
-//                            where (synchronous), registers and confirms a prisoner's warrant;
+//                            where (synchronous), registers and confirms a prisoner's warrant
+//                            and, for a prisoner it holds, puts it into execution that day
+//                            (WarrantIsEnforced);
 //   the prosecutor's office  a court's request for the file of one of its dossiers
 //                            (dosare_parchet.txt) gets the dossier, its parties and its indictment
 //                            (Dossier), or the reason it can't (Error).
@@ -52,7 +54,10 @@ namespace TransferService
                 case "Court->Probation:RenewEvaluationRequest:":
                     return Renewal((Guid)ds.Tables[0].Rows[0]["RequestGUID"]);
                 case "Court->EVDET:WarrantNotification:":
-                    Answer(meta, "EVDET->Court:WarrantConfirmation:", WarrantConfirmation(ds.Tables[0].Rows[0]));
+                    DataSet confirmation = WarrantConfirmation(ds.Tables[0].Rows[0]);
+                    Answer(meta, "EVDET->Court:WarrantConfirmation:", confirmation);
+                    if (Held(ds.Tables[0].Rows[0]))
+                        Answer(meta, "EVDET->Court:WarrantIsEnforced:", WarrantEnforced(confirmation.Tables[0].Rows[0]));
                     return null;
                 case "Court->EVDET:PrisonerInfo:":
                     return Prisoner(Convert.ToInt32(ds.Tables[0].Rows[0]["PrisonerID"]));
@@ -181,6 +186,27 @@ namespace TransferService
             t.Columns.Add("NotificationStatus", typeof(int));
             t.Columns.Add("PrisonerWarrantId", typeof(int));
             t.Rows.Add(warrant["ExecutionID"], warrant["PenitentiaryId"], 4, number);
+            return ds;
+        }
+
+        // Whether the warrant's prisoner is held at the penitentiary it is sent to.
+        static bool Held(DataRow warrant)
+        {
+            DataTable prisoner = Prisoner(Convert.ToInt32(warrant["PrisonerId"])).Tables[0];
+            return prisoner.Rows.Count > 0 && (int)prisoner.Rows[0]["PrisonerStateId"] == 1 &&
+                (int)prisoner.Rows[0]["PenitentiaryId"] == Convert.ToInt32(warrant["PenitentiaryId"]);
+        }
+
+        // The warrant of its record put into execution today.
+        static DataSet WarrantEnforced(DataRow confirmation)
+        {
+            var ds = new DataSet("dsWarrantIsEnforced");
+            DataTable t = ds.Tables.Add("dtWarrantIsEnforced");
+            t.Columns.Add("ExecutionId", typeof(long));
+            t.Columns.Add("PenitentiaryId", typeof(int));
+            t.Columns.Add("StartDate", typeof(DateTime));
+            t.Columns.Add("PrisonerWarrantId", typeof(int));
+            t.Rows.Add(confirmation["ExecutionId"], confirmation["N_Institution_PrisonId"], DateTime.Today, confirmation["PrisonerWarrantId"]);
             return ds;
         }
 

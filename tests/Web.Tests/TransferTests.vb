@@ -115,7 +115,7 @@ Public Class ExecutionPackagesTests
 
     ' The warrant of a prisoner the penitentiary holds (its register's 7001, at 1602): the court
     ' checks him with the penitentiary (a synchronous call), sends the warrant, and the
-    ' penitentiary confirms it with its record.
+    ' penitentiary confirms it with its record and puts it into execution.
     <Fact>
     Public Sub WarrantOfAPrisonerIsConfirmedByThePenitentiary()
         Dim id_dosar As Long = Dossier(1751)
@@ -134,6 +134,9 @@ Public Class ExecutionPackagesTests
         b.Post(P & "TransferStatusWarrant$uxSendBTN", P & "uxEVDETInstitutionWarrantNotifDDL", "1602", P & "uxEVDETWarantDocumentList", CStr(warrant))
         Dim record As Object = WaitFor("SELECT v_evdet_Record_ID FROM Executions_Penal_Evdet_Transfer WHERE s_NotificationStatus = 4 AND ID = " & id)
         Assert.True(CInt(record) > 0)
+        ' The prisoner being held there, the penitentiary puts the warrant into execution that day.
+        WaitFor("SELECT id FROM Executions_Penal_Alerts WHERE AlertType = 9 AND ExecutionID = " & id)
+        Assert.Equal(Date.Today, CDate(Db.Scalar("SELECT DateOfStartOfExecution FROM Executions_Penal WHERE id_execution = " & id)))
     End Sub
 
     ' An action sent to the court of another execution (here a court of this installation): it is
