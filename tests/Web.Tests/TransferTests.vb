@@ -387,6 +387,32 @@ Public Class DossierTransferTests
         Assert.Equal(1601, CInt(Db.Scalar("SELECT id_institutie_sursa FROM Dosar_Circuit_Extern WHERE id_dosar = " & id)))
     End Sub
 
+    ' The secondary objects added to the request (less the one removed again), with their text
+    ' and article 13, come with the dossier received.
+    <Fact>
+    Public Sub DossierIsReceivedWithTheSecondaryObjectsOfTheRequest()
+        Dim source As Long = Dossier(1714)
+        Db.Exec("INSERT INTO Dosar_Circuit_Extern (id_dosar, id_institutie_destinatie, data_iesire) VALUES (" & source & ", 2, GETDATE())")
+        Dim b As Browser = LogIn()
+        b.Get(Page)
+        b.PostBack(F & "ddlInstanta", "", F & "ddlInstanta", "1601")
+        b.PostBack(F & "ddlMateriaJuridica", "", F & "ddlMateriaJuridica", "2")
+        b.Post(F & "btnAddSecObj", F & "lbSecondaryObject", "2")
+        b.Post(F & "btnAddSecObj", F & "lbSecondaryObject", "6")
+        Dim rows As MatchCollection = Regex.Matches(b.Html, "name=""([^""]*secTxt\d+)""")
+        Assert.Equal(2, rows.Count)
+        b.Post(rows(1).Groups(1).Value.Replace("secTxt", "secBtn"))
+        Assert.DoesNotContain(rows(1).Groups(1).Value, b.Html)
+        Dim row As String = rows(0).Groups(1).Value
+        b.Post(F & "btnTransfer", F & "txtNumarNational", "1714/2/2024", F & "ddlStadiuProcesual", "2", F & "ddlObiectDosar", "6",
+               row, "de bunuri", row.Replace("secTxt", "secChk"), "on")
+        b.Post(F & "btnTransfer", F & "ddlStadiuProcesual", "2", F & "ddlObiectDosar", "6", row, "de bunuri", row.Replace("secTxt", "secChk"), "on")
+        WaitFor("SELECT id_dosar_transfer FROM Dosar_Transfer WHERE stare = 1 AND numar_national = '1714/2/2024'")
+        Assert.Equal("2|0|de bunuri|1|6|1||0", Names(
+            "SELECT CAST(id_tipobiectdosar AS varchar) + '|' + CAST(CAST(principal AS int) AS varchar) + '|' + ISNULL(obiectdosar, '') + '|' + CAST(CAST(ISNULL(obiectdosarart13cp, 0) AS int) AS varchar) " &
+            "FROM Dosar_Obiect WHERE id_dosar = (SELECT id_dosar FROM Dosar WHERE numar_national = '1714/2/2024*') ORDER BY principal, id_tipobiectdosar"))
+    End Sub
+
     ' The source court did not send the dossier to this court: the request fails with the reason;
     ' asked for again once it did, it is received.
     <Fact>
