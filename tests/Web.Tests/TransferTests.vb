@@ -387,6 +387,19 @@ Public Class DossierTransferTests
         Assert.Equal(1601, CInt(Db.Scalar("SELECT id_institutie_sursa FROM Dosar_Circuit_Extern WHERE id_dosar = " & id)))
     End Sub
 
+    ' The main object found by its code among the objects of the matter chosen, or an error.
+    <Fact>
+    Public Sub MainObjectIsFoundByItsCodeInTheMatter()
+        Dim b As Browser = LogIn()
+        b.Get(Page)
+        b.PostBack(F & "ddlMateriaJuridica", "", F & "ddlMateriaJuridica", "2")
+        Assert.DoesNotContain("Obiectul cu acest cod nu există în lista materiei.", b.Html)
+        b.Post(F & "btnObjectCauta", F & "txtObjectId", "6")
+        Assert.Matches("ddlObiectDosar""[^>]*>(\s*<option[^>]*>[^<]*</option>)*\s*<option selected=""selected"" value=""6"">", b.Html)
+        b.Post(F & "btnObjectCauta", F & "txtObjectId", "1")
+        Assert.Contains("Obiectul cu acest cod nu există în lista materiei.", b.Html)
+    End Sub
+
     ' The secondary objects added to the request (less the one removed again), with their text
     ' and article 13, come with the dossier received.
     <Fact>
