@@ -463,16 +463,56 @@ Public Class RegistersTests
     End Sub
 
     <Fact>
+    Public Sub AlphabeticalIndexFiltersByTheObjectOfTheChosenMatterAndByPartOfTheDate()
+        ' Dinu 1864 a is a party of a claim registered in 2001, Dinu 1864 b of a divorce in 2002.
+        Dim d1 As Long = NewDossier(1864, 1, "'20010207'"), d2 As Long = NewDossier(1865, 1, "'20020309'")
+        Db.Exec("UPDATE Dosar SET id_tipobiectdosar = 5 WHERE id_dosar = " & d2 & " " &
+                "INSERT INTO Parte (id_dosar, nume, id_tipcalitateparte) VALUES (" & d1 & ", N'Dinu 1864 a', 1), (" & d2 & ", N'Dinu 1864 b', 1)")
+        Try
+            Dim b As Browser = LogIn("admin")
+            b.Get("rap_opis_alfabetic.aspx")
+            ' The matter chosen offers its objects.
+            Dim matter As String = FieldName(b.Html, "WcComboIdCategorieCaz$DropDownList1")
+            b.PostBack(matter, "", matter, "1")
+            Dim obj As String = FieldName(b.Html, "WcComboObiectul$DropDownList1")
+            Assert.Contains("<option value=""5"">divorţ</option>", b.Html)
+            Assert.DoesNotContain(">furt</option>", b.Html)
+            Dim form() As String = {FieldName(b.Html, "cmbOpis"), "Toate", FieldName(b.Html, "txtNumeParte"), "Dinu 1864"}
+            Dim year As String = FieldName(b.Html, "WcData$date_a")
+            b.Post(FieldName(b.Html, "btnFiltreaza"), form.Concat({obj, "5"}).ToArray())
+            Assert.Contains("<td>Dinu 1864 b</td>", b.Html)
+            Assert.DoesNotContain("<td>Dinu 1864 a</td>", b.Html)
+            ' The year alone of the registration date.
+            b.Post(FieldName(b.Html, "btnInapoi"))
+            b.Post(FieldName(b.Html, "btnFiltreaza"), form.Concat({obj, "0", year, "2001"}).ToArray())
+            Assert.Contains("<td>Dinu 1864 a</td>", b.Html)
+            Assert.DoesNotContain("<td>Dinu 1864 b</td>", b.Html)
+            b.Post(FieldName(b.Html, "btnInapoi"))
+            b.Post(FieldName(b.Html, "btnFiltreaza"), form.Concat({obj, "0", year, "2001", year.Replace("$date_a", "$date_l"), "13"}).ToArray())
+            Assert.Contains("Data creare is not correct!", b.Html)
+            Assert.DoesNotContain("<td>Dinu 1864 a</td>", b.Html)
+        Finally
+            Clean(1864, 1865)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub TermsRegisterListsTheDossiersOfAHearingChosenByDateAndPanelAndExportsThem()
-        ' Dossier 1871 heard on 10 March 2001 by panel C1871, and earlier on 10 February by C1872.
+        ' Dossier 1871 heard on 10 March 2001 by panel C1871, earlier on 10 February by C1872, and
+        ' today by C1873.
         Dim d As Long = HeardDossier(1871, "'20010115'", "'20010310'")
         Dim earlier As Long() = NewHearing(1872, "'20010210'")
-        Db.Exec("INSERT INTO Sedinta_Dosar (id_sedinta, id_dosar) VALUES (" & earlier(1) & ", " & d & ")")
+        Dim today As Long() = NewHearing(1873, "CONVERT(datetime, CONVERT(varchar(10), GETDATE(), 120), 120)")
+        Db.Exec("INSERT INTO Sedinta_Dosar (id_sedinta, id_dosar) VALUES (" & earlier(1) & ", " & d & "), (" & today(1) & ", " & d & ")")
         Dim hearing As String = Db.Scalar("SELECT id_sedinta FROM Sedinta WHERE id_complet = (SELECT id_complet FROM Complet WHERE nume = N'C1871')").ToString()
         Try
             Dim b As Browser = LogIn("admin")
             b.Get("rap_registru_termene.aspx")
             Dim day As String = FieldName(b.Html, "WcData$date_z").Replace("$date_z", "")
+            ' A day of the calendar offers the panels sitting that day; so does a date written in.
+            b.PostBack(Regex.Match(b.Html, "__doPostBack\('([^']*\$Calendar1)'").Groups(1).Value, (Date.Today - New Date(2000, 1, 1)).Days.ToString())
+            Assert.Contains(">C1873</option>", b.Html)
+            Assert.DoesNotContain(">C1871</option>", b.Html)
             Dim march10() As String = {day & "$date_z", "10", day & "$date_l", "3", day & "$date_a", "2001"}
             b.Post(FieldName(b.Html, "btnAlege"), march10)
             Dim panel As String = FieldName(b.Html, "WcComboIdComplet$DropDownList1")
@@ -485,7 +525,7 @@ Public Class RegistersTests
             Assert.Contains("Registrul de termene", word)
             Assert.Contains("<td>admite 1871</td>", word)
         Finally
-            Clean(1871, 1872)
+            Clean(1871, 1873)
         End Try
     End Sub
 End Class
