@@ -172,6 +172,26 @@ LEFT OUTER JOIN N_TipStadiuProcesual s ON s.id = d.id_tipstadiuprocesual
 LEFT OUTER JOIN N_TipObiectDosar o ON o.id_tipobiectdosar = d.id_tipobiectdosar
 GO
 
+-- The dossiers a registry sent to a department as it registered them (the creation page's
+-- DepartmentDistribute, with are_modul_repartizare_dosare_sectie on): who sent them, when, and
+-- whether the department was chosen automatically.
+CREATE TABLE Dosar_Repartizare_Departament (
+    id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    id_dosar bigint NOT NULL,
+    id_departament int NOT NULL,
+    id_personal int NOT NULL,
+    automat bit NOT NULL DEFAULT 1,
+    data_repartizare datetime NOT NULL DEFAULT GETDATE()
+)
+GO
+CREATE VIEW v_Dosar_Repartizare_Departament AS
+SELECT c.id_dosar, c.numar_chr, c.tipstadiuprocesual, c.data, c.numar_national, c.tipstadiuprocesualobiectdosar,
+       c.tipobiectdosar, c.obiect, c.obiectdosar, dep.nume AS departament, r.id_departament, r.id_personal, r.automat, r.data_repartizare
+FROM Dosar_Repartizare_Departament r
+INNER JOIN v_Dosar_Creare c ON c.id_dosar = r.id_dosar
+INNER JOIN Departament dep ON dep.id_departament = r.id_departament
+GO
+
 -- Registers a dossier (the creation page, and the transfer from a prosecutor's office with fewer
 -- parameters). Dates come as dd/mm/yyyy [hh:mi:ss] text. Without @numar_unic_caz the register
 -- gives the next national number of the dossier's year (number/court/year); a given number must
@@ -236,6 +256,11 @@ BEGIN
     SET @data = CONVERT(datetime, @data_dosar, 103)
     SET @an = YEAR(@data)
     SELECT @id_instanta = id FROM Institutie WHERE curenta = 1
+    -- Registered by a registry for distribution: the dossier goes to the department that is not a
+    -- registry and has the fewest dossiers (the lowest id among equals), given back to the caller.
+    IF @DepartmentDistribute = 1
+        SELECT TOP 1 @id_departament = dp.id_departament FROM Departament dp WHERE dp.este_registratura = 0
+        ORDER BY (SELECT COUNT(*) FROM Dosar d WHERE d.id_departament = dp.id_departament), dp.id_departament
 
     IF @numar_unic_caz IS NULL
     BEGIN
@@ -272,6 +297,8 @@ BEGIN
     SET @id_dosar = SCOPE_IDENTITY()
 
     INSERT INTO Dosar_Registru_Unic (numar_national, an, id_dosar) VALUES (@nr, @an, @id_dosar)
+    IF @DepartmentDistribute = 1
+        INSERT INTO Dosar_Repartizare_Departament (id_dosar, id_departament, id_personal, automat) VALUES (@id_dosar, @id_departament, @id_user, 1)
 
     IF @id_tipobiect IS NOT NULL
         INSERT INTO Dosar_Obiect (id_dosar, id_tipobiectdosar, obiectdosar, principal, obiectdosarart13cp, family_violence)

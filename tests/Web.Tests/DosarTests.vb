@@ -32,6 +32,7 @@ Public Class DosarTests
         Db.Exec("DELETE FROM Document_Flux_Extern WHERE id_document IN (SELECT id_document FROM Document WHERE id_dosar IN " & ids & ") " &
                 "DELETE FROM Document WHERE id_dosar IN " & ids & " DELETE FROM Dosar_Obiect WHERE id_dosar IN " & ids & " " &
                 "DELETE FROM Dosar_Inclus WHERE id_dosar IN " & ids & " DELETE FROM Dosar_Registru_Unic WHERE id_dosar IN " & ids & " " &
+                "DELETE FROM Dosar_Repartizare_Departament WHERE id_dosar IN " & ids & " " &
                 "DELETE FROM Dosar_Associated WHERE numar_national IN (SELECT numar_national FROM Dosar WHERE obiectdosar LIKE N'T9%') " &
                 "DELETE FROM SecondaryObjectsDeletionLog WHERE DossierId IN " & ids & " " &
                 "DELETE FROM Version_History WHERE id_dosar_src IN " & ids & " OR id_dosar_dst IN " & ids & " " &
@@ -117,6 +118,34 @@ Public Class DosarTests
             Assert.Contains("SECONDARY OBJECT FAILED TO SAVE", b.Html)
             Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Dosar WHERE obiectdosar = N'T9 refuzat'")))
         Finally
+            Sterge()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RegistrySendsTheDossierItRegistersToADepartment()
+        ' With the distribution to departments on (set on the settings page, which renews the
+        ' settings the site keeps), the registry (department 1) sends the dossier it registers to
+        ' a department that is not a registry, and lists the dossiers it sent.
+        Dim admin As Browser = LogIn("admin")
+        Dim modul As String = CStr(Db.Scalar("SELECT valoare_str FROM Master_Config WHERE nume_parametru = 'are_modul_repartizare_dosare_sectie'"))
+        Dim seteaza = Sub(valoare As String)
+                          admin.Get("admin/setari_avansate_aplicatie.aspx?nume_parametru=are_modul_repartizare_dosare_sectie")
+                          admin.Post("btnModify", "tip", "1", "valoare_int", valoare, "actiune", "modifica")
+                      End Sub
+        Try
+            seteaza("1")
+            Dim b As Browser = FormularCivil()
+            Assert.Contains("checked=""checked""", Regex.Match(b.Html, "<input[^>]*chbDistributionPerDepartment[^>]*>").Value)
+            b.Post("btnSalveaza", "actiune", "adauga", "id_stadiuprocesual", "1", "id_tipobiect_cnt", "1", "completare_obiect", "T9 registratura",
+                   "id_tipdocument", "3", "tip_sursa", "2", "uiSecondaryObjectsList", Nothing)
+            Assert.Contains("din departamentul:  <font class=mesajGenerareNumarUnic>Secţia penală</font>", b.Html)
+            Dim id As String = CStr(Db.Scalar("SELECT id_dosar FROM Dosar WHERE obiectdosar = N'T9 registratura'"))
+            Assert.Equal("2", Randuri("SELECT id_departament FROM Dosar WHERE id_dosar = " & id))
+            Assert.Equal("2:1:True", Randuri("SELECT id_departament, id_personal, automat FROM Dosar_Repartizare_Departament WHERE id_dosar = " & id))
+            Assert.Matches("<b>" & CStr(Db.Scalar("SELECT numar_national FROM Dosar WHERE id_dosar = " & id)) & "</b>[\s\S]*?<td>Secţia penală</td>", b.Html)
+        Finally
+            seteaza(modul)
             Sterge()
         End Try
     End Sub
