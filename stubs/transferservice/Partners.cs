@@ -1,7 +1,8 @@
 // The partner institutions of the courts, which can't be had: what each does with a court's
 // package, and the answer it sends back, as the courts' incoming handlers (001) read it:
 //   the probation service    an evaluation request gets its report (EvaluationRequestResponse),
-//                            a renewal of a request it holds is counted and dated (synchronous),
+//                            a renewal of a request it holds is counted and dated (synchronous)
+//                            and answered with where the report stands (IntermediateSolution),
 //                            an execution's supervision request is registered and confirmed;
 //   the penitentiary         tells whether a prisoner of its register (detinuti.txt) is held and
 //                            where (synchronous), registers and confirms a prisoner's warrant
@@ -29,6 +30,8 @@ namespace TransferService
         static readonly List<Tuple<string, string, string, DataSet, DateTime>> answers = new List<Tuple<string, string, string, DataSet, DateTime>>();
         // A probation service takes this long to write an evaluation report.
         static readonly TimeSpan ReportTime = TimeSpan.FromSeconds(10);
+        // and this long to answer a renewal (the court notes its renewal meanwhile).
+        static readonly TimeSpan AnswerTime = TimeSpan.FromSeconds(2);
         static int reports, transfers, supervisions, warrants;
 
         public static bool Answers(string institution)
@@ -52,7 +55,9 @@ namespace TransferService
                     Answer(meta, "Probation->Court:SupervisionRequestConfirmation:", SupervisionConfirmation(ds));
                     return null;
                 case "Court->Probation:RenewEvaluationRequest:":
-                    return Renewal((Guid)ds.Tables[0].Rows[0]["RequestGUID"]);
+                    DataSet renewal = Renewal((Guid)ds.Tables[0].Rows[0]["RequestGUID"]);
+                    Answer(meta, "Probation->Court:IntermediateSolution:", IntermediateSolution(renewal.Tables[0].Rows[0]), AnswerTime);
+                    return renewal;
                 case "Court->EVDET:WarrantNotification:":
                     DataSet confirmation = WarrantConfirmation(ds.Tables[0].Rows[0]);
                     Answer(meta, "EVDET->Court:WarrantConfirmation:", confirmation);
@@ -207,6 +212,18 @@ namespace TransferService
             t.Columns.Add("StartDate", typeof(DateTime));
             t.Columns.Add("PrisonerWarrantId", typeof(int));
             t.Rows.Add(confirmation["ExecutionId"], confirmation["N_Institution_PrisonId"], DateTime.Today, confirmation["PrisonerWarrantId"]);
+            return ds;
+        }
+
+        // Where the report of a renewed request stands.
+        static DataSet IntermediateSolution(DataRow renewal)
+        {
+            var ds = new DataSet("dsIntermediateSolution");
+            DataTable t = ds.Tables.Add("dtIntermediateSolution");
+            t.Columns.Add("RequestGUID", typeof(Guid));
+            t.Columns.Add("IntermediateSolution", typeof(string));
+            t.Rows.Add(renewal["RequestGUID"], string.Format("Referatul de evaluare este în curs de întocmire (cererea reînnoită de {0} ori, ultima dată la {1:dd.MM.yyyy HH:mm}).",
+                renewal["RenewalCount"], renewal["RenewalDate"]));
             return ds;
         }
 

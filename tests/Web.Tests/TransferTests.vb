@@ -490,7 +490,8 @@ Public Class CreatedDossiersNumberTests
 End Class
 
 ' Evaluation requests to the probation services (InteractionProbation.aspx, 083): sent, renewed
-' while the report is written, and answered with the report.
+' while the report is written (the renewal answered with where it stands), and answered with the
+' report.
 Public Class ProbationRequestTests
     Implements IDisposable
 
@@ -539,6 +540,8 @@ Public Class ProbationRequestTests
         b.PostBack(F & "CourtsGridView1", "RenewRequest$0")
         Assert.Contains("Cererea de evaluare a fost reînnoită.", b.Html)
         Assert.Equal(1, CInt(Db.Scalar("SELECT RenewalCount FROM EvaluationRequests WHERE RenewalState = 1 AND RequestGUID = '" & request & "'")))
+        ' The probation service answers the renewal with where its report stands.
+        Assert.Contains("în curs de întocmire (cererea reînnoită de 1 ori", CStr(WaitFor("SELECT IntermediateSolution FROM EvaluationRequests WHERE RenewalState = 0 AND RequestGUID = '" & request & "'")))
         ' The report comes.
         Dim solution As Long = CLng(WaitFor("SELECT SolutionID FROM EvaluationRequests WHERE Status = 4 AND RequestGUID = '" & request & "'"))
         b.Get("InteractionProbation.aspx?id_dosar=" & dossier)
@@ -546,6 +549,7 @@ Public Class ProbationRequestTests
         b.PostBack(F & "CourtsGridView1", "Details$0")
         Assert.Contains("ReferatDeEvaluare_" & solution.ToString("000000") & ".doc", b.Html)
         Assert.Contains("Referat de evaluare întocmit", Net.WebUtility.HtmlDecode(b.Html))
+        Assert.Contains("în curs de întocmire (cererea reînnoită de 1 ori", Net.WebUtility.HtmlDecode(b.Html))
         b.Get("lib/GetEvaluationReport.aspx?RequestGUID=" & request)
         Dim report As String = Text.Encoding.UTF8.GetString(b.Bytes)
         Assert.Contains("Persoana evaluată: Popescu Ion", report)
