@@ -514,6 +514,32 @@ Public Class DosarTests
     End Sub
 
     <Fact>
+    Public Sub OtherNumberBoxOpensAnotherDossierOfTheDepartment()
+        ' The box over a dossier's pages (132) opens the dossier of the number typed, when it is of
+        ' the user's department and the user created it or it is visible.
+        Try
+            Dim unu As Long = Dosar("T9 alt numar unu"), doi As Long = Dosar("T9 alt numar doi")
+            Dim penal As Long = Dosar("T9 alt numar penal", departament:=2), ascuns As Long = Dosar("T9 alt numar ascuns")
+            Db.Exec("UPDATE Dosar SET creator = 2, DossierIsVisible = 0 WHERE id_dosar = " & ascuns)
+            Dim n = Function(id As Long) CStr(Db.Scalar("SELECT numar_national FROM Dosar WHERE id_dosar = " & id))
+            Dim b As Browser = LogIn("admin")
+            Assert.Contains("value=""" & n(unu) & """", Deschide(b, unu))
+            b.Post("WcAltNrDosar1$btnSearchNrDosar", Liste.Concat({"WcAltNrDosar1$tbxAltNrDosar", n(doi)}).ToArray())
+            Assert.EndsWith("/dosar_info_generale.aspx?id_dosar=" & doi, b.Url)
+            Assert.Contains("value=""T9 alt numar doi""", b.Html)
+            For Each caz In {New With {.nr = "1/1/1900", .mesaj = "Dosar inexistent"}, New With {.nr = n(penal), .mesaj = "Dosar inexistent"},
+                             New With {.nr = n(ascuns), .mesaj = "Dosar confidential"}}
+                b.Post("WcAltNrDosar1$btnSearchNrDosar", Liste.Concat({"WcAltNrDosar1$tbxAltNrDosar", caz.nr}).ToArray())
+                Assert.EndsWith("/dosar_info_generale.aspx?id_dosar=" & doi, b.Url)
+                Assert.Contains(">" & caz.mesaj & "</span>", b.Html)
+                Assert.Contains("value=""" & n(doi) & """", b.Html)
+            Next
+        Finally
+            Sterge()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub AssociatedAndIdenticalDossiersAreListed()
         Try
             Dim unu As Long = Dosar("T9 asociat unu"), doi As Long = Dosar("T9 asociat doi"), trei As Long = Dosar("T9 asociat trei")
