@@ -31,7 +31,7 @@ namespace TransferService
         // A probation service takes this long to write an evaluation report.
         static readonly TimeSpan ReportTime = TimeSpan.FromSeconds(10);
         // and this long to answer a renewal (the court notes its renewal meanwhile).
-        static readonly TimeSpan AnswerTime = TimeSpan.FromSeconds(2);
+        static readonly TimeSpan AnswerTime = TimeSpan.FromSeconds(5);
         static int reports, transfers, supervisions, warrants;
 
         public static bool Answers(string institution)
