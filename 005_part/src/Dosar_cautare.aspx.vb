@@ -768,9 +768,11 @@ Partial Class DosarCautare
              bifa("nume_np", nume_np, "exact") & " număr de identificare " & camp("numar_identificare", numar_identificare))
         rand("Altă parte", camp("nume_parte_in_dosar2", nume_parte_in_dosar2) & camp("prenume_parte_in_dosar2", prenume_parte_in_dosar2) & camp("fathernume_parte_in_dosar2", fathernume_parte_in_dosar2) &
              bifa("nume_np2", nume_np2, "exact") & " număr de identificare " & camp("numar_identificare2", numar_identificare2))
-        lista("Obiect principal", "id_tipobiect", "SELECT id_tipobiectdosar, denumire FROM v_N_TipObiectDosar ORDER BY denumire", id_tipobiect)
+        ' The objects of the penal code chosen (CPP: filtru1 1 or none, NCPP: above 1), as the other dossier pages list them.
+        Dim obiecte As String = "SELECT id_tipobiectdosar, denumire FROM v_N_TipObiectDosar" & Choose(GetPenalCode() + 2, "", " WHERE ISNULL(filtru1, 1) = 1", " WHERE ISNULL(filtru1, 1) > 1") & " ORDER BY denumire"
+        lista("Obiect principal", "id_tipobiect", obiecte, id_tipobiect)
         rand("Obiect (text)", camp("obiect", obiect) & bifa("nume_oc", nume_oc, "exact"))
-        lista("Obiect secundar", "id_tipobiectsec", "SELECT id_tipobiectdosar, denumire FROM v_N_TipObiectDosar ORDER BY denumire", id_tipobiectsec)
+        lista("Obiect secundar", "id_tipobiectsec", obiecte, id_tipobiectsec)
         rand("Obiect secundar (text)", camp("obiectsec", obiectsec) & bifa("nume_ocSec", nume_ocSec, "exact"))
         w.Write("<tr><td>Dosar</td><td>")
         For Each m In {New String() {"1", "cu minori"}, New String() {"2", "cu arestaţi"}, New String() {"3", "de urmărire penală"}, New String() {"4", "camera preliminară"}}

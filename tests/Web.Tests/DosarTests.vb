@@ -202,7 +202,16 @@ Public Class DosarTests
             ' The quick look-up by unique number from a link.
             b.Get("Dosar_cautare.aspx?mode=1&dunic=" & numar)
             Assert.Equal(unu.ToString(), gasite())
+            ' The matter whose objects the penal code sorts offers the code; the lists of objects keep the code's.
+            Db.Exec("INSERT INTO N_TipObiectDosar (id_tipobiectdosar, denumire, id_tipcategoriecaz, filtru1) VALUES (9901, N'T9 obiect NCPP', 1, 2)")
+            b.Get("Dosar_cautare.aspx")
+            b.Post("btnSearch", "id_categorie_caz", "1")
+            Assert.Equal(2, Regex.Matches(b.Post("btnSearch", "cbPenalCode", "1"), """9901"">T9 obiect NCPP").Count)
+            Assert.DoesNotContain(""">pretenţii", b.Html)
+            Assert.DoesNotContain("""9901"">", b.Post("btnSearch", "cbPenalCode", "0"))
+            Assert.Equal(2, Regex.Matches(b.Html, """1"">pretenţii").Count)
         Finally
+            Db.Exec("DELETE FROM N_TipObiectDosar WHERE id_tipobiectdosar = 9901")
             Sterge()
         End Try
     End Sub
