@@ -29,7 +29,7 @@ namespace TransferService
         static readonly Dictionary<Guid, int> renewals = new Dictionary<Guid, int>();
         static readonly List<Tuple<string, string, string, DataSet, DateTime>> answers = new List<Tuple<string, string, string, DataSet, DateTime>>();
         // A probation service takes this long to write an evaluation report.
-        static readonly TimeSpan ReportTime = TimeSpan.FromSeconds(10);
+        static readonly TimeSpan ReportTime = TimeSpan.FromSeconds(20);
         // and this long to answer a renewal (the court notes its renewal meanwhile).
         static readonly TimeSpan AnswerTime = TimeSpan.FromSeconds(5);
         static int reports, transfers, supervisions, warrants;
