@@ -14,7 +14,7 @@ GO
 INSERT INTO L_Functie (id_functie, nume, in_complet) VALUES
 (1, N'Administrator', 0), (2, N'Judecător', 1), (3, N'Grefier', 0)
 GO
-INSERT INTO N_TipCategorieCaz (id, nume) VALUES (1, N'Civil'), (2, N'Penal')
+INSERT INTO N_TipCategorieCaz (id, nume) VALUES (1, N'Penal'), (2, N'Civil')
 GO
 INSERT INTO N_TipStadiuProcesual (id, nume) VALUES (1, N'Fond'), (2, N'Apel'), (3, N'Recurs'), (4, N'Recurs în casaţie')
 GO
@@ -169,5 +169,5 @@ INNER JOIN Personal p ON p.id_personal = c.id_personal
 INNER JOIN local_groups g ON g.nume_grup = CASE p.utilizator WHEN 'admin' THEN N'Administratori' ELSE N'Grefieri' END
 GO
 INSERT INTO local_personal_drepturi_dosar (id_personal, id_tipcategoriecaz, permisiuni)
-SELECT id_personal, 1, 'CAMT' FROM Personal WHERE utilizator = 'grefier'
+SELECT id_personal, 2, 'CAMT' FROM Personal WHERE utilizator = 'grefier'
 GO

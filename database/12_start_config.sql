@@ -3,8 +3,8 @@
 USE ecris_cdms_2007
 GO
 INSERT INTO Master_Config (nume_parametru, tip_valoare, valoare_int, valoare_str, descriere) VALUES
-('id_materie_penala', 'int', 2, '2', N'Materia penală (N_TipCategorieCaz)'),
-('id_materie_civil', 'int', 1, '1', N'Materia civilă (N_TipCategorieCaz)'),
+('id_materie_penala', 'int', 1, '1', N'Materia penală (N_TipCategorieCaz)'),
+('id_materie_civil', 'int', 2, '2', N'Materia civilă (N_TipCategorieCaz)'),
 ('tipstadiu_procesual_STA_recurs', 'int', 3, '3', N'Stadiul procesual recurs (N_TipStadiuProcesual)'),
 ('tipstadiu_procesual_STA_recurs_in_casatie', 'int', 4, '4', N'Stadiul procesual recurs în casaţie (N_TipStadiuProcesual)'),
 ('id_functie_admin', 'int', 1, '1', N'Funcţia administratorului (L_Functie)'),

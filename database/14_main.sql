@@ -205,9 +205,9 @@ GO
 
 -- Seed: the object types, a panel of each department and a drafting period.
 INSERT INTO N_TipObiectDosar (id_tipobiectdosar, denumire, id_tipcategoriecaz) VALUES
-(1, N'pretenţii', 1), (2, N'furt', 2)
+(1, N'pretenţii', 2), (2, N'furt', 1)
 GO
 INSERT INTO Complet (nume, id_departament) VALUES (N'C1', 1), (N'P1', 2)
 GO
-INSERT INTO PeriodOfTimeForEditing (TipCategorieCazID, TipStadiuProcesualId, TipObiectDosarID, NoOfDays) VALUES (1, 1, 1, 30)
+INSERT INTO PeriodOfTimeForEditing (TipCategorieCazID, TipStadiuProcesualId, TipObiectDosarID, NoOfDays) VALUES (2, 1, 1, 30)
 GO

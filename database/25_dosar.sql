@@ -373,10 +373,10 @@ GO
 UPDATE N_TipObiectDosar SET filtru1 = 2 WHERE id_tipobiectdosar = 2
 GO
 INSERT INTO N_TipObiectDosar (id_tipobiectdosar, denumire, id_tipcategoriecaz, family_violence, filtru1) VALUES
-(3, N'contestaţie la executare', 1, 0, NULL),
-(4, N'ordin de protecţie', 1, 1, NULL),
-(5, N'divorţ', 1, 0, NULL),
-(6, N'furt calificat', 2, 0, 1)
+(3, N'contestaţie la executare', 2, 0, NULL),
+(4, N'ordin de protecţie', 2, 1, NULL),
+(5, N'divorţ', 2, 0, NULL),
+(6, N'furt calificat', 1, 0, 1)
 GO
 INSERT INTO Master_Config (nume_parametru, tip_valoare, valoare_int, valoare_str, descriere) VALUES
 ('id_institutie_parchet', 'int', 1, '1', N'Tipul de entitate judiciară al parchetelor (sursele listate primele la penal)'),

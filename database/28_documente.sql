@@ -437,5 +437,5 @@ INSERT INTO Master_Config (nume_parametru, tip_valoare, valoare_int, valoare_str
 GO
 INSERT INTO L_Functie (id_functie, nume, in_complet) VALUES (5, N'Dactilograf', 0)
 GO
-INSERT INTO N_TipCategorieCaz_X_TipParteInDosar (id_TipCategorieCaz, id_TipParteInDosar) VALUES (1, 1), (1, 2), (1, 3), (1, 4), (1, 7), (1, 8), (2, 5), (2, 6), (2, 7), (2, 8)
+INSERT INTO N_TipCategorieCaz_X_TipParteInDosar (id_TipCategorieCaz, id_TipParteInDosar) VALUES (2, 1), (2, 2), (2, 3), (2, 4), (2, 7), (2, 8), (1, 5), (1, 6), (1, 7), (1, 8)
 GO

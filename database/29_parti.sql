@@ -224,7 +224,7 @@ UPDATE N_TipParteInDosar SET IsStatistical = 1 WHERE participant = 0
 GO
 INSERT INTO N_TipParteInDosar (id, nume, participant, IsStatistical) VALUES (9, N'Parte vătămată', 0, 1), (10, N'Parte civilă', 0, 1)
 GO
-INSERT INTO N_TipCategorieCaz_X_TipParteInDosar (id_TipCategorieCaz, id_TipParteInDosar) VALUES (2, 9), (2, 10)
+INSERT INTO N_TipCategorieCaz_X_TipParteInDosar (id_TipCategorieCaz, id_TipParteInDosar) VALUES (1, 9), (1, 10)
 GO
 INSERT INTO N_TipClass (id, nume) VALUES (1, N'Inculpat'), (2, N'Parte vătămată'), (3, N'Parte civilă'), (4, N'Reclamant'), (5, N'Pârât')
 GO

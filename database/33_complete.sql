@@ -8,8 +8,8 @@ GO
 
 -- The matters (N_TipCategorieCaz) a department judges (Departament.tipcategoriecaz,
 -- 27_transfer.sql), as |1|2|: the objects a panel is offered are of these.
-UPDATE Departament SET tipcategoriecaz = '|1|' WHERE nume = N'Secţia I civilă'
-UPDATE Departament SET tipcategoriecaz = '|2|' WHERE nume = N'Secţia penală'
+UPDATE Departament SET tipcategoriecaz = '|2|' WHERE nume = N'Secţia I civilă'
+UPDATE Departament SET tipcategoriecaz = '|1|' WHERE nume = N'Secţia penală'
 GO
 
 -- minori_arestati: the kinds of dossiers the panel takes (|1|3|: with minors, with arrested,

@@ -304,7 +304,7 @@ Public Class AdminNomenclaturesTests
 
     <Fact>
     Public Sub EditingPeriodsAreAssignedAndModified()
-        Db.Exec("INSERT INTO N_TipObiectDosar (id_tipobiectdosar, denumire, id_tipcategoriecaz) VALUES (9012, 'test12 obiect', 2)")
+        Db.Exec("INSERT INTO N_TipObiectDosar (id_tipobiectdosar, denumire, id_tipcategoriecaz) VALUES (9012, 'test12 obiect', 1)")
         Try
             Dim b As Browser = LogIn()
             FromMenu(b, "Perioade de redactare")
@@ -334,13 +334,13 @@ Public Class AdminNomenclaturesTests
 
     <Fact>
     Public Sub DossierObjectsAreSearchedAndModified()
-        Db.Exec("INSERT INTO N_TipObiectDosar (id_tipobiectdosar, denumire, id_tipcategoriecaz, complexitate) VALUES (9012, 'test12 obiect', 2, 3) " &
+        Db.Exec("INSERT INTO N_TipObiectDosar (id_tipobiectdosar, denumire, id_tipcategoriecaz, complexitate) VALUES (9012, 'test12 obiect', 1, 3) " &
                 "INSERT INTO L_TipTermen (tiptermen, zile_start, zile_stop) VALUES ('test12 termen', 0, 30)")
         Try
             Dim b As Browser = LogIn()
             FromMenu(b, "Obiecte dosar")
             Dim p As String = "ctl00$ContentPlaceHolder1$"
-            b.Post(p & "btnCauta", p & "txtObjectName", "test12", p & "WcComboIdCategorieCaz$DropDownList1", "2")
+            b.Post(p & "btnCauta", p & "txtObjectName", "test12", p & "WcComboIdCategorieCaz$DropDownList1", "1")
             Assert.Contains(">test12 obiect</a></td><td>Penal</td><td>3</td>", b.Html)
             Assert.DoesNotContain(">furt</a>", b.Html)
             b.Get("obiect.aspx?id_tipobiectdosar=9012")

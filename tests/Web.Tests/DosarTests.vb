@@ -17,7 +17,7 @@ Public Class DosarTests
 
     ' Registers a dossier as the procedure the creation page calls; returns its id.
     Friend Shared Function Dosar(ByVal obiect As String, Optional ByVal departament As Integer = 1, Optional ByVal data As String = Nothing,
-                                 Optional ByVal tipobiect As Integer = 1, Optional ByVal numar As String = Nothing, Optional ByVal categorie As Integer = 1) As Long
+                                 Optional ByVal tipobiect As Integer = 1, Optional ByVal numar As String = Nothing, Optional ByVal categorie As Integer = 2) As Long
         Return CLng(Db.Scalar("DECLARE @id bigint, @nr varchar(25), @dep int SET @dep = " & departament & " " &
             "EXEC Dosar_Adauga @id_departament = @dep OUTPUT, @data_dosar = '" & If(data, Date.Today.ToString("dd/MM/yyyy")) & "', " &
             "@id_tipcategoriecaz = " & categorie & ", @Id_StadiuProcesual = 1, @id_tipobiect = " & tipobiect & ", @obiectdosar = N'" & obiect & "', " &
@@ -70,7 +70,7 @@ Public Class DosarTests
     Private Shared Function FormularCivil() As Browser
         Dim b As Browser = LogIn("admin")
         b.Get(Regex.Match(b.Get("Default.aspx"), "href=""([^""]*dosar_creare.aspx)""").Groups(1).Value)
-        b.PostBack("id_tipcategoriecaz_cnt", "", "id_tipcategoriecaz_cnt", "1", "uiSecondaryObjectsList", Nothing)
+        b.PostBack("id_tipcategoriecaz_cnt", "", "id_tipcategoriecaz_cnt", "2", "uiSecondaryObjectsList", Nothing)
         Return b
     End Function
 
@@ -207,9 +207,9 @@ Public Class DosarTests
             b.Get("Dosar_cautare.aspx")
             b.Post("btnSearch", "id_categorie_caz", "1")
             Assert.Equal(2, Regex.Matches(b.Post("btnSearch", "cbPenalCode", "1"), """9901"">T9 obiect NCPP").Count)
-            Assert.DoesNotContain(""">pretenţii", b.Html)
+            Assert.DoesNotContain(""">furt calificat", b.Html)
             Assert.DoesNotContain("""9901"">", b.Post("btnSearch", "cbPenalCode", "0"))
-            Assert.Equal(2, Regex.Matches(b.Html, """1"">pretenţii").Count)
+            Assert.Equal(2, Regex.Matches(b.Html, """6"">furt calificat").Count)
         Finally
             Db.Exec("DELETE FROM N_TipObiectDosar WHERE id_tipobiectdosar = 9901")
             Sterge()
@@ -232,7 +232,7 @@ Public Class DosarTests
             Assert.Equal("4:True", Randuri("SELECT id_tipobiectdosar, family_violence FROM Dosar WHERE obiectdosar = N'T9 violenta'"))
             ' Penal objects under the new code (NCPP) only.
             b = FormularCivil()
-            b.PostBack("id_tipcategoriecaz_cnt", "", "id_tipcategoriecaz_cnt", "2", "uiSecondaryObjectsList", Nothing)
+            b.PostBack("id_tipcategoriecaz_cnt", "", "id_tipcategoriecaz_cnt", "1", "uiSecondaryObjectsList", Nothing)
             Assert.Contains(">furt calificat</option>", b.Html)
             b.PostBack("cbPenalCode", "", "cbPenalCode", "1", "uiSecondaryObjectsList", Nothing)
             Assert.Contains(">furt</option>", b.Html)
@@ -499,7 +499,7 @@ Public Class DosarTests
             Db.Exec("INSERT INTO N_TipObiectDosar (id_tipobiectdosar, denumire, id_tipcategoriecaz, filtru1) VALUES (9901, N'T9 obiect NCPP', 1, 2)")
             Dim b As Browser = LogIn("admin")
             Deschide(b, id)
-            b.PostBack("WcComboIdCategorieCaz$DropDownList1", "", Liste.Concat({"WcComboIdCategorieCaz$DropDownList1", "2"}).ToArray())
+            b.PostBack("WcComboIdCategorieCaz$DropDownList1", "", Liste.Concat({"WcComboIdCategorieCaz$DropDownList1", "1"}).ToArray())
             Assert.Contains(">furt calificat</option>", b.Html)
             Assert.DoesNotContain(">pretenţii</option>", b.Html)
             ' Found by its code among the matter's objects.
@@ -509,13 +509,13 @@ Public Class DosarTests
             Assert.Contains("<option selected=""selected"" value=""6"">furt calificat</option>", b.Html)
             b.Post("btnDosarModifica", Liste.Concat({"tbxCompletareObiect", "T9 materie penala"}).ToArray())
             Assert.Contains("Informaţiile au fost salvate.", b.Html)
-            Assert.Equal("2:6", Randuri("SELECT id_tipcategoriecaz, id_tipobiectdosar FROM Dosar WHERE id_dosar = " & id))
+            Assert.Equal("1:6", Randuri("SELECT id_tipcategoriecaz, id_tipobiectdosar FROM Dosar WHERE id_dosar = " & id))
             Assert.Equal("6:T9 materie penala", Randuri("SELECT id_tipobiectdosar, obiectdosar FROM Dosar_Obiect WHERE principal = 1 AND id_dosar = " & id))
             b.PostBack("WcComboIdCategorieCaz$DropDownList1", "", Liste.Concat({"WcComboIdCategorieCaz$DropDownList1", "1"}).ToArray())
-            Assert.Contains(">pretenţii</option>", b.Html)
+            Assert.Contains(">furt calificat</option>", b.Html)
             b.PostBack("cbPenalCode", "", Liste.Concat({"cbPenalCode", "1"}).ToArray())
             Assert.Contains(">T9 obiect NCPP</option>", b.Html)
-            Assert.DoesNotContain(">pretenţii</option>", b.Html)
+            Assert.DoesNotContain(">furt calificat</option>", b.Html)
         Finally
             Sterge()
             Db.Exec("DELETE FROM N_TipObiectDosar WHERE id_tipobiectdosar = 9901")
@@ -619,7 +619,7 @@ Public Class DosarTests
             Db.Exec("INSERT INTO Personal (nume, prenume, id_departament, utilizator, parola, id_functie, activ) VALUES (N'Judecător', N'T9', 1, 't9judecator', 'x', 2, 1) " &
                     "INSERT INTO local_personal_cfg (id_personal, id_departament, model) SELECT id_personal, 1, 0 FROM Personal WHERE utilizator = 't9judecator'")
             Dim judecator As String = CStr(Db.Scalar("SELECT id_personal FROM Personal WHERE utilizator = 't9judecator'"))
-            Dim unu As Long = Dosar("T9 responsabil unu", categorie:=2, tipobiect:=2), doi As Long = Dosar("T9 responsabil doi", categorie:=2, tipobiect:=2)
+            Dim unu As Long = Dosar("T9 responsabil unu", categorie:=2, tipobiect:=1), doi As Long = Dosar("T9 responsabil doi", categorie:=2, tipobiect:=1)
             Db.Exec("UPDATE Dosar SET complet_responsabil = 1 WHERE id_dosar IN (" & unu & ", " & doi & ")")
             Dim b As Browser = LogIn("admin")
             b.Get("dosar_asociere_responsabil.aspx")

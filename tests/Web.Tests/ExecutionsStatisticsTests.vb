@@ -64,7 +64,7 @@ Public Class ExecutionsStatisticsTests
 
     <Fact>
     Public Sub ASecondaryObjectIsAddedWithItsFamilyViolence()
-        Dim id As Long = Dossier(1671, 1)
+        Dim id As Long = Dossier(1671, 2)
         Dim b As Browser = Page(id)
         b.PostBack("ddlObject", "", "ddlObject", "1")
         Assert.DoesNotContain("name=""chkFamilyViolence""", b.Html)

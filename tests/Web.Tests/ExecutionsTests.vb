@@ -15,9 +15,9 @@ Public Module ExecutionsData
         Return b
     End Function
 
-    ' A dossier numar/2/2024 of the matter (2 penal) with the party "Popescu Ion" and a decision
+    ' A dossier numar/2/2024 of the matter (1 penal) with the party "Popescu Ion" and a decision
     ' (Hotărâre nr. 55 of 05/03/2024) given in its hearing; returns its id.
-    Public Function Dossier(ByVal numar As Integer, Optional ByVal matter As Integer = 2) As Long
+    Public Function Dossier(ByVal numar As Integer, Optional ByVal matter As Integer = 1) As Long
         Return CLng(Db.Scalar(
             "DECLARE @d bigint, @s bigint, @doc bigint " &
             "INSERT INTO Dosar (numar, numar_national, data, data_initiala, id_departament, id_tipcategoriecaz, id_tipstadiuprocesual, id_tipobiectdosar, obiectdosar, creator) " &
@@ -146,7 +146,7 @@ Public Class ExecutionsCreateSearchTests
 
     <Fact>
     Public Sub OnlyAPenalDossierOfTheDepartmentIsLoaded()
-        Dossier(1603, matter:=1)
+        Dossier(1603, matter:=2)
         Dim b As Browser = LogIn()
         b.Get("Executions_CreateSearch.aspx")
         b.Post(P & "uxGetDossierData", P & "uxDossierNumber", "1603/2/2024")

@@ -37,7 +37,7 @@ Public Class HearingsTests
         Dim t As System.Data.DataTable = Db.Table(
             "DECLARE @d bigint, @s bigint " &
             "INSERT INTO Dosar (numar, numar_national, data, data_initiala, id_departament, id_tipcategoriecaz, id_tipstadiuprocesual, id_tipobiectdosar, obiectdosar, creator) " &
-            "VALUES (" & numar & ", '" & numar & "/2/' + CAST(YEAR(GETDATE()) AS varchar), GETDATE(), GETDATE(), 1, 1, 1, 1, N'pretenţii', 1) " &
+            "VALUES (" & numar & ", '" & numar & "/2/' + CAST(YEAR(GETDATE()) AS varchar), GETDATE(), GETDATE(), 1, 2, 1, 1, N'pretenţii', 1) " &
             "SET @d = SCOPE_IDENTITY() " &
             "INSERT INTO Sedinta (data, id_complet, id_departament, ora) VALUES (DATEADD(d, -" & daysAgo & ", CONVERT(datetime, CONVERT(varchar(10), GETDATE(), 120), 120)), 1, 1, '09:00') " &
             "SET @s = SCOPE_IDENTITY() " &
@@ -389,7 +389,7 @@ Public Class HearingsTests
         Dim d As String = ids(0).ToString(), s As String = ids(1).ToString()
         Db.Exec("INSERT INTO L_Redactors (name, departmentid) VALUES (N'Registru1180', 1) " &
                 "INSERT INTO RedactorXSolutionDocument (redactorid, tipdocumentid) SELECT id, 1 FROM L_Redactors WHERE name = N'Registru1180' " &
-                "INSERT INTO RedactorsJuridicalMatters (reactorid, id_tipcategoriecaz) SELECT id, 1 FROM L_Redactors WHERE name = N'Registru1180' " &
+                "INSERT INTO RedactorsJuridicalMatters (reactorid, id_tipcategoriecaz) SELECT id, 2 FROM L_Redactors WHERE name = N'Registru1180' " &
                 "INSERT INTO RedactorXStadiuProcesual (redactorid, tipstadiuprocesualid) SELECT id, 1 FROM L_Redactors WHERE name = N'Registru1180'")
         Dim clerk As String = Db.Scalar("SELECT id_personal FROM Personal WHERE utilizator = 'grefier'").ToString()
         Try

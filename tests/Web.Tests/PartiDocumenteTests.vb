@@ -14,11 +14,11 @@ Public Class PartiDocumenteTests
         Return b
     End Function
 
-    ' A dossier numbered numar/court/year of the department, civil (matter 1) or penal (2); its id.
-    Private Shared Function NewDossier(ByVal numar As Integer, Optional ByVal departament As Integer = 1, Optional ByVal materie As Integer = 1) As Long
+    ' A dossier numbered numar/court/year of the department, civil (matter 2) or penal (1); its id.
+    Private Shared Function NewDossier(ByVal numar As Integer, Optional ByVal departament As Integer = 1, Optional ByVal materie As Integer = 2) As Long
         Return CLng(Db.Scalar(
             "INSERT INTO Dosar (numar, numar_national, data, data_initiala, id_departament, id_tipcategoriecaz, id_tipstadiuprocesual, id_tipobiectdosar, obiect, creator) " &
-            "SELECT " & numar & ", '" & numar & "/' + CAST(id AS varchar) + '/' + CAST(YEAR(GETDATE()) AS varchar), GETDATE(), GETDATE(), " & departament & ", " & materie & ", 1, " & materie & ", N'obiect " & numar & "', 1 " &
+            "SELECT " & numar & ", '" & numar & "/' + CAST(id AS varchar) + '/' + CAST(YEAR(GETDATE()) AS varchar), GETDATE(), GETDATE(), " & departament & ", " & materie & ", 1, " & (3 - materie) & ", N'obiect " & numar & "', 1 " &
             "FROM Institutie WHERE curenta = 1 SELECT SCOPE_IDENTITY()"))
     End Function
 
@@ -176,7 +176,7 @@ Public Class PartiDocumenteTests
         ' A warrant is added only to a penal dossier, where its register numbers it; a solution that
         ' closes the dossier is added only from the hearings.
         Dim civil As Long = NewDossier(9105)
-        Dim penal As Long = NewDossier(9106, materie:=2)
+        Dim penal As Long = NewDossier(9106, materie:=1)
         Try
             Dim b As Browser = LogIn("admin")
             b.Get("dosar_documente.aspx?id_dosar=" & civil)
@@ -193,7 +193,7 @@ Public Class PartiDocumenteTests
             b.Post(P & "btnAddDocument", P & "lbTipDocumente", "6", P & "txtNumar", "5")
             Assert.Contains("Documentul de tip mandat a fost adăugat, dar nu are mandat asociat.", b.Html)
             Dim r As Integer = CInt(Db.Scalar("INSERT INTO L_Redactors (name, departmentid) VALUES (N'Registrul mandatelor 9106', 1) SELECT SCOPE_IDENTITY()"))
-            Db.Exec("INSERT INTO RedactorXSolutionDocument VALUES (" & r & ", 6) INSERT INTO RedactorsJuridicalMatters VALUES (" & r & ", 2) INSERT INTO RedactorXStadiuProcesual VALUES (" & r & ", 1)")
+            Db.Exec("INSERT INTO RedactorXSolutionDocument VALUES (" & r & ", 6) INSERT INTO RedactorsJuridicalMatters VALUES (" & r & ", 1) INSERT INTO RedactorXStadiuProcesual VALUES (" & r & ", 1)")
             b.Get("dosar_documente.aspx?id_dosar=" & penal)
             b.PostBack(P & "rblDocument$1", "", P & "rblDocument", "1")
             b.Post(P & "btnAddDocument", P & "lbTipDocumente", "6", P & "txtNumar", "5")
@@ -369,7 +369,7 @@ Public Class PartiDocumenteTests
         ' dosar_parte_statistica.aspx (009), from the parties' list: an accused of a penal dossier
         ' must give every mandatory answer; asking for an interpreter asks for the language too;
         ' the saved form is completed and not closed, with the chosen citizenship.
-        Dim d As Long = NewDossier(9111, materie:=2)
+        Dim d As Long = NewDossier(9111, materie:=1)
         Try
             Dim parte As Long = NewParty(d, "Popescu Ion", 5, 1, clasa:=1)
             Dim b As Browser = LogIn("admin")

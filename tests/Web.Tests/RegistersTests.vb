@@ -32,7 +32,7 @@ Public Class RegistersTests
         Dim b As Browser = LogIn("admin", "admin/index.aspx")
         Try
             b.Get("admin/redactorAdmin.aspx")
-            b.Post("btnAdauga", "txtNume", "Redactor 1801", "WcComboDepartment$DropDownList1", "1", "lstMatter", "1", "lstStadiuProcesual", "1", "lstTipDocument", "1", "chkActiv", "on")
+            b.Post("btnAdauga", "txtNume", "Redactor 1801", "WcComboDepartment$DropDownList1", "1", "lstMatter", "2", "lstStadiuProcesual", "1", "lstTipDocument", "1", "chkActiv", "on")
             Assert.Contains("Adăugare efectuată.", b.Html)
             Dim id As String = Db.Scalar("SELECT id FROM L_Redactors WHERE name = N'Redactor 1801' AND departmentid = 1").ToString()
             Assert.Equal(1, CInt(Db.Scalar("SELECT COUNT(*) FROM RedactorXSolutionDocument WHERE redactorid = " & id & " AND tipdocumentid = 1")))
@@ -98,13 +98,13 @@ Public Class RegistersTests
     <Fact>
     Public Sub DrafterIsRefusedWhenIncompleteRepeatedNotPenalForWarrantsOrInUse()
         Dim r As Integer = CInt(Db.Scalar("INSERT INTO L_Redactors (name, departmentid) VALUES (N'Redactor 1803', 1) SELECT SCOPE_IDENTITY()"))
-        Db.Exec("INSERT INTO RedactorXSolutionDocument (redactorid, tipdocumentid) VALUES (" & r & ", 1) INSERT INTO RedactorsJuridicalMatters (reactorid, id_tipcategoriecaz) VALUES (" & r & ", 1) " &
+        Db.Exec("INSERT INTO RedactorXSolutionDocument (redactorid, tipdocumentid) VALUES (" & r & ", 1) INSERT INTO RedactorsJuridicalMatters (reactorid, id_tipcategoriecaz) VALUES (" & r & ", 2) " &
                 "INSERT INTO RedactorXStadiuProcesual (redactorid, tipstadiuprocesualid) VALUES (" & r & ", 1)")
         Dim d As Long = 0
         Try
             Dim b As Browser = LogIn("admin", "admin/index.aspx")
             b.Get("admin/redactorAdmin.aspx")
-            Dim form() As String = {"WcComboDepartment$DropDownList1", "1", "lstMatter", "1", "lstStadiuProcesual", "1", "lstTipDocument", "1", "chkActiv", "on"}
+            Dim form() As String = {"WcComboDepartment$DropDownList1", "1", "lstMatter", "2", "lstStadiuProcesual", "1", "lstTipDocument", "1", "chkActiv", "on"}
             b.Post("btnAdauga", form.Concat({"txtNume", " "}).ToArray())
             Assert.Contains("Numele redactorului este câmp obligatoriu.", b.Html)
             b.Post("btnAdauga", form.Concat({"txtNume", "Redactor 1803 bis", "lstStadiuProcesual", Nothing}).ToArray())
@@ -134,7 +134,7 @@ Public Class RegistersTests
     Private Shared Function NewDossier(ByVal numar As Integer, Optional ByVal departament As Integer = 1, Optional ByVal data As String = "GETDATE()") As Long
         Return CLng(Db.Scalar(
             "INSERT INTO Dosar (numar, numar_national, data, data_initiala, id_departament, id_tipcategoriecaz, id_tipstadiuprocesual, id_tipobiectdosar, obiect, creator) " &
-            "SELECT " & numar & ", '" & numar & "/' + CAST(id AS varchar) + '/' + CAST(YEAR(GETDATE()) AS varchar), " & data & ", " & data & ", " & departament & ", 1, 1, 1, N'obiect " & numar & "', 1 " &
+            "SELECT " & numar & ", '" & numar & "/' + CAST(id AS varchar) + '/' + CAST(YEAR(GETDATE()) AS varchar), " & data & ", " & data & ", " & departament & ", 2, 1, 1, N'obiect " & numar & "', 1 " &
             "FROM Institutie WHERE curenta = 1 SELECT SCOPE_IDENTITY()"))
     End Function
 
@@ -473,7 +473,7 @@ Public Class RegistersTests
             b.Get("rap_opis_alfabetic.aspx")
             ' The matter chosen offers its objects.
             Dim matter As String = FieldName(b.Html, "WcComboIdCategorieCaz$DropDownList1")
-            b.PostBack(matter, "", matter, "1")
+            b.PostBack(matter, "", matter, "2")
             Dim obj As String = FieldName(b.Html, "WcComboObiectul$DropDownList1")
             Assert.Contains("<option value=""5"">divorţ</option>", b.Html)
             Assert.DoesNotContain(">furt</option>", b.Html)

@@ -119,7 +119,7 @@ Public Class ReportsTests
 
     <Fact>
     Public Sub ProsecutorSheetShowsTheFileTheProsecutorSent()
-        Dim d As Long = Dossier(19001, 2, 1, "20980110")
+        Dim d As Long = Dossier(19001, 1, 1, "20980110")
         Db.Exec("INSERT INTO ProsecutorDossiers (id_dosar, ProsecutorNumarNational, XmlContent, ProsecutorIDTransfer) VALUES (" & d & ", '19/P/2097', N'&lt;p&gt;Inculpat: T19 Popescu&lt;/p&gt;', 1)")
         Dim b As Browser = LogIn()
         b.Get("ProsecutorFisa.aspx?id_dosar=" & d)
@@ -133,8 +133,8 @@ Public Class ReportsTests
     Public Sub DuplicatesReportListsTheSimilarDossiersOfThePeriod()
         ' Dossiers with the same object and a party of the same name are similar; another object
         ' or no common party is not.
-        Dim d1 As Long = Dossier(19101, 1, 1, "20980110"), d2 As Long = Dossier(19102, 1, 1, "20980112")
-        Dim d3 As Long = Dossier(19103, 1, 1, "20980111", 3), d4 As Long = Dossier(19104, 1, 1, "20980111")
+        Dim d1 As Long = Dossier(19101, 2, 1, "20980110"), d2 As Long = Dossier(19102, 2, 1, "20980112")
+        Dim d3 As Long = Dossier(19103, 2, 1, "20980111", 3), d4 As Long = Dossier(19104, 2, 1, "20980111")
         Party(d1, "T19 Ionescu Vasile", 1, 1) : Party(d2, "T19 Ionescu Vasile", 2, 2) : Party(d3, "T19 Ionescu Vasile", 1, 1) : Party(d4, "T19 Pop Ana", 1, 1)
         Dim b As Browser = LogIn()
         FromMenu(b, "Duplicate")
@@ -153,7 +153,7 @@ Public Class ReportsTests
 
     <Fact>
     Public Sub CircuitReportFiltersTheMovesByLocationDirectionNumberAndDate()
-        Dim d As Long = Dossier(19201, 1, 1, "20980110")
+        Dim d As Long = Dossier(19201, 2, 1, "20980110")
         Dim registry As String = Db.Scalar("SELECT id_locatie_intern FROM Locatie_Intern WHERE nume = 'Registratură'").ToString()
         Dim archive As String = Db.Scalar("SELECT id_locatie_intern FROM Locatie_Intern WHERE nume = 'Arhivă'").ToString()
         Db.Exec("INSERT INTO Dosar_Circuit_Intern (id_dosar, in_out, data_operatie, id_locatie_intern_sursa, id_locatie_intern_destinatie) VALUES " &
@@ -184,7 +184,7 @@ Public Class ReportsTests
     Public Sub FeesReportFiltersPagesAndPrintsTheFees()
         ' A fee and a payment against it entered on the dossier's fees page; its legal basis and
         ' payment facility set on it.
-        Dim d As Long = Dossier(19301, 1, 1, "20980110")
+        Dim d As Long = Dossier(19301, 2, 1, "20980110")
         Dim b As Browser = LogIn()
         b.Get("dosar_taxe_edit.aspx?id_dosar=" & d)
         b.Post("btn_adauga", "actiune", "adauga", "id_taxa", "1", "data_ziua", "10", "data_luna", "3", "data_anul", "2098", "valoare", "150,50", "nume", "T19 Popescu")
@@ -193,7 +193,7 @@ Public Class ReportsTests
         b.Post("btn_adauga", "actiune", "adauga", "data_ziua", "11", "data_luna", "3", "data_anul", "2098", "valoare", "50", "nume", "T19 Popescu")
         Db.Exec("UPDATE Sedinta_Dosar_Taxa SET id_temeilegal = 2, id_facilitate = 2 WHERE id_sedinta_dosar_taxa = " & fee)
         ' Eleven fees of another dossier, of the other legal basis.
-        Dim d2 As Long = Dossier(19302, 1, 2, "20980120", 3)
+        Dim d2 As Long = Dossier(19302, 2, 2, "20980120", 3)
         For i As Integer = 1 To 11
             Db.Exec("INSERT INTO Sedinta_Dosar_Taxa (id_dosar, id_tiptaxa, data, valoare, id_temeilegal) VALUES (" & d2 & ", 1, '20980301', " & i & ", 1)")
         Next
@@ -239,13 +239,13 @@ Public Class ReportsTests
         ' Penal dossiers at first instance: the conclusion with its defendant and the dossier's
         ' warrant; the decision that closes the dossier, a civil conclusion and one on appeal are
         ' left out.
-        Dim d As Long = Dossier(19401, 2, 1, "20980201", 2)
+        Dim d As Long = Dossier(19401, 1, 1, "20980201", 2)
         Dim p As Long = Party(d, "T19 Popa Dan", 5, 2)
         Document(d, 2, "15", "20980205", "'|" & p & "|'")
         Document(d, 6, "7/M", "20980206")
         Document(d, 1, "100", "20980210")
-        Document(Dossier(19402, 1, 1, "20980201"), 2, "16", "20980205")
-        Document(Dossier(19403, 2, 2, "20980201", 2), 2, "17", "20980205")
+        Document(Dossier(19402, 2, 1, "20980201"), 2, "16", "20980205")
+        Document(Dossier(19403, 1, 2, "20980201", 2), 2, "17", "20980205")
         Dim b As Browser = LogIn()
         FromMenu(b, "Mandate de arestare preventivă")
         b.Post("btnFiltreaza", DateBoxes("WcDateFrom", "01/02/2098").Concat(DateBoxes("WcDateTo", "28/02/2098")).Concat({"format", "rbA3", "orientare", "rbPortrait"}).ToArray())
@@ -269,7 +269,7 @@ Public Class ReportsTests
 
     <Fact>
     Public Sub RegisterShowsAThousandRowsAPageAndWritesEachPage()
-        Dim d As Long = Dossier(19410, 2, 1, "20980201", 2)
+        Dim d As Long = Dossier(19410, 1, 1, "20980201", 2)
         Db.Exec("INSERT INTO Document (id_dosar, id_departament, id_tipdocument, numar, data) SELECT " & d & ", 1, 2, CAST(n AS varchar(10)), DATEADD(minute, n, '20980301') " &
                 "FROM (SELECT TOP 1001 ROW_NUMBER() OVER (ORDER BY a.id) AS n FROM N_TipDocument a, N_TipDocument b, N_TipDocument c) x")
         Dim b As Browser = LogIn()
@@ -290,12 +290,12 @@ Public Class ReportsTests
 
     <Fact>
     Public Sub ValuesRegisterListsTheCrimeObjectsOfTheDossiersReceived()
-        Dim d As Long = Dossier(19501, 2, 1, "20980201", 2)
+        Dim d As Long = Dossier(19501, 1, 1, "20980201", 2)
         Party(d, "T19 Vlad Ion", 5, 2)
         Db.Exec("UPDATE Dosar SET CrimeObjects = 1, CrimeObjectsText = N'un cuţit T19' WHERE id_dosar = " & d & " " &
                 "INSERT INTO Dosar_Inclus (id_dosar, numar, data) VALUES (" & d & ", '88/P/2097', '20971215') " &
-                "UPDATE Dosar SET CrimeObjects = 1 WHERE id_dosar = " & Dossier(19502, 2, 1, "20980201", 2))
-        Dossier(19503, 2, 1, "20980201", 2)
+                "UPDATE Dosar SET CrimeObjects = 1 WHERE id_dosar = " & Dossier(19502, 1, 1, "20980201", 2))
+        Dossier(19503, 1, 1, "20980201", 2)
         Dim b As Browser = LogIn()
         FromMenu(b, "Valori şi obiecte ale infracţiunilor")
         b.Post("btnFiltreaza", DateBoxes("WcDateFrom", "01/02/2098").Concat(DateBoxes("WcDateTo", "01/02/2098")).ToArray())
@@ -315,7 +315,7 @@ Public Class ReportsTests
         ' came in April and May.
         Dim clerk As String = Db.Scalar("SELECT id_personal FROM Personal WHERE utilizator = 'grefier'").ToString()
         Dim admin As String = Db.Scalar("SELECT id_personal FROM Personal WHERE utilizator = 'admin'").ToString()
-        Dim d1 As Long = Dossier(19601, 1, 1, "20980110"), d2 As Long = Dossier(19602, 1, 1, "20980120")
+        Dim d1 As Long = Dossier(19601, 2, 1, "20980110"), d2 As Long = Dossier(19602, 2, 1, "20980120")
         Db.Exec("UPDATE Document SET id_personal_redactare = " & clerk & " WHERE id_document = " & Document(d1, 1, "100", "20980301") & " " &
                 "UPDATE Document SET id_personal_redactare = " & admin & " WHERE id_document = " & Document(d2, 1, "200", "20980302") & " " &
                 "INSERT INTO SolutionsFromOtherCourts (source_numar_national, source_institute_id, source_session_date, source_solution_type_id, source_solution_document_number, d_received_date, d_dosar_id, d_numar_national) VALUES " &
@@ -345,7 +345,7 @@ Public Class ReportsTests
     Public Sub ConclusionsOnAppealRegisterShowsEachConclusionsOwnPersons()
         ' Two conclusions pronounced in a hearing on appeal, each about another defendant; the
         ' first was put into execution with its judicial expenses.
-        Dim d As Long = Dossier(19701, 2, 3, "20980202", 2)
+        Dim d As Long = Dossier(19701, 1, 3, "20980202", 2)
         Dim p1 As Long = Party(d, "T19 Stan Vasile", 5, 2), p2 As Long = Party(d, "T19 Radu Mihai", 5, 2)
         Db.Exec("INSERT INTO Parte_Detalii (id_parte, pf_nume, pf_prenume) VALUES (" & p1 & ", N'Stan', N'Vasile'), (" & p2 & ", N'Radu', N'Mihai') " &
                 "INSERT INTO Adresa (id_parte, adresa) VALUES (" & p1 & ", N'Str. Mare 1')")
@@ -370,7 +370,7 @@ Public Class ReportsTests
 
     <Fact>
     Public Sub DossierDocumentsReportListsTheDocumentsOfADossier()
-        Dim d As Long = Dossier(19801, 2, 1, "20980110", 2)
+        Dim d As Long = Dossier(19801, 1, 1, "20980110", 2)
         Dim c As Long = Document(d, 2, "15", "20980205")
         Document(d, 3, "1", "20980110")
         Dim p As Long = Party(d, "T19 Dinu Ion", 5, 2)
@@ -403,7 +403,7 @@ Public Class ReportsTests
         ' the administrator) sees the parties of.
         Dim s As Long = CLng(Db.Scalar("INSERT INTO Sedinta (data, id_complet, id_departament, ora) VALUES ('20980305', 1, 1, '19:19') SELECT SCOPE_IDENTITY()"))
         Db.Exec("INSERT INTO Sedinta_Componenta (id_sedinta, id_personal, presedinte, ordine) SELECT " & s & ", id_personal, 1, 1 FROM Personal WHERE utilizator = 'admin'")
-        Dim d1 As Long = Dossier(19901, 2, 1, "20980110", 2), d2 As Long = Dossier(19902, 1, 2, "20980111")
+        Dim d1 As Long = Dossier(19901, 1, 1, "20980110", 2), d2 As Long = Dossier(19902, 2, 2, "20980111")
         Party(d1, "T19 Marin Ion", 1, 1) : Party(d1, "T19 Popa Dan", 5, 2) : Party(d2, "T19 Ascuns", 1, 1)
         Db.Exec("UPDATE Dosar SET DossierIsVisible = 0, creator = 2 WHERE id_dosar = " & d2 & " " &
                 "INSERT INTO Sedinta_Dosar (id_sedinta, id_dosar, solutie_sumar) VALUES (" & s & ", " & d1 & ", 'amână T19') " &
@@ -430,8 +430,8 @@ Public Class ReportsTests
         ' The matter narrows the docket.
         b.Get("rappar05_condicasedintelor.aspx")
         b.Post("btnAlege", DateBoxes("WcDateFrom", "05/03/2098"))
-        Dim civil As String = Regex.Match(b.Html, "name=""(chkMatter\$\d+)"" value=""1""").Groups(1).Value
-        b.Post("btnFiltreaza", "WcComboIdComplet$DropDownList1", panel, civil, "1")
+        Dim civil As String = Regex.Match(b.Html, "name=""(chkMatter\$\d+)"" value=""2""").Groups(1).Value
+        b.Post("btnFiltreaza", "WcComboIdComplet$DropDownList1", panel, civil, "2")
         rows = Preview(b.Html)
         Assert.Contains("Materia juridică: Civil", rows)
         Assert.Contains("1. 19902/2/2098", rows)
@@ -442,7 +442,7 @@ Public Class ReportsTests
     Public Sub ExecutionsRegisterListsTheDepartmentsPenalExecutions()
         ' An execution of an appeal's decision: its communication, the appeal declared against
         ' the decision, the dossier's transfer.
-        Dim d As Long = Dossier(19950, 2, 3, "20980110", 2)
+        Dim d As Long = Dossier(19950, 1, 3, "20980110", 2)
         Dim p As Long = Party(d, "T19 Stan Vasile", 5, 2)
         Dim s As Long = CLng(Db.Scalar("INSERT INTO Sedinta (data, id_complet, id_departament, ora) VALUES ('20980310', 1, 1, '19:19') SELECT SCOPE_IDENTITY()"))
         Dim c As Long = Document(d, 1, "55", "20980310")

@@ -311,7 +311,7 @@ Public Class DossierTransferTests
         Dim b As Browser = LogIn()
         b.Get(Page)
         b.PostBack(F & "ddlInstanta", "", F & "ddlInstanta", institution)
-        b.PostBack(F & "ddlMateriaJuridica", "", F & "ddlMateriaJuridica", "2")
+        b.PostBack(F & "ddlMateriaJuridica", "", F & "ddlMateriaJuridica", "1")
         b.Post(F & "btnTransfer", F & "txtNumarNational", number, F & "ddlStadiuProcesual", "1", F & "ddlObiectDosar", "6")
         Return b
     End Function
@@ -323,7 +323,7 @@ Public Class DossierTransferTests
         Dim id As Long = CLng(Db.Scalar("SELECT id_dosar FROM ProsecutorDossiers WHERE ProsecutorNumarNational = '1700/P/2026'"))
         Dim dossier As DataRow = Db.Table("SELECT numar_national, id_tipcategoriecaz, id_tipstadiuprocesual, id_tipobiectdosar, id_departament FROM Dosar WHERE id_dosar = " & id).Rows(0)
         Assert.Equal("Succes => " & CStr(dossier("numar_national")), message)
-        Assert.Equal("2|1|6|1", String.Join("|", dossier("id_tipcategoriecaz"), dossier("id_tipstadiuprocesual"), dossier("id_tipobiectdosar"), dossier("id_departament")))
+        Assert.Equal("1|1|6|1", String.Join("|", dossier("id_tipcategoriecaz"), dossier("id_tipstadiuprocesual"), dossier("id_tipobiectdosar"), dossier("id_departament")))
         Assert.Equal("Pavel Sorin|Stan Elena", Names("SELECT nume FROM Parte WHERE id_dosar = " & id & " ORDER BY nume"))
         Assert.Equal("1985-01-01|True|Lalelelor|7", String.Join("|", Db.Table("SELECT CONVERT(varchar(10), d.data_nastere, 120), d.sex, ad.strada, ad.numar FROM Parte p " &
             "INNER JOIN Parte_Detalii d ON d.id_parte = p.id_parte INNER JOIN Adresa a ON a.id_parte = p.id_parte INNER JOIN Adresa_Detalii ad ON ad.id_adresa = a.id_adresa " &
@@ -379,7 +379,7 @@ Public Class DossierTransferTests
         b.Post(F & "btnTransfer", F & "ddlStadiuProcesual", "2", F & "ddlObiectDosar", "6")
         Assert.Equal("Succes => 1711/2/2024*", WaitFor("SELECT mesaj FROM Dosar_Transfer WHERE stare = 1 AND numar_national = '1711/2/2024'"))
         Dim id As Long = CLng(Db.Scalar("SELECT id_dosar FROM Dosar WHERE numar_national = '1711/2/2024*'"))
-        Assert.Equal("2|2|6|1", String.Join("|", Db.Table("SELECT id_tipcategoriecaz, id_tipstadiuprocesual, id_tipobiectdosar, id_departament FROM Dosar WHERE id_dosar = " & id).Rows(0).ItemArray))
+        Assert.Equal("1|2|6|1", String.Join("|", Db.Table("SELECT id_tipcategoriecaz, id_tipstadiuprocesual, id_tipobiectdosar, id_departament FROM Dosar WHERE id_dosar = " & id).Rows(0).ItemArray))
         Assert.Equal("Popescu Ion|Popescu|1970-05-06|Str. Florilor 2|Braşov", String.Join("|", Db.Table(
             "SELECT p.nume, d.pf_nume, CONVERT(varchar(10), d.data_nastere, 120), a.adresa, ad.localitate FROM Parte p INNER JOIN Parte_Detalii d ON d.id_parte = p.id_parte " &
             "INNER JOIN Adresa a ON a.id_parte = p.id_parte INNER JOIN Adresa_Detalii ad ON ad.id_adresa = a.id_adresa WHERE p.id_dosar = " & id).Rows(0).ItemArray))
@@ -392,7 +392,7 @@ Public Class DossierTransferTests
     Public Sub MainObjectIsFoundByItsCodeInTheMatter()
         Dim b As Browser = LogIn()
         b.Get(Page)
-        b.PostBack(F & "ddlMateriaJuridica", "", F & "ddlMateriaJuridica", "2")
+        b.PostBack(F & "ddlMateriaJuridica", "", F & "ddlMateriaJuridica", "1")
         Assert.DoesNotContain("Obiectul cu acest cod nu există în lista materiei.", b.Html)
         b.Post(F & "btnObjectCauta", F & "txtObjectId", "6")
         Assert.Matches("ddlObiectDosar""[^>]*>(\s*<option[^>]*>[^<]*</option>)*\s*<option selected=""selected"" value=""6"">", b.Html)
@@ -409,7 +409,7 @@ Public Class DossierTransferTests
         Dim b As Browser = LogIn()
         b.Get(Page)
         b.PostBack(F & "ddlInstanta", "", F & "ddlInstanta", "1601")
-        b.PostBack(F & "ddlMateriaJuridica", "", F & "ddlMateriaJuridica", "2")
+        b.PostBack(F & "ddlMateriaJuridica", "", F & "ddlMateriaJuridica", "1")
         b.Post(F & "btnAddSecObj", F & "lbSecondaryObject", "2")
         b.Post(F & "btnAddSecObj", F & "lbSecondaryObject", "6")
         Dim rows As MatchCollection = Regex.Matches(b.Html, "name=""([^""]*secTxt\d+)""")
@@ -481,7 +481,7 @@ Public Class CreatedDossiersNumberTests
     Public Sub DossierUnderTheNumberOfAnotherCourtNotesHowManyItMadeOfIt()
         Dim b As Browser = LogIn()
         b.Get("dosar_creare.aspx")
-        b.PostBack("id_tipcategoriecaz_cnt", "", "id_tipcategoriecaz_cnt", "1", "uiSecondaryObjectsList", Nothing)
+        b.PostBack("id_tipcategoriecaz_cnt", "", "id_tipcategoriecaz_cnt", "2", "uiSecondaryObjectsList", Nothing)
         b.Post("btnSalveaza", "actiune", "adauga", "id_stadiuprocesual", "2", "id_tipobiect_cnt", "1", "completare_obiect", "T17 apel", "uiSecondaryObjectsList", Nothing,
                "id_tipdocument", "3", "tip_sursa", "0", "id_institutie_src", "1601", "nr_dosar_src", "1761/1601/2024", "genereaza_numar_unic", "2", "numar_unic_caz", "1761/1601/2024")
         ' The court answered (none made by it: it is this installation, which holds the new one only).

@@ -50,7 +50,7 @@ Public Class WebTests
         Dim cmd As New System.Data.SqlClient.SqlCommand(
             "DECLARE @d int, @s int " &
             "INSERT INTO Dosar (numar, numar_national, data, data_initiala, id_departament, id_tipcategoriecaz, id_tipstadiuprocesual, id_tipobiectdosar, obiectdosar, automat, data_repartizare, creator) " &
-            "SELECT 9999, '9999/' + CAST(id AS varchar) + '/' + CAST(YEAR(GETDATE()) AS varchar), GETDATE(), GETDATE(), 1, 1, 1, 1, N'contract de împrumut', 1, GETDATE(), 1 FROM Institutie WHERE curenta = 1 " &
+            "SELECT 9999, '9999/' + CAST(id AS varchar) + '/' + CAST(YEAR(GETDATE()) AS varchar), GETDATE(), GETDATE(), 1, 2, 1, 1, N'contract de împrumut', 1, GETDATE(), 1 FROM Institutie WHERE curenta = 1 " &
             "SET @d = SCOPE_IDENTITY() " &
             "INSERT INTO Dosar_Registru_Unic (numar_national, an, id_dosar) VALUES (9999, YEAR(GETDATE()), @d) " &
             "INSERT INTO Sedinta (data, id_complet, id_departament, ora) VALUES (CONVERT(datetime, CONVERT(varchar(10), GETDATE(), 120), 120), 1, 1, '09:00') " &
