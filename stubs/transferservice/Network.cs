@@ -120,6 +120,8 @@ namespace TransferService
             call.ContentType = ctx.Request.ContentType;
             call.Headers["SOAPAction"] = ctx.Request.Headers["SOAPAction"];
             call.Timeout = 120000;
+            // A connection the site's server left idle may be closed under it: each call opens its own.
+            call.KeepAlive = false;
             using (Stream s = call.GetRequestStream()) s.Write(request, 0, request.Length);
             HttpWebResponse response;
             try { response = (HttpWebResponse)call.GetResponse(); }
