@@ -15,7 +15,14 @@ status=0
 for dll in tests/*/bin/Debug/net48/*.Tests.dll; do
   [ -f "$dll" ] || continue
   name=$(basename "$dll" .dll)
-  mono "$runner" "$dll" -noshadow -xml ".run/$name.xml" || status=1
+  # Mono's timer thread may hang the runner as it unloads the tests' domain, before the results
+  # are written: a runner that has not ended in time runs the assembly once more.
+  for try in 1 2; do
+    timeout -k 10 400 mono "$runner" "$dll" -noshadow -xml ".run/$name.xml"; rc=$?
+    [ $rc -eq 124 ] || [ $rc -eq 137 ] || break
+    echo "$name: the runner did not end; once more"
+  done
+  [ $rc -eq 0 ] || status=1
 done
 bash scripts/start.sh stop
 python3 - <<'PY'
