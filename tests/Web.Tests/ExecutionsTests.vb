@@ -317,20 +317,6 @@ Public Class ExecutionTransfersTests
     End Sub
 
     <Fact>
-    Public Sub ExecutionIsSentToTheCourtTheDossierCameFrom()
-        Dim id_dosar As Long = Dossier(1622)
-        Dim id As Long = Execution(id_dosar, 1)
-        Db.Exec("INSERT INTO Dosar_Circuit_Extern (id_dosar, id_institutie_sursa, data_intrare) VALUES (" & id_dosar & ", 1601, GETDATE())")
-        Dim b As Browser = LogIn()
-        b.Get("Executions_Details_ncpp.aspx?id_execution=" & id)
-        Assert.Contains(">Curtea de Apel Exemplu - 1622/2/2024</label>", b.Html)
-        b.Post(P & "TransferStatusExecutionSend$uxSendBTN", P & "uxSendExecution_InstitutionCheckedList$0", "1")
-        Assert.Contains("INST.: Curtea de Apel Exemplu", b.Html)
-        Assert.Equal("1601|1622/2/2024|1", String.Join("|", Db.Table("SELECT dest_institution_id, dest_dossier_national_number, s_NotificationStatus FROM Executions_Penal_Transfers WHERE id_execution = " & id).Rows(0).ItemArray))
-        Assert.Equal("Court->Court:ExecutionTransfer:|127.0.0.1:8093|127.0.0.1:8093", String.Join("|", Packages(since).Rows(0).ItemArray))
-    End Sub
-
-    <Fact>
     Public Sub TheWarrantGoesToThePenitentiaryHoldingTheMappedPrisoner()
         Dim since As Long = LastPackage()
         Dim id As Long = Execution(Dossier(1623), 1)

@@ -102,12 +102,17 @@ Public Class ExecutionPackagesTests
     ' told it was processed.
     <Fact>
     Public Sub ExecutionSentToTheLowerCourtIsRegisteredThereAndConfirmed()
+        Dim since As Long = LastPackage()
         Dim id_dosar As Long = Dossier(1741)
         Dim id As Long = Execution(id_dosar, 7)
         Db.Exec("INSERT INTO Dosar_Circuit_Extern (id_dosar, id_institutie_sursa, data_intrare) VALUES (" & id_dosar & ", 1601, GETDATE())")
         Dim b As Browser = LogIn()
         b.Get("Executions_Details_ncpp.aspx?id_execution=" & id)
+        Assert.Contains(">Curtea de Apel Exemplu - 1741/2/2024</label>", b.Html)
         b.Post(P & "TransferStatusExecutionSend$uxSendBTN", P & "uxSendExecution_InstitutionCheckedList$0", "1")
+        Assert.Contains("INST.: Curtea de Apel Exemplu", b.Html)
+        Assert.Equal("1601|1741/2/2024|1", String.Join("|", Db.Table("SELECT dest_institution_id, dest_dossier_national_number, s_NotificationStatus FROM Executions_Penal_Transfers WHERE id_execution = " & id).Rows(0).ItemArray))
+        Assert.Equal("Court->Court:ExecutionTransfer:|127.0.0.1:8093|127.0.0.1:8093", String.Join("|", Packages(since).Rows(0).ItemArray))
         WaitFor("SELECT id FROM Executions_Penal_Transfers WHERE s_NotificationStatus = 4 AND id_execution = " & id)
         Assert.Equal("True|2|" & id & "|7", String.Join("|", Db.Table("SELECT IsIncoming, HigherCourtInstitution_ID, HigherCourt_Execution_ID, HigherCourtExecutionNumber " &
             "FROM Executions_Penal WHERE id_execution <> " & id & " AND Dossier_ID = " & id_dosar).Rows(0).ItemArray))
