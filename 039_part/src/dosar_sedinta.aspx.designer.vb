@@ -39,6 +39,7 @@ Partial Public Class DosarSedinta
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
     Protected WithEvents hyperLinkDosarul As Global.System.Web.UI.WebControls.HyperLink
+    Protected WithEvents hlListaSedintei As Global.System.Web.UI.WebControls.HyperLink
 
     '''<summary>
     '''WcFMenu1 control.

@@ -77,9 +77,10 @@ Partial Public Class DosarSedinta
         End If
 
         '' luam data sedintei
-        sql.OpenX("SELECT data FROM v_Sedinta WHERE id_sedinta = " & idSedinta)
+        sql.OpenX("SELECT data, id_complet FROM v_Sedinta WHERE id_sedinta = " & idSedinta)
         If Not sql.EOF Then
             Me.lblDataSedinta.Text = Date2String(sql.Da("data"))
+            Me.hlListaSedintei.NavigateUrl = "sedinta_lista_print2.aspx?id_sedinta=" & idSedinta & "&id_complet=" & sql.Da("id_complet") & "&date=" & Me.lblDataSedinta.Text
         Else
             Me.lblDataSedinta.Text = "-1"
         End If

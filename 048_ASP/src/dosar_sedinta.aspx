@@ -8,7 +8,7 @@ function submitform(page) { var f = document.forms[0]; f.action = page; f.submit
 <div id="divHiddenFields" runat="server"></div>
 <uc:wcFMenu ID="WcFMenu1" runat="server" />
 <uc:wcMessagePlaceholder ID="WcMessagePlaceholder1" runat="server" />
-<p>Şedinţa din <asp:Label ID="lblDataSedinta" runat="server" /> a dosarului <asp:HyperLink ID="hyperLinkDosarul" runat="server" /></p>
+<p>Şedinţa din <asp:Label ID="lblDataSedinta" runat="server" /> a dosarului <asp:HyperLink ID="hyperLinkDosarul" runat="server" /> <asp:HyperLink ID="hlListaSedintei" runat="server" Text="Lista şedinţei" /></p>
 <table>
 <tr id="trModificaComponentaComplet" runat="server"><td>Compunerea completului</td><td><asp:Button ID="btnModificaComponentaCompletuluiDJ" runat="server" Text="Modifică" /></td></tr>
 <asp:Repeater ID="repComponentaCompletului" runat="server"><ItemTemplate><tr><td><%# Eval("Title") %></td><td><%# Eval("Nume") %></td><td><%# Eval("Functie") %></td></tr></ItemTemplate></asp:Repeater>

@@ -1,3 +1,4 @@
+Imports System.Net
 Imports System.Text.RegularExpressions
 Imports Xunit
 
@@ -31,6 +32,79 @@ Public Class ReachableTests
                 Opened(b, user & " " & m.Groups(1).Value)
             Next
         Next
+    End Sub
+
+    <Fact>
+    Public Sub DossierPagesOpenFromTheDossiersPage()
+        Try
+            ' A dossier registered on the creation page; its row's "Detalii" opens the dossier's page.
+            Dim b As Browser = LogIn("admin")
+            b.Get(Regex.Match(b.Get("main.aspx"), "href=""([^""]*dosar_creare.aspx)""").Groups(1).Value)
+            b.PostBack("id_tipcategoriecaz_cnt", "", "id_tipcategoriecaz_cnt", "2", "uiSecondaryObjectsList", Nothing)
+            b.Post("btnSalveaza", "actiune", "adauga", "id_stadiuprocesual", "1", "id_tipobiect_cnt", "1", "completare_obiect", "T9 accesibil",
+                   "uiSecondaryObjectsList", Nothing, "id_tipdocument", "3", "tip_sursa", "1", "text_src", "Ion Popescu")
+            Dim numar As String = Regex.Match(b.Html, "<font class=mesajGenerareNumarUnic>([^<]*)</font>").Groups(1).Value
+            Dim d As Long = CLng(Db.Scalar("SELECT id_dosar FROM Dosar WHERE obiectdosar = N'T9 accesibil'"))
+            b.Post(Regex.Match(b.Html, "<b>" & Regex.Escape(numar) & "</b>[\s\S]*?name=""([^""]*btnDetalii)""").Groups(1).Value)
+            Assert.EndsWith("dosar_detalii.aspx?id_dosar=" & d, b.Url)
+            Dim pagina As String = b.Html
+            ' The search opens the general data, whose number leads to the same page.
+            b.Get("Dosar_cautare.aspx")
+            b.Post("btnSearch", "numar_unic_contine", numar)
+            b.Get(Regex.Match(b.Html, "href=""(dosar_info_generale.aspx\?id_dosar=" & d & ")""").Groups(1).Value)
+            b.Get(Regex.Match(b.Html, "href=""(dosar_detalii.aspx\?id_dosar=" & d & ")""").Groups(1).Value)
+            Dim lista As String = Regex.Match(pagina, "<ul>\s*<li><a href='[\s\S]*?</ul>").Value
+            Assert.Equal(lista, Regex.Match(b.Html, "<ul>\s*<li><a href='[\s\S]*?</ul>").Value)
+            Assert.Contains("Dosarul " & numar, pagina)
+            Assert.Contains("dosar_info_generale.aspx?id_dosar=" & d, pagina)
+            Dim links As MatchCollection = Regex.Matches(lista, "<li><a href='([^']*)'>")
+            Assert.Equal(13, links.Count)
+            ' A term of the dossier: the dossier menu's hearing, whose page opens the hearing's list.
+            Db.Exec("INSERT INTO Sedinta (data, id_complet, id_departament, ora) VALUES (CONVERT(datetime, CONVERT(varchar(10), GETDATE(), 120), 120), 1, 1, '09:24') " &
+                    "INSERT INTO Sedinta_Dosar (id_sedinta, id_dosar) SELECT MAX(id_sedinta), " & d & " FROM Sedinta WHERE ora = '09:24'")
+            b.Get(Regex.Match(b.Get("dosar_detalii.aspx?id_dosar=" & d), "href=""/(dosar_sedinta.aspx[^""]*)""").Groups(1).Value)
+            b.Get(WebUtility.HtmlDecode(Regex.Match(b.Html, "href=""(sedinta_lista_print2.aspx[^""]*)""").Groups(1).Value))
+            Opened(b, "sedinta_lista_print2.aspx")
+            Assert.Contains("LISTA CAUZELOR AFLATE PE ROL LA DATA DE " & Date.Today.ToString("dd/MM/yyyy"), b.Html)
+            Assert.Matches("1\.</span></td>\s*<td>" & numar & "<br />", b.Html)
+            ' The sheet a prosecutor's office would send with the dossier.
+            Db.Exec("INSERT INTO ProsecutorDossiers (id_dosar, ProsecutorNumarNational, XmlContent, ProsecutorIDTransfer) VALUES (" & d & ", '24/P/2097', N'&lt;p&gt;Inculpat: T24&lt;/p&gt;', 1)")
+            For Each m As Match In links
+                Dim url As String = m.Groups(1).Value
+                Assert.EndsWith("?id_dosar=" & d, url)
+                b.Get(url)
+                Opened(b, url)
+                ' One of each page's jobs, on this dossier.
+                Select Case url.Split("."c)(0)
+                    Case "dosar_componente"
+                        b.Post("btn_adauga", "actiune", "adauga", "numar", "24/4/2023", "data_z", "05", "data_l", "01", "data_a", "2023", "id_institutie", "4", "id_tipstadiuprocesual", "1")
+                        Assert.Contains("Adăugarea dosarului component a fost efectuată.", b.Html)
+                    Case "bulkparte"
+                        b.PostBack("btnDownloadFile", "")
+                        Assert.Equal("attachment; filename=ImportParti.xls", b.Headers("Content-Disposition"))
+                    Case "interactionexternal"
+                        b.Post("btnFiltreaza", "tbxNrPublicare", "24")
+                        Opened(b, url)
+                    Case "dosar_camerapreliminara_creare", "dosar_comunicarep_creare"
+                        b.Post("submitButton", "actiune", "adauga")
+                        Opened(b, url)
+                    Case "ProsecutorFisa"
+                        Assert.Contains("<div id=""divContent""><p>Inculpat: T24</p></div>", b.Html)
+                    Case "departament_movements"
+                        b.Post("ctl00$ContentPlaceHolder1$btnAdauga", "ctl00$ContentPlaceHolder1$WcComboDepartaments$DropDownList1", "2")
+                        Assert.EndsWith("/dosar_movements.aspx", b.Url)
+                        Assert.Equal(2, CInt(Db.Scalar("SELECT id_departament FROM Dosar WHERE id_dosar = " & d)))
+                    Case "dosar_statistical_executions"
+                        Assert.Contains(">pretenţii</a>", b.Html)
+                    Case Else
+                        Assert.Contains(numar, b.Html)
+                End Select
+            Next
+        Finally
+            Db.Exec("DELETE FROM ProsecutorDossiers WHERE ProsecutorNumarNational = '24/P/2097' DELETE FROM Department_Movement WHERE id_dosar IN (SELECT id_dosar FROM Dosar WHERE obiectdosar = N'T9 accesibil')")
+            DosarTests.Sterge()
+            Db.Exec("DELETE FROM Sedinta WHERE ora = '09:24'")
+        End Try
     End Sub
 
 End Class

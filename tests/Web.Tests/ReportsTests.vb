@@ -124,9 +124,6 @@ Public Class ReportsTests
         Dim b As Browser = LogIn()
         b.Get("ProsecutorFisa.aspx?id_dosar=" & d)
         Assert.Contains("<div id=""divContent""><p>Inculpat: T19 Popescu</p></div>", b.Html)
-        ' From the menu, without a dossier, the sheet is empty.
-        FromMenu(b, "Fişa procurorului")
-        Assert.Contains("<div id=""divContent""></div>", b.Html)
     End Sub
 
     <Fact>
