@@ -339,8 +339,7 @@ namespace ECRIS.Court.BusinessLogic
         }
 
         /// <summary>
-        /// The participant's type id is passed as the delete key, and the address id is passed as
-        /// null when the participant has no address.
+        /// The address id is passed as null when the participant has no address.
         /// </summary>
         public int Delete(Participant participant)
         {
@@ -353,7 +352,7 @@ namespace ECRIS.Court.BusinessLogic
                     id_adresa = participant.Adresa.Id_adresa;
                 }
 
-                int RetVal = sqlClientParticipant.Delete(participant.Id_tipparticipant, id_adresa);
+                int RetVal = sqlClientParticipant.Delete(participant.Id_participant, id_adresa);
 
                 return RetVal;
             }
