@@ -1,0 +1,9 @@
+<%@ Page Language="C#" Inherits="DosareNouIntrate" AutoEventWireup="false" %>
+<%@ Register TagPrefix="uc" TagName="TopMenu" Src="~/controls/TopMenu.ascx" %>
+<html>
+<head runat="server"><title>Dosare nou intrate</title></head>
+<body>
+<uc:TopMenu ID="uxMainMenu" runat="server" />
+<asp:PlaceHolder ID="phCampuri" runat="server" />
+</body>
+</html>
