@@ -27,6 +27,8 @@ Public Class ReachableTests
             Dim menu As String = Regex.Match(b.Get("main.aspx"), "<div id=""subMenu"">[\s\S]*?</div>").Value
             Dim links As MatchCollection = Regex.Matches(menu, "href=""([^""]*\.aspx)""")
             Assert.True(links.Count > If(user = "admin", 40, 3), user & ": " & links.Count & " entries")
+            Assert.Contains(">Mişcări între secţii</a>", Regex.Match(menu, "<a href=""/dosar_movements.aspx"">[^<]*</a>").Value)
+            Assert.Contains("/dosar_asociere_responsabil.aspx", menu)
             For Each m As Match In links
                 b.Get(m.Groups(1).Value)
                 Opened(b, user & " " & m.Groups(1).Value)
@@ -59,13 +61,21 @@ Public Class ReachableTests
             Assert.Contains("dosar_info_generale.aspx?id_dosar=" & d, pagina)
             Dim links As MatchCollection = Regex.Matches(lista, "<li><a href='([^']*)'>")
             Assert.Equal(13, links.Count)
-            ' A term of the dossier: the dossier menu's hearing, whose page opens the hearing's list.
-            Db.Exec("INSERT INTO Sedinta (data, id_complet, id_departament, ora) VALUES (CONVERT(datetime, CONVERT(varchar(10), GETDATE(), 120), 120), 1, 1, '09:24') " &
-                    "INSERT INTO Sedinta_Dosar (id_sedinta, id_dosar) SELECT MAX(id_sedinta), " & d & " FROM Sedinta WHERE ora = '09:24'")
+            ' A party and a term, from the dossier menu of the dossier's page; the menu's hearing opens the
+            ' hearing list for its hearing.
+            Dim zi As Date = Date.Today.AddDays(124)
+            Dim meniu As String = b.Get("dosar_detalii.aspx?id_dosar=" & d)
+            b.Get(Regex.Match(meniu, "href=""([^""]*dosar_parti\.aspx\?id_dosar=" & d & ")""").Groups(1).Value)
+            b.Post("btn_adauga", "actiune", "adauga", "ordine", "1", "id_tipcalitateparte", "1", "nume", "Popescu T24")
+            Assert.Contains("Partea a fost adăugată.", b.Html)
+            b.Get(Regex.Match(meniu, "href=""([^""]*dosar_termene\.aspx\?id_dosar=" & d & ")""").Groups(1).Value)
+            b.Post("btn_adauga", "actiune", "adauga", "ora", "09:24", "id_complet", CStr(Db.Scalar("SELECT id_complet FROM Complet WHERE nume = N'C1'")),
+                   "data_z", zi.Day.ToString(), "data_l", zi.Month.ToString(), "data_a", zi.Year.ToString())
+            Assert.Contains("Termenul a fost adăugat.", b.Html)
             b.Get(Regex.Match(b.Get("dosar_detalii.aspx?id_dosar=" & d), "href=""/(dosar_sedinta.aspx[^""]*)""").Groups(1).Value)
             b.Get(WebUtility.HtmlDecode(Regex.Match(b.Html, "href=""(sedinta_lista_print2.aspx[^""]*)""").Groups(1).Value))
             Opened(b, "sedinta_lista_print2.aspx")
-            Assert.Contains("LISTA CAUZELOR AFLATE PE ROL LA DATA DE " & Date.Today.ToString("dd/MM/yyyy"), b.Html)
+            Assert.Contains("LISTA CAUZELOR AFLATE PE ROL LA DATA DE " & zi.ToString("dd/MM/yyyy"), b.Html)
             Assert.Matches("1\.</span></td>\s*<td>" & numar & "<br />", b.Html)
             ' The sheet a prosecutor's office would send with the dossier.
             Db.Exec("INSERT INTO ProsecutorDossiers (id_dosar, ProsecutorNumarNational, XmlContent, ProsecutorIDTransfer) VALUES (" & d & ", '24/P/2097', N'&lt;p&gt;Inculpat: T24&lt;/p&gt;', 1)")
@@ -85,15 +95,18 @@ Public Class ReachableTests
                     Case "interactionexternal"
                         b.Post("btnFiltreaza", "tbxNrPublicare", "24")
                         Opened(b, url)
-                    Case "dosar_camerapreliminara_creare", "dosar_comunicarep_creare"
-                        b.Post("submitButton", "actiune", "adauga")
-                        Opened(b, url)
+                    Case "dosar_comunicarep_creare", "dosar_camerapreliminara_creare"
+                        ' The dossier's parties, each with what may be communicated to it.
+                        Assert.Contains("Popescu T24 (Reclamant)", b.Html)
                     Case "ProsecutorFisa"
                         Assert.Contains("<div id=""divContent""><p>Inculpat: T24</p></div>", b.Html)
                     Case "departament_movements"
                         b.Post("ctl00$ContentPlaceHolder1$btnAdauga", "ctl00$ContentPlaceHolder1$WcComboDepartaments$DropDownList1", "2")
                         Assert.EndsWith("/dosar_movements.aspx", b.Url)
                         Assert.Equal(2, CInt(Db.Scalar("SELECT id_departament FROM Dosar WHERE id_dosar = " & d)))
+                    Case "StatisticalParte"
+                        b.Get(WebUtility.HtmlDecode(Regex.Match(b.Html, "href='(StatisticalParte.aspx\?id_dosar=" & d & "&amp;id_parte=\d+)'>Popescu T24</a>").Groups(1).Value))
+                        Assert.Contains("btnModifica", b.Html)
                     Case "dosar_statistical_executions"
                         Assert.Contains(">pretenţii</a>", b.Html)
                     Case Else
@@ -101,9 +114,12 @@ Public Class ReachableTests
                 End Select
             Next
         Finally
-            Db.Exec("DELETE FROM ProsecutorDossiers WHERE ProsecutorNumarNational = '24/P/2097' DELETE FROM Department_Movement WHERE id_dosar IN (SELECT id_dosar FROM Dosar WHERE obiectdosar = N'T9 accesibil')")
+            Const id As String = "(SELECT id_dosar FROM Dosar WHERE obiectdosar = N'T9 accesibil')"
+            Db.Exec("DELETE FROM ProsecutorDossiers WHERE ProsecutorNumarNational = '24/P/2097' DELETE FROM Department_Movement WHERE id_dosar IN " & id &
+                    " DELETE FROM Adresa_Detalii WHERE id_adresa IN (SELECT id_adresa FROM Adresa WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar IN " & id & "))" &
+                    " DELETE FROM Adresa WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar IN " & id & ")" &
+                    " DELETE FROM Dosar_Repartizare_Sedinta_Istoric WHERE id_dosar IN " & id & " DELETE FROM Sedinta WHERE id_sedinta IN (SELECT id_sedinta FROM Sedinta_Dosar WHERE id_dosar IN " & id & ")")
             DosarTests.Sterge()
-            Db.Exec("DELETE FROM Sedinta WHERE ora = '09:24'")
         End Try
     End Sub
 
