@@ -33,6 +33,7 @@ Public Class DosarParti
             parte.Id_tipclass_fond = ales("id_tipclass_fond") : parte.Parte_detalii.Id_tiporganizatieparte = ales("id_tiporganizatieparte")
             adresa.AdresaDetalii.Localitate = GetParamValue("localitate") : adresa.AdresaDetalii.Strada = GetParamValue("strada")
             adresa.AdresaDetalii.Numar = GetParamValue("numar") : adresa.Este_domiciliu = GetParamValue("este_domiciliu") = "1"
+            adresa.Se_emit_citatii = GetParamValue("se_emit_citatii") = "1"
             If parte.Nume = "" Then
                 Response.Write("<div class=""mesajEroare"">Scrieţi numele părţii.</div>")
             ElseIf actiune = "adauga" Then
@@ -68,6 +69,7 @@ Public Class DosarParti
         camp("Nume", "nume", parte.Nume) : camp("Localitate", "localitate", adresa.AdresaDetalii.Localitate)
         camp("Strada", "strada", adresa.AdresaDetalii.Strada) : camp("Număr", "numar", adresa.AdresaDetalii.Numar)
         rand("Adresa de domiciliu", Sub() Response.Write("<input type=""checkbox"" name=""este_domiciliu"" value=""1""" & If(adresa.Este_domiciliu.GetValueOrDefault(), " checked", "") & " />"))
+        rand("Se emit citaţii", Sub() Response.Write("<input type=""checkbox"" name=""se_emit_citatii"" value=""1""" & If(adresa.Se_emit_citatii.GetValueOrDefault(), " checked", "") & " />"))
         Response.Write("</table>")
         For Each a As String() In If(id_parte = 0, {New String() {"adauga", "Adaugă"}}, {New String() {"adauga", "Adaugă"}, New String() {"modifica", "Modifică"}})
             Response.Write("<input type=""submit"" name=""btn_" & a(0) & """ value=""" & a(1) & """ onclick=""this.form.actiune.value='" & a(0) & "';"" /> ")

@@ -66,7 +66,7 @@ Public Class ReachableTests
             Dim zi As Date = Date.Today.AddDays(124)
             Dim meniu As String = b.Get("dosar_detalii.aspx?id_dosar=" & d)
             b.Get(Regex.Match(meniu, "href=""([^""]*dosar_parti\.aspx\?id_dosar=" & d & ")""").Groups(1).Value)
-            b.Post("btn_adauga", "actiune", "adauga", "ordine", "1", "id_tipcalitateparte", "1", "nume", "Popescu T24")
+            b.Post("btn_adauga", "actiune", "adauga", "ordine", "1", "id_tipcalitateparte", "1", "nume", "Popescu T24", "se_emit_citatii", "1")
             Assert.Contains("Partea a fost adăugată.", b.Html)
             b.Get(Regex.Match(meniu, "href=""([^""]*dosar_termene\.aspx\?id_dosar=" & d & ")""").Groups(1).Value)
             b.Post("btn_adauga", "actiune", "adauga", "ora", "09:24", "id_complet", CStr(Db.Scalar("SELECT id_complet FROM Complet WHERE nume = N'C1'")),
@@ -96,8 +96,9 @@ Public Class ReachableTests
                         b.Post("btnFiltreaza", "tbxNrPublicare", "24")
                         Opened(b, url)
                     Case "dosar_comunicarep_creare", "dosar_camerapreliminara_creare"
-                        ' The dossier's parties, each with what may be communicated to it.
+                        ' The dossier's parties, each with what may be communicated to it: the party's address takes summons.
                         Assert.Contains("Popescu T24 (Reclamant)", b.Html)
+                        Assert.DoesNotContain("Nu se emit citaţii la această adresă.", WebUtility.HtmlDecode(b.Html))
                     Case "ProsecutorFisa"
                         Assert.Contains("<div id=""divContent""><p>Inculpat: T24</p></div>", b.Html)
                     Case "departament_movements"
