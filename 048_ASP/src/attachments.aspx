@@ -14,10 +14,10 @@
 <court:CourtButton ID="btnUpload" runat="server" Text="Ataşează" ButtonAction="Adaugare" />
 <ecris:CourtsGridView ID="CourtsGridView1" runat="server" AutoGenerateColumns="false" DataSourceID="SqlDataSource1" DataKeyNames="AttachmentId">
 <Columns>
-<asp:HyperLinkField DataTextField="AttachmentName" DataNavigateUrlFields="DocumentId,AttachmentId" DataNavigateUrlFormatString="attachments.aspx?did={0}&aid={1}" HeaderText="Fişier" />
-<asp:BoundField DataField="Description" HeaderText="Descriere" />
-<asp:BoundField DataField="AttachmentSize" HeaderText="Dimensiune" />
-<asp:BoundField DataField="DateCreated" HeaderText="Data" DataFormatString="{0:dd/MM/yyyy}" />
+<asp:TemplateField HeaderText="Fişier"><ItemTemplate><asp:HyperLink runat="server" NavigateUrl='<%# "attachments.aspx?did=" + Eval("DocumentId") + "&aid=" + Eval("AttachmentId") %>' Text='<%# Eval("AttachmentName") %>' /></ItemTemplate></asp:TemplateField>
+<asp:TemplateField HeaderText="Descriere"><ItemTemplate><%# Eval("Description") %></ItemTemplate></asp:TemplateField>
+<asp:TemplateField HeaderText="Dimensiune"><ItemTemplate><%# Eval("AttachmentSize") %></ItemTemplate></asp:TemplateField>
+<asp:TemplateField HeaderText="Data"><ItemTemplate><%# Eval("DateCreated", "{0:dd/MM/yyyy}") %></ItemTemplate></asp:TemplateField>
 <asp:TemplateField><ItemTemplate><court:CourtButton ID="btnDelete" runat="server" Text="Şterge" ButtonAction="Stergere" CommandName="Delete" CommandArgument='<%# Eval("AttachmentId") %>' /></ItemTemplate></asp:TemplateField>
 </Columns>
 </ecris:CourtsGridView>

@@ -263,6 +263,9 @@ Public Class AdminNomenclaturesTests
             Dim row As DataRow = Db.Table("SELECT id_institutie, se_editeaza, outgoing, incoming FROM v_N_TipDocument WHERE id = " & t).Rows(0)
             Assert.Equal(2, CInt(row("id_institutie")))
             Assert.True(CBool(row("se_editeaza")) AndAlso CBool(row("outgoing")) AndAlso Not CBool(row("incoming")))
+            ' Opened again, the page lists the type.
+            FromMenu(b, "Tipuri de documente")
+            Assert.Contains("tipdocument_local.aspx?id=" & t & """>test12 tip</a></td><td>Templates\Local\test12.doc</td>", b.Html)
             ' The search by name; then the type is loaded, changed and deleted.
             b.Post("btnSearch", "txbNume", "test12")
             Assert.Contains(">test12 tip</a>", b.Html)

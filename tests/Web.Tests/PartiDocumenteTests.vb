@@ -101,6 +101,10 @@ Public Class PartiDocumenteTests
             b.Upload(p & "btnUpload", p & "uxFileUpload", "nota.txt", System.Text.Encoding.UTF8.GetBytes("nota de şedinţă"), p & "txtDescription", "nota grefierului")
             Dim link As String = WebUtility.HtmlDecode(Regex.Match(b.Html, "href=""(attachments\.aspx\?did=\d+&amp;aid=\d+)"">nota\.txt</a>").Groups(1).Value)
             Assert.Contains("<td>nota grefierului</td>", b.Html)
+            ' A second file is listed beside the first; a delete leaves the other listed.
+            b.Upload(p & "btnUpload", p & "uxFileUpload", "dovada.pdf", {4, 5}, p & "txtDescription", "dovada")
+            Assert.Contains(">dovada.pdf</a>", b.Html)
+            Assert.Contains(">nota.txt</a>", b.Html)
             Dim page As String = b.Url
             b.Get(link)
             Assert.Equal("nota de şedinţă", System.Text.Encoding.UTF8.GetString(b.Bytes))
@@ -108,6 +112,8 @@ Public Class PartiDocumenteTests
             b.Post(p & "CourtsGridView1$ctl02$btnDelete")
             Assert.Equal(200, b.Status)
             Assert.DoesNotContain("nota.txt", b.Html)
+            Assert.Contains(">dovada.pdf</a>", b.Html)
+            b.Post(p & "CourtsGridView1$ctl02$btnDelete")
             Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Attachment WHERE DocumentId = " & doc)))
         Finally
             Clean(9102)

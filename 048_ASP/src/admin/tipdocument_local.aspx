@@ -32,9 +32,9 @@
 <ecris:CourtsGridView ID="gvTipDocumentLocal" runat="server" AutoGenerateColumns="false"
   OnPageIndexChanging="gvTipDocumentLocal_PageIndexChanging" OnSorting="gvTipDocumentLocal_Sorting">
 <Columns>
-<asp:HyperLinkField DataTextField="nume" DataNavigateUrlFields="id" DataNavigateUrlFormatString="tipdocument_local.aspx?id={0}" HeaderText="Nume" SortExpression="nume" />
-<asp:BoundField DataField="cale_fisier" HeaderText="Şablon" SortExpression="cale_fisier" />
-<asp:CheckBoxField DataField="activ" HeaderText="Activ" SortExpression="activ" />
+<asp:TemplateField HeaderText="Nume" SortExpression="nume"><ItemTemplate><asp:HyperLink runat="server" NavigateUrl='<%# Eval("id", "tipdocument_local.aspx?id={0}") %>' Text='<%# Eval("nume") %>' /></ItemTemplate></asp:TemplateField>
+<asp:TemplateField HeaderText="Şablon" SortExpression="cale_fisier"><ItemTemplate><%# Eval("cale_fisier") %></ItemTemplate></asp:TemplateField>
+<asp:TemplateField HeaderText="Activ" SortExpression="activ"><ItemTemplate><asp:CheckBox runat="server" Enabled="false" Checked='<%# Convert.ToBoolean(Eval("activ")) %>' /></ItemTemplate></asp:TemplateField>
 </Columns>
 </ecris:CourtsGridView>
 </form>
