@@ -434,7 +434,7 @@ sealed partial class Session : IDisposable
         var top = new Frame(this, Db, null, 0, true);
         var args = ps.Select(p => new Arg { Name = p.Name, Value = p.Value, Output = p.Output, Back = v => p.Value = v }).ToList();
         try { Out.ReturnStatus(Call(name, args, top, true)); }
-        catch (TsqlError e) { Fail(e, top, swallow: true); }
+        catch (Exception e) when (e is TsqlError or FormatException or InvalidCastException or OverflowException) { Fail(TsqlError.From(e), top, swallow: true); }
         catch (BatchAbort) { }
     }
 
