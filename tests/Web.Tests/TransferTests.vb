@@ -329,7 +329,12 @@ Public Class DossierTransferTests
         Dim dossier As DataRow = Db.Table("SELECT numar_national, id_tipcategoriecaz, id_tipstadiuprocesual, id_tipobiectdosar, id_departament FROM Dosar WHERE id_dosar = " & id).Rows(0)
         Assert.Equal("Succes => " & CStr(dossier("numar_national")), message)
         Assert.Equal("1|1|6|1", String.Join("|", dossier("id_tipcategoriecaz"), dossier("id_tipstadiuprocesual"), dossier("id_tipobiectdosar"), dossier("id_departament")))
-        Assert.Equal("Pavel Sorin|Stan Elena", Names("SELECT nume FROM Parte WHERE id_dosar = " & id & " ORDER BY nume"))
+        Assert.Equal("Pavel Sorin Inculpat română|Stan Elena Parte vătămată română", Names("SELECT p.nume + N' ' + t.nume + N' ' + c.nume FROM Parte p " &
+            "INNER JOIN N_TipParteInDosar t ON t.id = p.id_tipcalitateparte INNER JOIN Parte_Cetatenie pc ON pc.id_parte = p.id_parte " &
+            "INNER JOIN N_TipCetatenie c ON c.id = pc.id_tipcetatenie WHERE p.id_dosar = " & id & " ORDER BY p.nume"))
+        ' The party's statistical form (010) opens.
+        b.Get("StatisticalParte.aspx?id_dosar=" & id & "&id_parte=" & CStr(Db.Scalar("SELECT id_parte FROM Parte WHERE nume = N'Stan Elena' AND id_dosar = " & id)))
+        Assert.Contains("<p>Stan Elena</p>", b.Html)
         Assert.Equal("1985-01-01|True|Lalelelor|7", String.Join("|", Db.Table("SELECT CONVERT(varchar(10), d.data_nastere, 120), d.sex, ad.strada, ad.numar FROM Parte p " &
             "INNER JOIN Parte_Detalii d ON d.id_parte = p.id_parte INNER JOIN Adresa a ON a.id_parte = p.id_parte INNER JOIN Adresa_Detalii ad ON ad.id_adresa = a.id_adresa " &
             "WHERE p.nume = N'Pavel Sorin' AND p.id_dosar = " & id).Rows(0).ItemArray))
