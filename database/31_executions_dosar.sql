@@ -14,6 +14,14 @@ ALTER TABLE N_ObjectAttributes ADD
     DisplayOrder int NOT NULL DEFAULT 0,
     active bit NOT NULL DEFAULT 1
 GO
+-- The legal qualifications (22_executions.sql) are the rows without a Name.
+ALTER VIEW v_N_ObjectAttributes AS
+SELECT a.id, a.N_TipObiectDosar_ID, a.N_TipObiectDosar_ID AS ParentID, a.Article, a.Article_Index, a.Alineat, a.Alineat_Index, a.Punct, a.Punct_Index,
+       a.Teza, a.Teza_Index, a.Litera, a.Litera_Index, a.ActNormativ_ID, n.name AS ActNormativ_Name,
+       'Art. ' + ISNULL(a.Article, '') + ISNULL(' alin. ' + a.Alineat, '') + ISNULL(' pct. ' + a.Punct, '') + ISNULL(' lit. ' + a.Litera, '') + ISNULL(' ' + n.name, '') AS FullName
+FROM N_ObjectAttributes a LEFT OUTER JOIN N_ObjectActNormativ n ON n.id = a.ActNormativ_ID
+WHERE a.Name IS NULL
+GO
 CREATE VIEW v_N_ObjectAttributesForStatistics AS
 SELECT id AS ID, Name AS FullName, ParentAttribute_ID AS ParentID, N_TipObiectDosar_ID, active, DisplayOrder
 FROM N_ObjectAttributes

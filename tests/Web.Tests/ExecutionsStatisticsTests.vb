@@ -18,10 +18,10 @@ Public Class ExecutionsStatisticsTests
         Return CLng(Db.Scalar("INSERT INTO Dosar_Obiect (id_dosar, id_tipobiectdosar, obiectdosar, principal) VALUES (" & dossier & ", 2, N'furt simplu', 1) SELECT SCOPE_IDENTITY()"))
     End Function
 
-    ' An attribute of the object type furt under parent (0: none); returns its id.
-    Private Shared Function Attribute(ByVal name As String, ByVal parent As Long, ByVal order As Integer) As Long
-        Return CLng(Db.Scalar("INSERT INTO N_ObjectAttributes (N_TipObiectDosar_ID, Name, ParentAttribute_ID, DisplayOrder) VALUES (2, N'atribut 16 " & name & "', " &
-                              If(parent = 0, "NULL", parent.ToString()) & ", " & order & ") SELECT SCOPE_IDENTITY()"))
+    ' The seed's statistical attribute of the object type furt (2) named name under the one named parent.
+    Private Shared Function Attribute(ByVal name As String, ByVal parent As String) As Long
+        Return CLng(Db.Scalar("SELECT a.id FROM N_ObjectAttributes a INNER JOIN N_ObjectAttributes p ON p.id = a.ParentAttribute_ID " &
+                              "WHERE a.N_TipObiectDosar_ID = 2 AND a.Name = N'" & name & "' AND p.Name = N'" & parent & "'"))
     End Function
 
     Private Shared Function Page(ByVal dossier As Long) As Browser
@@ -34,20 +34,17 @@ Public Class ExecutionsStatisticsTests
     Public Sub AnObjectsAttributesAreTickedDownToALeafAndSaved()
         Dim id As Long = Dossier(1670)
         Dim obj As Long = MainObject(id)
-        Dim root As Long = Attribute("furt", 0, 1)
-        Dim damage As Long = Attribute("prejudiciu", root, 1)
-        Dim recovered As Long = Attribute("recuperat", damage, 1)
-        Attribute("nerecuperat", damage, 2)
-        Attribute("recidiva", root, 2)
+        Dim damage As Long = Attribute("prejudiciu", "furt (atribute statistice)")
+        Dim recovered As Long = Attribute("recuperat", "prejudiciu")
         Dim b As Browser = Page(id)
         Assert.Contains("style=""font-style:italic;"">furt</a>", b.Html)
         b.PostBack("uxJFDossierObjectsGrid$ctl02$uxJFDossierObjectsGridLinkButton", "")
         ' The type's first level is left out: the tree starts from its children.
-        Assert.DoesNotContain("atribut 16 furt", b.Html)
-        Assert.Contains("atribut 16 recidiva", b.Html)
+        Assert.DoesNotContain("(atribute statistice)", b.Html)
+        Assert.Contains("recidivă", Net.WebUtility.HtmlDecode(b.Html))
         ' A branch ticked without a leaf of it is refused.
         b.Post("uxJFSaveObjectDetailsButton", "uxAttributesTreeView_cs_0", "on")
-        Assert.Contains("atribut 16 prejudiciu: Selectaţi cel puţin un atribut din ultimul nivel al ierarhiei.", Net.WebUtility.HtmlDecode(b.Html))
+        Assert.Contains("prejudiciu: Selectaţi cel puţin un atribut din ultimul nivel al ierarhiei.", Net.WebUtility.HtmlDecode(b.Html))
         Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Dosar_ObiectDetails WHERE id_dosar_obiect = " & obj)))
         ' A leaf ticked ticks its branch; both are saved and the object is closed.
         b.Post("uxJFSaveObjectDetailsButton", "uxAttributesTreeView_cs_0", Nothing, "uxAttributesTreeView_cs_0_0", "on")
