@@ -1,6 +1,7 @@
 -- Seed a new installation's pages need (issue 25): the statistical attributes of the penal objects
 -- (dosar_statistical_executions.aspx, 064, offers a first-level attribute's children and their
--- leaves).
+-- leaves), and the outgoing document types a mail can be sent for, for every object
+-- (SendMailXTipObiectDosar: dosar_documente.aspx's "Trimite e-mail" and "Istoric e-mail", 074).
 USE ecris_cdms_2007
 GO
 INSERT INTO N_ObjectAttributes (N_TipObiectDosar_ID, Name, DisplayOrder)
@@ -13,4 +14,7 @@ GO
 INSERT INTO N_ObjectAttributes (N_TipObiectDosar_ID, Name, ParentAttribute_ID, DisplayOrder)
 SELECT N_TipObiectDosar_ID, N'recuperat', id, 1 FROM N_ObjectAttributes WHERE Name = N'prejudiciu'
 UNION ALL SELECT N_TipObiectDosar_ID, N'nerecuperat', id, 2 FROM N_ObjectAttributes WHERE Name = N'prejudiciu'
+GO
+INSERT INTO SendMailXTipObiectDosar (id_tipdocument, id_tipobiectdosar)
+SELECT t.id, o.id_tipobiectdosar FROM N_TipDocument t CROSS JOIN N_TipObiectDosar o WHERE t.outgoing = 1
 GO

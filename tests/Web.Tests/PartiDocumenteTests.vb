@@ -178,6 +178,26 @@ Public Class PartiDocumenteTests
     End Sub
 
     <Fact>
+    Public Sub OutgoingDocumentLinksItsMail()
+        ' An outgoing document of a type the seed lists for the dossier's object links the mail
+        ' page (082).
+        Dim d As Long = NewDossier(9117)
+        Try
+            Dim b As Browser = LogIn("admin")
+            b.Get("dosar_documente.aspx?id_dosar=" & d)
+            b.PostBack(P & "rblDocument$1", "", P & "rblDocument", "1")
+            b.Post(P & "btnAddDocument", P & "lbTipDocumente", "5", P & "txtNumar", "18")
+            Dim doc As Long = CLng(Db.Scalar("SELECT id_document FROM Document WHERE id_dosar = " & d))
+            b.Get("dosar_documente.aspx?id_dosar=" & d & "&id_document=" & doc)
+            Dim mail As String = "SendMail.aspx?id_dosar=" & d & "&id_document=" & doc
+            Assert.Contains("<a href=""" & mail.Replace("&", "&amp;") & """>Trimite e-mail</a>", b.Html)
+            Assert.Contains("btnSend", b.Get(mail))
+        Finally
+            Clean(9117)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub DocumentRulesOfWarrantsAndSolutions()
         ' A warrant is added only to a penal dossier, where its register numbers it; a solution that
         ' closes the dossier is added only from the hearings.
