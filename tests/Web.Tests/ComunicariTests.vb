@@ -322,8 +322,8 @@ Public Class ComunicariTests
     End Sub
 
     <Fact>
-    Public Sub PreliminaryChamberPageOpenedFromTheMenuGetsTheConversionError()
-        ' The main menu links the page without a dossier: its procedure gets '' for a bigint and
+    Public Sub PreliminaryChamberPageWithoutADossierGetsTheConversionError()
+        ' The page opened by its address without a dossier: its procedure gets '' for a bigint and
         ' answers with a conversion error, as SQL Server does, on a connection that lives on.
         Dim b As Browser = LogIn("admin")
         b.Get("dosar_camerapreliminara_creare.aspx")
