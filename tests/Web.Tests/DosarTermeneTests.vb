@@ -8,10 +8,10 @@ Imports Xunit
 ' "T9 ...", so DosarTests.Sterge removes them; the panel is "Complet T23".
 Public Class DosarTermeneTests
 
-    Private Shared Function LogIn() As Browser
+    Private Shared Function LogIn(Optional ByVal user As String = "admin") As Browser
         Dim b As New Browser()
         b.Get("index.aspx")
-        b.Post("btnLogin", "utilizator", "admin", "parola", "admin")
+        b.Post("btnLogin", "utilizator", user, "parola", user)
         Return b
     End Function
 
@@ -118,6 +118,10 @@ Public Class DosarTermeneTests
             b.Post("btnArchivare", "lstMinoriArestati", Nothing, "lstAltePersAlertabile", Nothing, "lstDepartments", Nothing, "cmbPerioadaArhivare", "5")
             Assert.EndsWith("/arhivare_dosar_cautare.aspx", b.Url)
             Assert.Contains("arhivare_dosar_fisa.aspx?id_dosar=" & d & "');""><b>" & numar & "</b>", Cadru(b, "arhivare_dosar_cautare"))
+            ' The clerk has no right on either list.
+            Dim grefier As Browser = LogIn("grefier")
+            Assert.Contains("Nu aveţi permisiunea de a accesa această interfaţă", grefier.Get("dosare_nou_intrate.aspx"))
+            Assert.DoesNotContain("creaza_tabel.aspx", grefier.Get("arhivare_dosar_cautare.aspx"))
         Finally
             Curata()
         End Try
