@@ -2,10 +2,11 @@ Imports System.Net
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' A dossier's terms (dosar_termene.aspx) and the hearing they lead to, the archived dossiers
-' (arhivare_dosar_cautare.aspx) and the new dossiers (dosare_nou_intrate.aspx), issue 23, as a user
-' reaches them. The dossiers are registered through dosar_creare.aspx with an object completed
-' "T9 ...", so DosarTests.Sterge removes them; the panel is "Complet T23".
+' A dossier's terms (dosar_termene.aspx) and the hearing they lead to, up to the execution made of
+' its decision, the archived dossiers (arhivare_dosar_cautare.aspx) and the new dossiers
+' (dosare_nou_intrate.aspx), issue 23, as a user reaches them. The dossiers are registered through
+' dosar_creare.aspx with an object completed "T9 T23 ...", so DosarTests.Sterge removes them too;
+' the panel is "Complet T23".
 Public Class DosarTermeneTests
 
     Private Shared Function LogIn(Optional ByVal user As String = "admin") As Browser
@@ -32,8 +33,12 @@ Public Class DosarTermeneTests
 
     Private Shared Sub Curata()
         Const ids As String = "(SELECT id_dosar FROM Dosar WHERE obiectdosar LIKE N'T9 T23%')"
-        Db.Exec("DELETE FROM Sedinta_Dosar_Document WHERE id_dosar IN " & ids & " DELETE FROM Dosar_Repartizare_Sedinta_Istoric WHERE id_dosar IN " & ids &
-                " DELETE FROM Sedinta WHERE id_sedinta IN (SELECT id_sedinta FROM Sedinta_Dosar WHERE id_dosar IN " & ids & ")")
+        Const executari As String = "(SELECT id_execution FROM Executions_Penal WHERE Dossier_ID IN " & ids & ")"
+        Db.Exec("DELETE FROM Executions_Penal_ObjectDetails WHERE ExecutionObjectID IN (SELECT id FROM Executions_Penal_Objects WHERE Execution_ID IN " & executari & ") " &
+                "DELETE FROM Executions_Penal_Objects WHERE Execution_ID IN " & executari & " DELETE FROM Executions_Penal_Alerts WHERE ExecutionID IN " & executari & " " &
+                "DELETE FROM Executions_Penal WHERE Dossier_ID IN " & ids & " DELETE FROM Sedinta_Dosar_Document WHERE id_dosar IN " & ids & " DELETE FROM Dosar_Repartizare_Sedinta_Istoric WHERE id_dosar IN " & ids &
+                " DELETE FROM Sedinta WHERE id_sedinta IN (SELECT id_sedinta FROM Sedinta_Dosar WHERE id_dosar IN " & ids & ")" &
+                " DELETE FROM Adresa WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar IN " & ids & ") DELETE FROM Parte_Cetatenie WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar IN " & ids & ")")
         DosarTests.Sterge()
         Db.Exec("DELETE FROM Sedinta WHERE id_complet IN (SELECT id_complet FROM Complet WHERE nume = N'Complet T23') DELETE FROM Complet WHERE nume = N'Complet T23'")
     End Sub
@@ -83,6 +88,15 @@ Public Class DosarTermeneTests
             b.Post(f("btn_adauga"), f("WcComboTipdocument\$DropDownList1"), "1", f("WcDateInput3\$date_z"), "6", f("WcDateInput3\$date_l"), "3", f("WcDateInput3\$date_a"), "2026")
             Assert.Contains("Documentul a fost adăugat cu succes.", b.Html)
             Assert.Contains("<b><font color=green>DA</font></b>", Cadru(b, "dosar_termene"))
+            ' The accused added from the menu's parties page, an execution is made of the decision (123).
+            b.Get("dosar_parti.aspx?id_dosar=" & d)
+            b.Post("btn_adauga", "actiune", "adauga", "ordine", "2", "id_tipcalitateparte", "5", "nume", "Popescu Ion")
+            b.Get("Executions_CreateSearch.aspx")
+            Const P As String = "ctl00$ContentPlaceHolder1$"
+            b.Post(P & "uxGetDossierData", P & "uxDossierNumber", CStr(Db.Scalar("SELECT numar_national FROM Dosar WHERE id_dosar = " & d)))
+            b.PostBack(P & "uxDocumentsList", "", P & "uxDocumentsList", Regex.Match(b.Html, "<option value=""(\d+)"">Hotăr").Groups(1).Value)
+            b.Post(P & "uxCreateButton", "actiune", "adauga", P & "uxPersonList", Regex.Match(b.Html, "<option value=""(\d+)"">Popescu Ion").Groups(1).Value)
+            Assert.EndsWith("/Executions_Details_ncpp.aspx?id_execution=" & CStr(Db.Scalar("SELECT id_execution FROM Executions_Penal WHERE Dossier_ID = " & d)), b.Url)
         Finally
             Curata()
         End Try
