@@ -126,10 +126,16 @@ Public Class DosarTermeneTests
             Dim d As Long = Inregistreaza(b, "T9 T23 nou")
             Dim numar As String = CStr(Db.Scalar("SELECT numar_national FROM Dosar WHERE id_dosar = " & d))
             b.Get("dosare_nou_intrate.aspx")
-            Assert.Contains("dosar_detalii.aspx?id_dosar=" & d & "');"">" & numar & "</a>", Cadru(b, "dosare_nou_intrate"))
+            Dim lista As String = Cadru(b, "dosare_nou_intrate")
+            Assert.Contains("dosar_detalii.aspx?id_dosar=" & d & "');"">" & numar & "</a>", lista)
+            ' Its general data, opened from the list, return to it once saved.
+            b.Get(Regex.Match(lista, "(dosar_info_generale.aspx\?id_dosar=" & d & "&sursa=dosare_nou_intrate.aspx)'").Groups(1).Value)
+            Dim liste() As String = {"lstMinoriArestati", Nothing, "lstAltePersAlertabile", Nothing, "lstDepartments", Nothing}
+            b.Post("btnDosarModifica", liste)
+            Assert.EndsWith("/dosare_nou_intrate.aspx", b.Url)
             ' Archived from its general data, it is listed where the user is sent.
             b.Get("dosar_info_generale.aspx?id_dosar=" & d)
-            b.Post("btnArchivare", "lstMinoriArestati", Nothing, "lstAltePersAlertabile", Nothing, "lstDepartments", Nothing, "cmbPerioadaArhivare", "5")
+            b.Post("btnArchivare", liste.Concat({"cmbPerioadaArhivare", "5"}).ToArray())
             Assert.EndsWith("/arhivare_dosar_cautare.aspx", b.Url)
             Assert.Contains("arhivare_dosar_fisa.aspx?id_dosar=" & d & "');""><b>" & numar & "</b>", Cadru(b, "arhivare_dosar_cautare"))
             ' The clerk has no right on either list.
