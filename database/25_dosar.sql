@@ -197,8 +197,8 @@ GO
 -- gives the next national number of the dossier's year (number/court/year); a given number must
 -- be new. The main object goes to Dosar_Obiect, the starting document (@id_tipdocument) with its
 -- outside flow to Document and Document_Flux_Extern, the dossier at the source court
--- (@nr_dosar_src) to Dosar_Inclus; its complexity and term follow its objects' types. RETURN 0;
--- errors the user must read are raised as 50001.
+-- (@nr_dosar_src) to Dosar_Inclus; its complexity and term follow its objects' types, and it waits
+-- for the automatic distribution (automat 1). RETURN 0; errors the user must read are raised as 50001.
 CREATE PROCEDURE Dosar_Adauga
     @id_departament int OUTPUT,
     @data_dosar varchar(20),
@@ -288,12 +288,12 @@ BEGIN
     INSERT INTO Dosar (numar, numar_chr, numar_national, data, data_initiala, id_departament, id_tipcategoriecaz,
         id_tipstadiuprocesual, id_tipstadiuprocesual2, id_tipobiectdosar, obiectdosar, obiectdosarart13cp, family_violence,
         minori_arestati, id_tiptermen, confidential, rejudecare_ncpp, creator, NumberOfParties, NumberOfComponents,
-        texte_lege, continut_sesizare, cuvinte_cheie, id_departamente)
+        texte_lege, continut_sesizare, cuvinte_cheie, id_departamente, automat)
     VALUES (ISNULL(@numar_int, @nr), @numar_chr, @numar_unic_caz_out, @data, ISNULL(CONVERT(datetime, @data_initiala_dosar, 103), @data),
         @id_departament, @id_tipcategoriecaz, @Id_StadiuProcesual, NULLIF(@Id_StadiuProcesual2, 0), @id_tipobiect, @obiectdosar,
         @obiectdosarart13cp, @family_violence, ISNULL(@minori_arestati, '|0|'), @id_tiptermen, ISNULL(@confidential, 0),
         ISNULL(@rejudecare_ncpp, 0), @id_user, @number_of_parties, @number_of_components, @texte_lege, @continut_sesizare,
-        @cuvinte_cheie, @id_departamente)
+        @cuvinte_cheie, @id_departamente, 1)
     SET @id_dosar = SCOPE_IDENTITY()
 
     INSERT INTO Dosar_Registru_Unic (numar_national, an, id_dosar) VALUES (@nr, @an, @id_dosar)

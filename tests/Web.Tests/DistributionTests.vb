@@ -90,9 +90,26 @@ Public Class DistributionTests
         Return CLng(Db.Scalar("SELECT id_dosar FROM Dosar WHERE numar_national = '" & number & "'"))
     End Function
 
+    ' A civil dossier registered at the creation page (054) under the number, at first instance,
+    ' with the main object of the type (the term and complexity of its type).
+    Private Shared Function Registered(ByVal b As Browser, ByVal number As String, ByVal objectType As Integer) As Long
+        b.Get("dosar_creare.aspx")
+        b.PostBack("id_tipcategoriecaz_cnt", "", "id_tipcategoriecaz_cnt", "2", "uiSecondaryObjectsList", Nothing)
+        b.Post("btnSalveaza", "actiune", "adauga", "id_stadiuprocesual", "1", "id_tipobiect_cnt", CStr(objectType), "id_tipdocument", "3", "tip_sursa", "2",
+               "genereaza_numar_unic", "2", "numar_unic_caz", number, "uiSecondaryObjectsList", Nothing)
+        Return CLng(Db.Scalar("SELECT id_dosar FROM Dosar WHERE numar_national = '" & number & "'"))
+    End Function
+
+    ' A civil object type 914x of the term (1 urgent, 2 ordinary) and complexity.
+    Private Shared Sub ObjectType(ByVal id As Integer, ByVal term As Integer, ByVal complexity As Integer)
+        Db.Exec("INSERT INTO N_TipObiectDosar (id_tipobiectdosar, denumire, id_tipcategoriecaz, id_tiptermen, complexitate) VALUES (" & id & ", N'T14 obiect " & id & "', 2, " & term & ", " & complexity & ")")
+    End Sub
+
     ' Takes away the dossiers numbered like, their hearings and allocations, and the panels named like.
     Private Shared Sub Clean(ByVal numbers As String, ByVal panels As String)
         Dim d As String = "(SELECT id_dosar FROM Dosar WHERE numar_national LIKE '" & numbers & "')"
+        Db.Exec("DELETE FROM Dosar_Obiect WHERE id_dosar IN " & d & " DELETE FROM Document WHERE id_dosar IN " & d & " DELETE FROM Dosar_Registru_Unic WHERE id_dosar IN " & d &
+                " DELETE FROM N_TipObiectDosar WHERE id_tipobiectdosar BETWEEN 9140 AND 9149")
         Db.Exec("DELETE FROM Sedinta_Dosar WHERE id_dosar IN " & d & " DELETE FROM DosareAlocateComplet WHERE DosarId IN " & d &
                 " DELETE FROM DosareAlocateCompletIstoric WHERE id_dosar IN " & d & " DELETE FROM Dosar_Repartizare_Sedinta WHERE id_dosar IN " & d &
                 " DELETE FROM Dosar_Repartizare_Sedinta_Istoric WHERE id_dosar IN " & d & " DELETE FROM Department_Movement WHERE id_dosar IN " & d &
@@ -104,15 +121,17 @@ Public Class DistributionTests
 
     <Fact>
     Public Sub AutomaticDistributionAsksBeforeAPanelIsOverloaded()
-        ' Three urgent dossiers of complexity 6 and a hearing in three days of a panel that takes
-        ' 10: the first goes on it, the second is put on it when the user accepts the excess, the
-        ' third is postponed 7 days, past the urgent term's last hearing, so it is allocated to a
-        ' panel without a first hearing, as the ordinary dossier whose days have no hearing.
+        ' Three urgent dossiers of complexity 6, registered at the creation page, and a hearing in
+        ' three days of a panel that takes 10: the first goes on it, the second is put on it when
+        ' the user accepts the excess, the third is postponed 7 days, past the urgent term's last
+        ' hearing, so it is allocated to a panel without a first hearing, as the ordinary dossier
+        ' whose days have no hearing.
         Dim b As Browser = LogIn("admin")
         Try
             Dim s As Long = Hearing(Panel("T14 A", 10), 3)
-            Dim d1 As Long = Dossier("14201/2/2099", 1, 6), d2 As Long = Dossier("14202/2/2099", 1, 6), d3 As Long = Dossier("14203/2/2099", 1, 6)
-            Dim d4 As Long = Dossier("14204/2/2099", 2, 6)
+            ObjectType(9141, 1, 6) : ObjectType(9142, 2, 6)
+            Dim d1 As Long = Registered(b, "14201/2/2099", 9141), d2 As Long = Registered(b, "14202/2/2099", 9141), d3 As Long = Registered(b, "14203/2/2099", 9141)
+            Dim d4 As Long = Registered(b, "14204/2/2099", 9142)
             b.Get("repartizare_dosare.aspx")
             Assert.Contains("Dosare de repartizat: <b>4</b>", b.Html)
             Assert.Matches("Fond: 4\s*\[(Urgent: 3|Obişnuit: 1)\] \[(Urgent: 3|Obişnuit: 1)\]", b.Html)
@@ -128,7 +147,7 @@ Public Class DistributionTests
             Assert.Equal(7, CInt(Db.Scalar("SELECT zile_amanare_repartizare FROM Dosar WHERE id_dosar = " & d3)))
             Assert.Equal(8, CInt(Db.Scalar("SELECT DATEDIFF(day, GETDATE(), RecommendedDate) FROM DosareAlocateComplet WHERE DosarId = " & d3)))
             Assert.Equal(10, CInt(Db.Scalar("SELECT DATEDIFF(day, GETDATE(), RecommendedDate) FROM DosareAlocateComplet WHERE DosarId = " & d4)))
-            Assert.Matches("14202/2/2099</td><td>Fond</td><td>pretenţii</td><td>T14 A</td><td>\d\d/\d\d/\d{4}</td><td><span[^>]*><input[^>]*checked", b.Html)
+            Assert.Matches("14202/2/2099</td><td>Fond</td><td>T14 obiect 9141</td><td>T14 A</td><td>\d\d/\d\d/\d{4}</td><td><span[^>]*><input[^>]*checked", b.Html)
             Assert.Contains("Repartizat fără prim termen pe completul", b.Html)
             b.Post("btnPrint")
             Assert.DoesNotContain("name=""btnRepartizare""", b.Html)
@@ -143,15 +162,17 @@ Public Class DistributionTests
     <Fact>
     Public Sub DistributionLeavesOutExcludedDaysAndDossiersWithoutComplexity()
         ' The hearing in three days falls on an excluded day: the dossier goes to the one in four
-        ' days. A dossier with no complexity waits, with the reason in the list.
+        ' days. A dossier whose object has no term or complexity (pretenţii) waits, with the reason
+        ' in the list. Both are registered at the creation page.
         Dim b As Browser = LogIn("admin")
         Try
             Dim c As Long = Panel("T14 E", 10)
             Hearing(c, 3)
             Dim s As Long = Hearing(c, 4)
             Db.Exec("INSERT INTO ExcludedDistributionDays (ExcludedDay, Reason) VALUES (CONVERT(datetime, CONVERT(varchar(10), DATEADD(day, 3, GETDATE()), 120), 120), 'T14 zi')")
-            Dim d As Long = Dossier("14211/2/2099", 1, 2), d2 As Long = Dossier("14212/2/2099", 1, 2)
-            Db.Exec("UPDATE Dosar SET complexitate = NULL WHERE id_dosar = " & d2)
+            ObjectType(9141, 1, 2)
+            Dim d As Long = Registered(b, "14211/2/2099", 9141)
+            Registered(b, "14212/2/2099", 1)
             b.Get("repartizare_dosare.aspx")
             b.Post("btnRepartizare")
             Assert.Contains("S-a repartizat un dosar.", b.Html)
