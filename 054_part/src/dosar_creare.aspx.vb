@@ -194,7 +194,8 @@ Partial Class DosarCreare
     End Function
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
-
+        ' The rights check the lost markup ran before the form (adauga: the right to add).
+        libSecurity_load() : libSecurity_check()
         InitFormCode()
         phMesaje.SetRenderMethodDelegate(AddressOf ScrieMesaje)
         phCampuri.SetRenderMethodDelegate(AddressOf ScrieCampuri)
@@ -1019,12 +1020,14 @@ Partial Class DosarCreare
                 c_data.eronat = True
                 noerror = 1
                 Response.Write("<div class=""mesajEroare"">Data specificată de dumneavoastră pentru dosar este incorectă.</div>")
+                Exit Sub
             End If
 
             If Not VerifyDate(data_initiala_dosar_ziua, data_initiala_dosar_luna, data_initiala_dosar_anul) Then
                 c_data_initiala.eronat = True
                 noerror = 1
                 Response.Write("<div class=""mesajEroare"">Data initiala specificată de dumneavoastră pentru dosar este incorectă.</div>")
+                Exit Sub
             End If
 
 

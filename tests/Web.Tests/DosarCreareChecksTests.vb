@@ -1,0 +1,30 @@
+Imports Xunit
+
+' The dossier's creation (054) as a new user met it (issue 25): a day the month does not have, and
+' the page opened by its address by the clerk, who has no right on it.
+Public Class DosarCreareChecksTests
+
+    Private Shared Function LogIn(ByVal user As String) As Browser
+        Dim b As New Browser()
+        b.Get("index.aspx")
+        b.Post("btnLogin", "utilizator", user, "parola", user)
+        Return b
+    End Function
+
+    <Fact>
+    Public Sub CreationRefusesADayTheMonthLacksAndAUserWithoutTheRight()
+        Try
+            Dim b As Browser = LogIn("admin")
+            b.Get("dosar_creare.aspx")
+            b.PostBack("id_tipcategoriecaz_cnt", "", "id_tipcategoriecaz_cnt", "2", "uiSecondaryObjectsList", Nothing)
+            b.Post("btnSalveaza", "actiune", "adauga", "data_dosar_ziua", "31", "data_dosar_luna", "2", "id_stadiuprocesual", "1", "id_tipobiect_cnt", "1",
+                   "completare_obiect", "T9 31 februarie", "id_tipdocument", "3", "tip_sursa", "2", "uiSecondaryObjectsList", Nothing)
+            Assert.Contains("Data specificată de dumneavoastră pentru dosar este incorectă.", b.Html)
+            Assert.Contains("name=""data_dosar_ziua"" value=""31""", b.Html)
+            Assert.Contains("Nu aveţi permisiunea de a accesa această interfaţă", LogIn("grefier").Get("dosar_creare.aspx"))
+            Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Dosar WHERE obiectdosar LIKE N'T9%'")))
+        Finally
+            DosarTests.Sterge()
+        End Try
+    End Sub
+End Class
