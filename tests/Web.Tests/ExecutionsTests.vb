@@ -170,6 +170,22 @@ Public Class ExecutionsCreateSearchTests
         Assert.Contains(">1604/2/2024</a>", b.Html)
         Assert.Contains(">1605/2/2024</a>", b.Html)
     End Sub
+
+    <Fact>
+    Public Sub ExecutionsAreFoundByTheirRegistrationPeriod()
+        ' Days after the 12th, as typed (day first): this year's executions up to 31/12, none from
+        ' 13/01 of the next year.
+        Execution(Dossier(1606), 9)
+        Dim y As Integer = Date.Today.Year
+        Dim b As Browser = LogIn()
+        b.Get("Executions_CreateSearch.aspx")
+        b.Post(P & "uxSearchButton", "actiune", "cauta", P & "uxSearchDossierNumber", "1606/2/2024",
+               P & "uxSearchPeriodCreatedEnd$date_z", "31", P & "uxSearchPeriodCreatedEnd$date_l", "12", P & "uxSearchPeriodCreatedEnd$date_a", CStr(y))
+        Assert.Contains(">1606/2/2024</a>", b.Html)
+        b.Post(P & "uxSearchButton", "actiune", "cauta", P & "uxSearchDossierNumber", "1606/2/2024",
+               P & "uxSearchPeriodCreatedStart$date_z", "13", P & "uxSearchPeriodCreatedStart$date_l", "1", P & "uxSearchPeriodCreatedStart$date_a", CStr(y + 1))
+        Assert.DoesNotContain(">1606/2/2024</a>", b.Html)
+    End Sub
 End Class
 
 ' Page 104 (Executions_Details_ncpp.aspx): an execution's details shown, saved with the rules of
