@@ -29,6 +29,8 @@ Public Class AdminCaleFisiere
     Protected rs As CSQL_sql
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        ' The administration's check and log of the request, as its lost markup made them.
+        str_date = GetDataAsStringForLogInfo() : LoadAdminSecurity() : CheckAdminSecurity()
         Try
             rs = New CSQL_sql(Me.Page)
             phCampuri.SetRenderMethodDelegate(AddressOf ScrieCampuri)

@@ -188,6 +188,8 @@ Public Class RepartizareDosareComplet
     End Sub
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        ' The rights check its lost markup ran, as the menu's other pages make it.
+        libSecurity_load() : libSecurity_check()
         If Not IsPostBack Then
             Dim ds As DataSet
             ' The 'all' row gets id_functie 100, so it sorts ahead of rows with lower ids when

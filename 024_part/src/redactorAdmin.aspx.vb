@@ -83,6 +83,8 @@ Public Class AdminRedactor
     '''                        Show all - Enabled
     ''' </remarks>
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        ' The administration's check and log of the request, as its lost markup made them.
+        str_date = GetDataAsStringForLogInfo() : LoadAdminSecurity() : CheckAdminSecurity()
 
         ' initially disable buttons
         Me.btnModifica.Enabled = False

@@ -25,6 +25,8 @@ Partial Class AdminLogOfSecondaryObjectDeletions
     End Property
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        ' The administration's check and log of the request, as its lost markup made them.
+        str_date = GetDataAsStringForLogInfo() : LoadAdminSecurity() : CheckAdminSecurity()
 
     End Sub
 

@@ -160,6 +160,8 @@ Public Class IstoricRepartizareDosare
 #Region " Menu processing "
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' The rights check its lost markup ran, as the menu's other pages make it.
+        libSecurity_load() : libSecurity_check()
         Try
             If Not IsPostBack Then
                 BindData()

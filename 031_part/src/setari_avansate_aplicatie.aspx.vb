@@ -46,6 +46,8 @@ Public Class AdminSetariAvansateAplicatie
     End Property
 
     Protected Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+        ' The administration's check and log of the request, as its lost markup made them.
+        str_date = GetDataAsStringForLogInfo() : LoadAdminSecurity() : CheckAdminSecurity()
         Try
 
             rs = New CSQL_sql(Page)

@@ -27,6 +27,8 @@ Public Class AdminDepartamente
     Protected _masterConfigController As New MasterConfigController
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        ' The administration's check and log of the request, as its lost markup made them.
+        str_date = GetDataAsStringForLogInfo() : LoadAdminSecurity() : CheckAdminSecurity()
         Try
             ' Postbacks skip this bind, and paging and sorting rebind in their own handlers.
             If Not IsPostBack Then

@@ -33,6 +33,8 @@ Partial Class AdminInstitutesChangeAtCivilExecutions
     End Property
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        ' The administration's check and log of the request, as its lost markup made them.
+        str_date = GetDataAsStringForLogInfo() : LoadAdminSecurity() : CheckAdminSecurity()
         ' Filling the lists only on the first load keeps the user's month and year across
         ' postbacks.
         If Not IsPostBack Then

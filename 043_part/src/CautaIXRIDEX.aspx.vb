@@ -22,7 +22,9 @@ Partial Class CautaIXRIDEX
     ''' </summary>
     Protected columnsToGet As String() = {"Denumire", "Localitate", "CodPostal", "Strada", "Numar", "Bloc", "Scara", "Etaj", "Apartament", "CUI", "Tara", "Judet"}
 
-    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        ' The rights check its lost markup ran, as the menu's other pages make it.
+        libSecurity_load() : libSecurity_check()
 
     End Sub
 

@@ -25,6 +25,8 @@ Partial Class Admin_InfoKiosk_Settings
 
 
     Protected Sub Page_Load(sender As Object, e As System.EventArgs) Handles Me.Load
+        ' The administration's check and log of the request, as its lost markup made them.
+        str_date = GetDataAsStringForLogInfo() : LoadAdminSecurity() : CheckAdminSecurity()
 
         c_nume = New CTitlu_Camp_Form(Me.Page)
         c_titlu = New CTitlu_Camp_Form(Me.Page)

@@ -179,6 +179,8 @@ Partial Class IstoricRepartizareFaraPrim
 #Region "Load page"
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        ' The rights check its lost markup ran, as the menu's other pages make it.
+        libSecurity_load() : libSecurity_check()
         Try
             ' Departments are bound once. On postback the list and its selection come from view
             ' state.

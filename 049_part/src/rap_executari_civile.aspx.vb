@@ -283,6 +283,8 @@ Public Class rap_executari_civile2
     End Function
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        ' The rights check its lost markup ran, as the menu's other pages make it.
+        libSecurity_load() : libSecurity_check()
         Try
 
             ' On postback the drop-down lists keep their items from view state. Rebinding here

@@ -10,6 +10,8 @@ Partial Public Class rap_institutie
     Private ResponseWriteComplete As StringBuilder = New StringBuilder()
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        ' The rights check its lost markup ran, as the menu's other pages make it.
+        libSecurity_load() : libSecurity_check()
 
         Dim database_conn As New CSQL(Me)
         ResponseWriteComplete.Append("<table width=100% cellspacing=0 cellpadding=0 bordercolorlight=#d6dff7 bordercolordark=#ffffff border=1px ID=""Table4"">")

@@ -18,6 +18,8 @@ Partial Public Class AdminTermenDistribuire
     Protected WithEvents phCampuri As Global.System.Web.UI.WebControls.PlaceHolder
 
     Protected Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+        ' The administration's check and log of the request, as its lost markup made them.
+        str_date = GetDataAsStringForLogInfo() : LoadAdminSecurity() : CheckAdminSecurity()
         rs = New CSQL_sql(Me.Page)
         c_nume = New CTitlu_Camp_Form(Me.Page)
         c_zile_start = New CTitlu_Camp_Form(Me.Page)

@@ -32,6 +32,8 @@ Public Class AdminErrors
     End Property
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        ' The administration's check and log of the request, as its lost markup made them.
+        str_date = GetDataAsStringForLogInfo() : LoadAdminSecurity() : CheckAdminSecurity()
         Try
             If Not IsPostBack Then
                 dpDate.dDate = DateTime.Now

@@ -12,6 +12,8 @@ Partial Class AdminTipdocumentLocal
     Protected _documentID As Integer = Nothing
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        ' The administration's check and log of the request, as its lost markup made them.
+        str_date = GetDataAsStringForLogInfo() : LoadAdminSecurity() : CheckAdminSecurity()
         Try
             If Request.Params("id") IsNot Nothing Then
                 _documentID = Convert.ToInt32(Request.Params("id"))

@@ -106,6 +106,8 @@ Public Class AdminSala
     ''' request, so after any action it shows empty with only Add enabled.
     ''' </summary>
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        ' The administration's check and log of the request, as its lost markup made them.
+        str_date = GetDataAsStringForLogInfo() : LoadAdminSecurity() : CheckAdminSecurity()
 
         'Reinitializam chenarele de pe ecran
 

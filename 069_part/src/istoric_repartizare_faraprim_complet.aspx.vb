@@ -165,6 +165,8 @@ Public Class IstoricRepartizareFaraPrimComplet
     End Sub
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        ' The rights check its lost markup ran, as the menu's other pages make it.
+        libSecurity_load() : libSecurity_check()
         Try
             If Not Me.IsPostBack Then
 

@@ -147,6 +147,8 @@ Partial Public Class RaportTaxe
     End Sub
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        ' The rights check its lost markup ran, as the menu's other pages make it.
+        libSecurity_load() : libSecurity_check()
         If Not Page.IsPostBack Then
 
             'binduiesc temeiurile legale cu bifa

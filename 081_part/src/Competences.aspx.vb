@@ -30,6 +30,8 @@ Partial Class Admin_InfoKiosk_Competences
   End Property
 
   Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+    ' The administration's check and log of the request, as its lost markup made them.
+    str_date = GetDataAsStringForLogInfo() : LoadAdminSecurity() : CheckAdminSecurity()
     c_nume = New CTitlu_Camp_Form(Me.Page)
     c_descriere = New CTitlu_Camp_Form(Me.Page)
     c_nume.text = "Numele parametru:"

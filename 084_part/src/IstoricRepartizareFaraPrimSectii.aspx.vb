@@ -124,6 +124,8 @@ Partial Public Class IstoricRepartizareFaraPrimSectii
 
 #Region "Form Events"
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        ' The rights check its lost markup ran, as the menu's other pages make it.
+        libSecurity_load() : libSecurity_check()
         Try
             ' The department list is bound only on first load so postbacks keep the user's
             ' selections.

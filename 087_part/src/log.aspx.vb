@@ -39,6 +39,8 @@ Public Class AdminEventLog
     End Property
 
     Protected Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' The administration's check and log of the request, as its lost markup made them.
+        str_date = GetDataAsStringForLogInfo() : LoadAdminSecurity() : CheckAdminSecurity()
         ' Typing in a last-year date calls clearDateValue on the archive month picker, and typing
         ' in the archive picker calls it on both last-year pickers.
         dpDateFrom.OnKeyDownClientScript = "clearDateValue('" & dpOldDateFrom.ClientID & "_date','_z','_l','_a');"

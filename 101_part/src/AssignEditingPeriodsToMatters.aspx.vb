@@ -43,6 +43,8 @@ Public Class AssignEditingPeriodsToMatters
 
 #Region "Page load"
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        ' The rights check its lost markup ran, as the menu's other pages make it.
+        libSecurity_load() : libSecurity_check()
         ' Lists and grid are bound only on the first request. Postbacks keep their state, and the
         ' handlers rebind the grid themselves.
         If Not IsPostBack Then

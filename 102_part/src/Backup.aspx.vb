@@ -36,6 +36,8 @@ Partial Class AdminBackup
     End Sub
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        ' The administration's check and log of the request, as its lost markup made them.
+        str_date = GetDataAsStringForLogInfo() : LoadAdminSecurity() : CheckAdminSecurity()
         Try
             ' intoarce valorile configurate pentru copia de siguranta
             _backupFolder = Utilities.GetMasterConfigParameterSTR("db_backup_location")

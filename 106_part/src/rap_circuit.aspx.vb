@@ -8,6 +8,8 @@ Partial Public Class rap_circuit
     Implements System.Web.SessionState.IRequiresSessionState
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        ' The rights check its lost markup ran, as the menu's other pages make it.
+        libSecurity_load() : libSecurity_check()
         If Not IsPostBack Then
             'populam dropdown-ul cu locatiile instantei pe baza contextului utilizatorului
             Dim sqlQueryLocatii As String = "SELECT 0 as id_locatie_intern, ' Toate locatiile' as nume UNION SELECT id_locatie_intern, nume FROM v_Locatie_Intern NOLOCK ORDER BY nume"

@@ -201,6 +201,8 @@ public class AdminUsersEventLog : global::EcrisWseConnector.PageBase, System.Web
     }
 
     protected void Page_Load(object sender, EventArgs e) {
+        // The administration's check and log of the request, as its lost markup made them.
+        str_date = GetDataAsStringForLogInfo(); LoadAdminSecurity(); CheckAdminSecurity();
         try {
             // Typing in either range date clears the archive month input, and typing in the
             // archive month clears both range dates. This keeps only one filter mode populated at

@@ -167,6 +167,8 @@ Partial Class RaportDosareUitate
     End Sub
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        ' The rights check its lost markup ran, as the menu's other pages make it.
+        libSecurity_load() : libSecurity_check()
         ' The lists and grid are filled only on the first request. Postbacks keep their contents
         ' and selections.
         If Not IsPostBack Then

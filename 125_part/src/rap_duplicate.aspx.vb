@@ -11,6 +11,8 @@ Partial Public Class rap_duplicate
     Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)
 
         MyBase.OnLoad(e)
+        ' The rights check its lost markup ran, as the menu's other pages make it.
+        libSecurity_load() : libSecurity_check()
         ' This runs on every request, postbacks included, so the grid and its session copy are
         ' reloaded before the sorting handler runs.
         InitGrid()

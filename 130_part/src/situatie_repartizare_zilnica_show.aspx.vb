@@ -40,6 +40,8 @@ Public Class ReportSituatieRepartizareZilnicaShow
 
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        ' The rights check its lost markup ran, as the menu's other pages make it.
+        libSecurity_load() : libSecurity_check()
 
         sDate = New CEditDate(Me.Page)
         sDateTo = New CEditDate(Me.Page)

@@ -1,7 +1,8 @@
 Imports Xunit
 
 ' The dossier's creation (054) as a new user met it (issue 25): a day the month does not have, and
-' the page opened by its address by the clerk, who has no right on it.
+' the page opened by its address by the clerk, who has no right on it, as the other pages of the
+' menus that checked nothing.
 Public Class DosarCreareChecksTests
 
     Private Shared Function LogIn(ByVal user As String) As Browser
@@ -26,5 +27,15 @@ Public Class DosarCreareChecksTests
         Finally
             DosarTests.Sterge()
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub MenuPagesRefuseTheClerkWithoutTheRight()
+        ' A page of the main menu (the rights of its interface) and one of the administration's
+        ' (its user only), opened by their address.
+        Dim b As Browser = LogIn("grefier")
+        Assert.Contains("Nu aveţi permisiunea de a accesa această interfaţă", b.Get("istoric_repartizare_dosare.aspx"))
+        b.Get("admin/departamente.aspx")
+        Assert.EndsWith("/admin/index.aspx", b.Url)
     End Sub
 End Class

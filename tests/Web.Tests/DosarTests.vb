@@ -127,7 +127,8 @@ Public Class DosarTests
         ' With the distribution to departments on (set on the settings page, which renews the
         ' settings the site keeps), the registry (department 1) sends the dossier it registers to
         ' a department that is not a registry, and lists the dossiers it sent.
-        Dim admin As Browser = LogIn("admin")
+        Dim admin As New Browser()
+        admin.Get("admin/index.aspx") : admin.Post("btnLogin", "utilizator", "admin", "parola", "admin")
         Dim modul As String = CStr(Db.Scalar("SELECT valoare_str FROM Master_Config WHERE nume_parametru = 'are_modul_repartizare_dosare_sectie'"))
         Dim seteaza = Sub(valoare As String)
                           admin.Get("admin/setari_avansate_aplicatie.aspx?nume_parametru=are_modul_repartizare_dosare_sectie")
