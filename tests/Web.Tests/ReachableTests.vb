@@ -13,11 +13,13 @@ Public Class ReachableTests
         Return b
     End Function
 
-    ' A page that opened: no server error, no "Dosar inexistent".
+    ' A page that opened: no server error, no "Dosar inexistent", no refusal of the user's rights.
     Private Shared Sub Opened(ByVal b As Browser, ByVal what As String)
         Assert.True(b.Status = 200, what & ": HTTP " & b.Status)
         Assert.DoesNotContain("Dosar inexistent", b.Html)
         Assert.DoesNotContain("Server Error", b.Html)
+        Assert.DoesNotContain("Nu aveţi permisiun", WebUtility.HtmlDecode(b.Html))
+        Assert.DoesNotContain("nu a fost identificată în modelul de securitate", WebUtility.HtmlDecode(b.Html))
     End Sub
 
     <Fact>
