@@ -21,13 +21,6 @@ Public Class ComunicariTests
         Return Regex.Match(html, "<input[^>]*name=""" & Regex.Escape(name) & """[^>]*>").Value.Contains("checked")
     End Function
 
-    Private Shared Function LogIn(ByVal user As String) As Browser
-        Dim b As New Browser()
-        b.Get("index.aspx")
-        b.Post("btnLogin", "utilizator", user, "parola", user)
-        Return b
-    End Function
-
     ' A dossier of the first department; returns its id.
     Private Shared Function NewDossier(ByVal numar As Integer, Optional ByVal stadiu As Integer = 1, Optional ByVal categorie As Integer = 1, Optional ByVal departament As Integer = 1) As Long
         Return CLng(Db.Scalar(String.Format(

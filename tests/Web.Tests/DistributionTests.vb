@@ -7,13 +7,6 @@ Imports Xunit
 ' and the daily situation. The data of these tests is numbered 14xxx and named "T14".
 Public Class DistributionTests
 
-    Private Shared Function LogIn(ByVal user As String, Optional ByVal page As String = "index.aspx") As Browser
-        Dim b As New Browser()
-        b.Get(page)
-        b.Post("btnLogin", "utilizator", user, "parola", user)
-        Return b
-    End Function
-
     <Fact>
     Public Sub AdministratorAddsModifiesAndDeletesADistributionTerm()
         ' A term is refused when it starts after it stops, and while a dossier has it.

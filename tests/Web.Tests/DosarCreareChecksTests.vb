@@ -5,13 +5,6 @@ Imports Xunit
 ' menus that checked nothing.
 Public Class DosarCreareChecksTests
 
-    Private Shared Function LogIn(ByVal user As String) As Browser
-        Dim b As New Browser()
-        b.Get("index.aspx")
-        b.Post("btnLogin", "utilizator", user, "parola", user)
-        Return b
-    End Function
-
     <Fact>
     Public Sub CreationRefusesADayTheMonthLacksAndAUserWithoutTheRight()
         Try

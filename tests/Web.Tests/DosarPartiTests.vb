@@ -6,13 +6,6 @@ Imports Xunit
 ' "T9 ..." and is removed after, with its parties and participants.
 Public Class DosarPartiTests
 
-    Private Shared Function LogIn(ByVal user As String) As Browser
-        Dim b As New Browser()
-        b.Get("index.aspx")
-        b.Post("btnLogin", "utilizator", user, "parola", user)
-        Return b
-    End Function
-
     Private Shared Sub Sterge()
         Const parti As String = "(SELECT id_parte FROM Parte WHERE id_dosar IN (SELECT id_dosar FROM Dosar WHERE obiectdosar LIKE N'T9%'))"
         Const participanti As String = "(SELECT id_participant FROM Participant WHERE id_dosar IN (SELECT id_dosar FROM Dosar WHERE obiectdosar LIKE N'T9%'))"

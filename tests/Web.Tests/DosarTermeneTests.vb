@@ -9,13 +9,6 @@ Imports Xunit
 ' the panel is "Complet T23".
 Public Class DosarTermeneTests
 
-    Private Shared Function LogIn(Optional ByVal user As String = "admin") As Browser
-        Dim b As New Browser()
-        b.Get("index.aspx")
-        b.Post("btnLogin", "utilizator", user, "parola", user)
-        Return b
-    End Function
-
     ' A penal dossier registered from the menu's creation page; its id.
     Private Shared Function Inregistreaza(ByVal b As Browser, ByVal obiect As String) As Long
         b.Get(Regex.Match(b.Get("Default.aspx"), "href=""([^""]*dosar_creare.aspx)""").Groups(1).Value)

@@ -8,13 +8,6 @@ Imports Xunit
 ' Every dossier a test makes has the completion of object "T9 ..." and is removed after.
 Public Class DosarTests
 
-    Private Shared Function LogIn(ByVal user As String) As Browser
-        Dim b As New Browser()
-        b.Get("index.aspx")
-        b.Post("btnLogin", "utilizator", user, "parola", user)
-        Return b
-    End Function
-
     ' Registers a dossier as the procedure the creation page calls; returns its id.
     Friend Shared Function Dosar(ByVal obiect As String, Optional ByVal departament As Integer = 1, Optional ByVal data As String = Nothing,
                                  Optional ByVal tipobiect As Integer = 1, Optional ByVal numar As String = Nothing, Optional ByVal categorie As Integer = 2) As Long

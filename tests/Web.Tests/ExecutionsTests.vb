@@ -8,9 +8,10 @@ Imports Xunit
 Public Module ExecutionsData
     Public Const P As String = "ctl00$ContentPlaceHolder1$"
 
-    Public Function LogIn(Optional ByVal user As String = "admin") As Browser
+    ' A browser logged in as user (his password is his name) at the log-in page given; every test's.
+    Public Function LogIn(Optional ByVal user As String = "admin", Optional ByVal page As String = "index.aspx") As Browser
         Dim b As New Browser()
-        b.Get("index.aspx")
+        b.Get(page)
         b.Post("btnLogin", "utilizator", user, "parola", user)
         Return b
     End Function

@@ -8,13 +8,6 @@ Imports Xunit
 ' evaluation reports. Each test brings its own dossier (numbers 1100..1199) and cleans up.
 Public Class HearingsTests
 
-    Private Shared Function LogIn(ByVal user As String) As Browser
-        Dim b As New Browser()
-        b.Get("index.aspx")
-        b.Post("btnLogin", "utilizator", user, "parola", user)
-        Return b
-    End Function
-
     <Fact>
     Public Sub EvaluationReportIsStreamedByItsRequest()
         ' The report a probation service answered with, as InteractionProbation links it.

@@ -7,13 +7,6 @@ Imports Xunit
 ' 9199 of this group) through the database and removes what it made.
 Public Class PartiDocumenteTests
 
-    Private Shared Function LogIn(ByVal user As String) As Browser
-        Dim b As New Browser()
-        b.Get("index.aspx")
-        b.Post("btnLogin", "utilizator", user, "parola", user)
-        Return b
-    End Function
-
     ' A dossier numbered numar/court/year of the department, civil (matter 2) or penal (1); its id.
     Private Shared Function NewDossier(ByVal numar As Integer, Optional ByVal departament As Integer = 1, Optional ByVal materie As Integer = 2) As Long
         Return CLng(Db.Scalar(

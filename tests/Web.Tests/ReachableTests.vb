@@ -6,13 +6,6 @@ Imports Xunit
 ' from the dossier's page (dosar_detalii.aspx), opened from the creation list and from the search.
 Public Class ReachableTests
 
-    Private Shared Function LogIn(ByVal user As String) As Browser
-        Dim b As New Browser()
-        b.Get("index.aspx")
-        b.Post("btnLogin", "utilizator", user, "parola", user)
-        Return b
-    End Function
-
     ' A page that opened: no server error, no "Dosar inexistent", no refusal of the user's rights.
     Private Shared Sub Opened(ByVal b As Browser, ByVal what As String)
         Assert.True(b.Status = 200, what & ": HTTP " & b.Status)

@@ -7,13 +7,6 @@ Imports Xunit
 ' drafters (named "... 18nn") through the pages or the database, and removes what it made.
 Public Class RegistersTests
 
-    Private Shared Function LogIn(ByVal user As String, Optional ByVal page As String = "index.aspx") As Browser
-        Dim b As New Browser()
-        b.Get(page)
-        b.Post("btnLogin", "utilizator", user, "parola", user)
-        Return b
-    End Function
-
     ' The name of the form field whose id ends in id (a control inside the master page or a grid).
     Private Shared Function FieldName(ByVal html As String, ByVal id As String) As String
         Return Regex.Match(html, "name=""([^""]*\$" & Regex.Escape(id) & ")""").Groups(1).Value

@@ -48,13 +48,6 @@ Public Class ReportsTests
                 "DELETE FROM Institutie WHERE id BETWEEN 19901 AND 19909")
     End Sub
 
-    Private Shared Function LogIn() As Browser
-        Dim b As New Browser()
-        b.Get("index.aspx")
-        b.Post("btnLogin", "utilizator", "admin", "parola", "admin")
-        Return b
-    End Function
-
     ' Opens a report as the reports menu links it.
     Private Shared Function FromMenu(ByVal b As Browser, ByVal title As String) As String
         b.Get("main.aspx")
