@@ -421,6 +421,32 @@ INNER JOIN Complet c ON c.id_complet = s.id_complet
 INNER JOIN Dosar d ON d.id_dosar = sd.id_dosar
 GO
 
+-- The hearing of the panel @id_complet of the department on @data (dd/mm/yyyy), made at @ora when
+-- the panel has none that day (@raspuns then says so, else it is empty).
+CREATE PROCEDURE Sedinta_Complet_Zi
+    @id_complet int,
+    @id_departament int,
+    @data varchar(10),
+    @ora varchar(5),
+    @id_sedinta bigint OUTPUT,
+    @raspuns varchar(100) OUTPUT
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @zi datetime
+    SET @zi = CONVERT(datetime, @data, 103)
+    SET @id_sedinta = NULL
+    SET @raspuns = ''
+    SELECT @id_sedinta = id_sedinta FROM Sedinta WHERE id_complet = @id_complet AND id_departament = @id_departament AND DATEDIFF(day, data, @zi) = 0
+    IF @id_sedinta IS NULL
+    BEGIN
+        INSERT INTO Sedinta (data, id_complet, id_departament, ora) VALUES (@zi, @id_complet, @id_departament, @ora)
+        SET @id_sedinta = SCOPE_IDENTITY()
+        SET @raspuns = 'A fost creată şedinţa completului din ' + @data + '.'
+    END
+END
+GO
+
 -- Moves the dossier from the hearing @id_sedinta_old to the panel's hearing of @data (dd/mm/yyyy),
 -- made at @ora when the panel has none that day, and records why. @raspuns warns of a hearing
 -- made and of a day excluded from distribution. Error 50000 when the dossier is not on the old
@@ -446,17 +472,11 @@ BEGIN
         RAISERROR(N'Dosarul nu se află pe şedinţa aleasă.', 16, 1)
         RETURN 1
     END
-    SELECT @id_sedinta = id_sedinta FROM Sedinta WHERE id_complet = @id_complet AND id_departament = @id_departament AND DATEDIFF(day, data, @zi) = 0
+    EXEC Sedinta_Complet_Zi @id_complet, @id_departament, @data, @ora, @id_sedinta OUTPUT, @raspuns OUTPUT
     IF @id_sedinta = @id_sedinta_old
     BEGIN
         RAISERROR(N'Dosarul se află deja pe această şedinţă.', 16, 1)
         RETURN 1
-    END
-    IF @id_sedinta IS NULL
-    BEGIN
-        INSERT INTO Sedinta (data, id_complet, id_departament, ora) VALUES (@zi, @id_complet, @id_departament, @ora)
-        SET @id_sedinta = SCOPE_IDENTITY()
-        SET @raspuns = 'A fost creată şedinţa completului din ' + @data + '.'
     END
     IF EXISTS (SELECT 1 FROM ExcludedDistributionDays WHERE DATEDIFF(day, ExcludedDay, @zi) = 0)
         SET @raspuns = @raspuns + ' Ziua este exclusă de la repartizare.'

@@ -37,7 +37,8 @@ WHERE NOT EXISTS (SELECT 1 FROM Sedinta_Dosar sd WHERE sd.id_dosar = d.id_dosar)
 GO
 
 -- Puts the dossier on the hearing of the panel @id_complet of the department on @data
--- (dd/mm/yyyy), made at @ora when the panel has none that day (@raspuns says so), and records it.
+-- (dd/mm/yyyy), made at @ora when the panel has none that day (Sedinta_Complet_Zi; @raspuns says
+-- so), and records it.
 -- Error 50000 when the dossier is on that hearing already.
 CREATE PROCEDURE Sedinta_Dosar_Complet_Adauga
     @id_dosar bigint,
@@ -50,20 +51,12 @@ CREATE PROCEDURE Sedinta_Dosar_Complet_Adauga
 AS
 BEGIN
     SET NOCOUNT ON
-    DECLARE @zi datetime, @id_sedinta bigint
-    SET @raspuns = ''
-    SET @zi = CONVERT(datetime, @data, 103)
-    SELECT @id_sedinta = id_sedinta FROM Sedinta WHERE id_complet = @id_complet AND id_departament = @id_departament AND DATEDIFF(day, data, @zi) = 0
+    DECLARE @id_sedinta bigint
+    EXEC Sedinta_Complet_Zi @id_complet, @id_departament, @data, @ora, @id_sedinta OUTPUT, @raspuns OUTPUT
     IF EXISTS (SELECT 1 FROM Sedinta_Dosar WHERE id_sedinta = @id_sedinta AND id_dosar = @id_dosar)
     BEGIN
         RAISERROR(N'Dosarul se află deja pe această şedinţă.', 16, 1)
         RETURN 1
-    END
-    IF @id_sedinta IS NULL
-    BEGIN
-        INSERT INTO Sedinta (data, id_complet, id_departament, ora) VALUES (@zi, @id_complet, @id_departament, @ora)
-        SET @id_sedinta = SCOPE_IDENTITY()
-        SET @raspuns = 'A fost creată şedinţa completului din ' + @data + '.'
     END
     INSERT INTO Sedinta_Dosar (id_sedinta, id_dosar) VALUES (@id_sedinta, @id_dosar)
     INSERT INTO Dosar_Repartizare_Sedinta_Istoric (id_dosar, id_departament, id_sedinta, mod_repartizare, id_personal, actiune)
