@@ -8,8 +8,8 @@ Imports Xunit
 ' completed "T9 T28 ...", so DosarTests.Sterge removes it.
 Public Class CitativeTests
 
-    ' A civil dossier registered from the menu's creation page, with a claimant who has an address and
-    ' a defendant who has none, and opened at the menu's summons page; its id.
+    ' A civil dossier registered from the menu's creation page, with a claimant, a defendant and a
+    ' lawyer, opened at the menu's summons page; its id.
     Private Shared Function Dosar(ByVal b As Browser, ByVal obiect As String) As Long
         b.Get(Regex.Match(b.Get("Default.aspx"), "href=""([^""]*dosar_creare.aspx)""").Groups(1).Value)
         b.PostBack("id_tipcategoriecaz_cnt", "", "id_tipcategoriecaz_cnt", "2", "uiSecondaryObjectsList", Nothing)
@@ -19,6 +19,8 @@ Public Class CitativeTests
         b.Get("dosar_parti.aspx?id_dosar=" & d)
         b.Post("btn_adauga", "actiune", "adauga", "ordine", "1", "id_tipcalitateparte", "1", "nume", "Popescu Ion", "localitate", "Bucureşti", "strada", "Str. Lungă", "numar", "7", "se_emit_citatii", "1")
         b.Post("btn_adauga", "actiune", "adauga", "ordine", "2", "id_tipcalitateparte", "2", "nume", "Ionescu Ana")
+        b.Get("dosar_participanti.aspx?id_dosar=" & d)
+        b.Post("btn_adauga", "actiune", "adauga", "id_tipparticipant", "7", "nume", "Georgescu Mihai", "localitate", "Cluj")
         b.Get(WebUtility.HtmlDecode(Regex.Match(b.Get("dosar_info_generale.aspx?id_dosar=" & d), "href=""([^""]*dosar_citative.aspx\?id_dosar=" & d & ")""").Groups(1).Value))
         Return d
     End Function
@@ -37,8 +39,10 @@ Public Class CitativeTests
                 " DELETE FROM BPI_CererePublicare WHERE IdDosar IN " & ids & " DELETE FROM ComunicarePrealabila WHERE id_dosar IN " & ids &
                 " DELETE FROM ComunicarePrealabilaVersiune WHERE id_dosar IN " & ids & " DELETE FROM Dosar_Repartizare_Sedinta_Istoric WHERE id_dosar IN " & ids &
                 " DELETE FROM Sedinta WHERE id_sedinta IN (SELECT id_sedinta FROM Sedinta_Dosar WHERE id_dosar IN " & ids & ")" &
-                " DELETE FROM Adresa_Detalii WHERE id_adresa IN (SELECT id_adresa FROM Adresa WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar IN " & ids & "))" &
-                " DELETE FROM Adresa WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar IN " & ids & ")")
+                " DELETE FROM Participant_Detalii WHERE id_participant IN (SELECT id_participant FROM Participant WHERE id_dosar IN " & ids & ")" &
+                " DELETE FROM Adresa_Detalii WHERE id_adresa IN (SELECT id_adresa FROM Adresa WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar IN " & ids & ") OR id_participant IN (SELECT id_participant FROM Participant WHERE id_dosar IN " & ids & "))" &
+                " DELETE FROM Adresa WHERE id_parte IN (SELECT id_parte FROM Parte WHERE id_dosar IN " & ids & ") OR id_participant IN (SELECT id_participant FROM Participant WHERE id_dosar IN " & ids & ")" &
+                " DELETE FROM Participant WHERE id_dosar IN " & ids)
         DosarTests.Sterge()
     End Sub
 
@@ -56,11 +60,12 @@ Public Class CitativeTests
             Dim s As String = Termen(b, d, 40)
             Dim popescu As String = Regex.Match(b.Get("dosar_citative.aspx?id_dosar=" & d), "value=""(p_\d+_\d+)"" /></td><td>Popescu Ion").Groups(1).Value
             Dim ionescu As String = Regex.Match(b.Html, "value=""(p_\d+_\d+)"" /></td><td>Ionescu Ana").Groups(1).Value
+            Dim georgescu As String = Regex.Match(b.Html, "value=""(r_\d+_\d+)"" /></td><td>Georgescu Mihai").Groups(1).Value
             ' A list asked without a hearing is refused.
             b.Post("btn_adauga", "actiune", "adauga", "citat", popescu)
             Assert.Contains("Alegeţi şedinţa pentru care se face citativul.", b.Html)
             Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Citativ WHERE id_dosar = " & d)))
-            b.Post("btn_adauga", "actiune", "adauga", "id_sedinta", s, "citat", popescu & Browser.Many & ionescu, "informatii_" & popescu, "lipsă la termen")
+            b.Post("btn_adauga", "actiune", "adauga", "id_sedinta", s, "citat", popescu & Browser.Many & ionescu & Browser.Many & georgescu, "informatii_" & popescu, "lipsă la termen")
             Assert.Contains("Citativul a fost creat.", b.Html)
             Dim c As String = CStr(Db.Scalar("SELECT id_citativ FROM Citativ WHERE id_dosar = " & d))
             Assert.Contains("<h4>Şedinţa din " & Date.Today.AddDays(40).ToString("dd\/MM\/yyyy") & " ora 09:00, C1: citativul din " & Date.Today.ToString("dd\/MM\/yyyy"), b.Html)
@@ -69,6 +74,7 @@ Public Class CitativeTests
             Assert.Equal("dosar_citativ_tiparire2.aspx?id_dosar=" & d & "&id_sedinta=" & s & "&id_citativ=" & c, tiparire)
             Assert.Contains("<td>Popescu Ion</td><td>Reclamant </td><td>", WebUtility.HtmlDecode(b.Get(tiparire)))
             Assert.Contains("<td>Ionescu Ana</td><td>Pârât </td>", WebUtility.HtmlDecode(b.Html))
+            Assert.Contains("<td>Georgescu Mihai</td><td>Avocat </td>", WebUtility.HtmlDecode(b.Html))
             b.Get("dosar_citative.aspx?id_dosar=" & d)
             b.Get(WebUtility.HtmlDecode(Regex.Match(b.Html, "href=""(ixridex/IxridexCitatie.aspx[^""]*)""").Groups(1).Value))
             Assert.Contains("<b>Popescu Ion</b>, Reclamant", b.Html)
