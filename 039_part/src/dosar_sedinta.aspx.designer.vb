@@ -40,6 +40,7 @@ Partial Public Class DosarSedinta
     '''</remarks>
     Protected WithEvents hyperLinkDosarul As Global.System.Web.UI.WebControls.HyperLink
     Protected WithEvents hlListaSedintei As Global.System.Web.UI.WebControls.HyperLink
+    Protected WithEvents hlRezultatSedinta As Global.System.Web.UI.WebControls.HyperLink
 
     '''<summary>
     '''WcFMenu1 control.

@@ -81,6 +81,7 @@ Partial Public Class DosarSedinta
         If Not sql.EOF Then
             Me.lblDataSedinta.Text = Date2String(sql.Da("data"))
             Me.hlListaSedintei.NavigateUrl = "sedinta_lista_print2.aspx?id_sedinta=" & idSedinta & "&id_complet=" & sql.Da("id_complet") & "&date=" & Me.lblDataSedinta.Text
+            Me.hlRezultatSedinta.NavigateUrl = "dosar_sedinta_rezultat.aspx?id_dosar=" & id_dosar & "&id_sedinta=" & idSedinta
         Else
             Me.lblDataSedinta.Text = "-1"
         End If

@@ -19,7 +19,7 @@ function submitform(page) { var f = document.forms[0]; f.action = page; f.submit
 <asp:Button ID="btnModificaPresentaLaSedintaDJ" runat="server" Text="Prezenţa la şedinţă" />
 <asp:Panel ID="pnlSolutiaSedinteiDeJudecata" runat="server">
 <table>
-<tr><td>Soluţia</td><td id="tdSolutiaField" runat="server"></td></tr>
+<tr><td>Soluţia</td><td id="tdSolutiaField" runat="server"></td><td><asp:HyperLink ID="hlRezultatSedinta" runat="server" Text="Stabileşte soluţia" /></td></tr>
 <tr><td>Soluţia pe scurt</td><td id="tdSolutiaPeScurt" runat="server"></td></tr>
 <tr><td>Data pronunţării</td><td id="tdSolutieDataPronuntarii" runat="server"></td></tr>
 </table>

@@ -70,11 +70,12 @@ Public Class DosarTermeneTests
             Dim s1 As String = CStr(Db.Scalar("SELECT id_sedinta FROM v_Sedinta_Dosar_Simplu WHERE id_complet = " & c1 & " AND id_dosar = " & d))
             Assert.EndsWith("id_sedinta=" & s1, sedinta)
             Assert.Matches("Şedinţa din <span[^>]*>" & zi(40).ToString("dd\/MM\/yyyy"), b.Get(sedinta))
-            ' The dossier's object closed statistically (064, a leaf of its attributes ticked) lets the solution be given.
+            ' The dossier's object closed statistically (064, a leaf of its attributes ticked) lets the solution be given (121, from 039).
             b.Get("dosar_statistical_executions.aspx?id_dosar=" & d)
             b.PostBack("uxJFDossierObjectsGrid$ctl02$uxJFDossierObjectsGridLinkButton", "")
             b.Post("uxJFSaveObjectDetailsButton", "uxAttributesTreeView_cs_0_0", "on")
-            b.Get("dosar_sedinta_rezultat.aspx?id_dosar=" & d & "&id_sedinta=" & s1)
+            b.Get(WebUtility.HtmlDecode(Regex.Match(b.Get(sedinta), "href=""(dosar_sedinta_rezultat.aspx\?[^""]*)"">Stabileşte soluţia<").Groups(1).Value))
+            Assert.EndsWith("/dosar_sedinta_rezultat.aspx?id_dosar=" & d & "&id_sedinta=" & s1, b.Url)
             Dim f = Function(id As String) Regex.Match(b.Html, "name=""([^""]*\$" & id & ")""").Groups(1).Value
             b.Post(f("btn_modifica"), "id_tipdecizie", "2", f("WcDateInput1\$date_z"), "5", f("WcDateInput1\$date_l"), "3", f("WcDateInput1\$date_a"), "2026")
             Assert.Contains("Rezultatul şedinţei de judecată a fost stabilit cu succes.", b.Html)
