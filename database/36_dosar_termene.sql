@@ -38,7 +38,7 @@ GO
 
 -- Puts the dossier on the hearing of the panel @id_complet of the department on @data
 -- (dd/mm/yyyy), made at @ora when the panel has none that day (Sedinta_Complet_Zi; @raspuns says
--- so), and records it.
+-- so), and records it. A first term given so makes the dossier one distributed by hand (automat 0).
 -- Error 50000 when the dossier is on that hearing already.
 CREATE PROCEDURE Sedinta_Dosar_Complet_Adauga
     @id_dosar bigint,
@@ -58,6 +58,7 @@ BEGIN
         RAISERROR(N'Dosarul se află deja pe această şedinţă.', 16, 1)
         RETURN 1
     END
+    IF NOT EXISTS (SELECT 1 FROM Sedinta_Dosar WHERE id_dosar = @id_dosar) UPDATE Dosar SET automat = 0 WHERE id_dosar = @id_dosar
     INSERT INTO Sedinta_Dosar (id_sedinta, id_dosar) VALUES (@id_sedinta, @id_dosar)
     INSERT INTO Dosar_Repartizare_Sedinta_Istoric (id_dosar, id_departament, id_sedinta, mod_repartizare, id_personal, actiune)
     VALUES (@id_dosar, @id_departament, @id_sedinta, 0, @id_personal, N'Adăugare')

@@ -239,6 +239,37 @@ Public Class DistributionTests
         End Try
     End Sub
 
+    ' A panel of the department added at its page (003), taking at most maxComplexity on a hearing; its id.
+    Private Shared Function PanelAdded(ByVal b As Browser, ByVal name As String, ByVal maxComplexity As String) As String
+        b.Get("complete2.aspx")
+        b.Post("btn_adauga", "actiune", "adauga", "nume", name, "ora", "09:00", "complexitate_cumulata", maxComplexity)
+        Return CStr(Db.Scalar("SELECT id_complet FROM Complet WHERE nume = N'" & name & "'"))
+    End Function
+
+    ' The dossier's term given by hand at its terms page, on the panel's hearing of the day.
+    Private Shared Sub TermGiven(ByVal b As Browser, ByVal dossier As Long, ByVal panelId As String, ByVal day As Date)
+        b.Get("dosar_termene.aspx?id_dosar=" & dossier)
+        b.Post("btn_adauga", "actiune", "adauga", "ora", "09:00", "id_complet", panelId, "data_z", CStr(day.Day), "data_l", CStr(day.Month), "data_a", CStr(day.Year))
+    End Sub
+
+    <Fact>
+    Public Sub ADossierGivenItsFirstTermByHandIsListedAndFoundForManualAssignment()
+        ' Registered at the creation page and given its first term at the terms page, not by the
+        ' automatic distribution, the dossier is distributed by hand: listed, and found by its
+        ' number, its hearing's date and panel.
+        Dim b As Browser = LogIn("admin")
+        Dim day As Date = Date.Today.AddDays(5)
+        Try
+            Dim c As String = PanelAdded(b, "T14 K", "")
+            TermGiven(b, Registered(b, "14221/2/2099", 1), c, day)
+            Assert.Contains(">14221/2/2099</a>", b.Get("modificare_repartizare_dosare_new.aspx"))
+            b.Post("btnSearch", "actiune", "cauta", "numar_dosar", "14221/2/2099", "dt_z", CStr(day.Day), "dt_l", CStr(day.Month), "dt_a", CStr(day.Year), "id_complet", c)
+            Assert.Contains(">14221/2/2099</a>", b.Html)
+        Finally
+            Clean("1422_/2/2099", "T14 K")
+        End Try
+    End Sub
+
     <Fact>
     Public Sub HistoryOfAssignmentsFiltersPrintsAndExports()
         ' A dossier distributed to a hearing, then moved by hand to another: both changes are in
