@@ -34,6 +34,7 @@ Public Class DosarParti
             adresa.AdresaDetalii.Localitate = GetParamValue("localitate") : adresa.AdresaDetalii.Strada = GetParamValue("strada")
             adresa.AdresaDetalii.Numar = GetParamValue("numar") : adresa.Este_domiciliu = GetParamValue("este_domiciliu") = "1"
             adresa.Se_emit_citatii = GetParamValue("se_emit_citatii") = "1"
+            adresa.Adresa = String.Join(", ", {adresa.AdresaDetalii.Localitate, adresa.AdresaDetalii.Strada, If(adresa.AdresaDetalii.Numar = "", "", "nr. " & adresa.AdresaDetalii.Numar)}.Where(Function(a) a <> ""))
             If parte.Nume = "" Then
                 Response.Write("<div class=""mesajEroare"">Scrieţi numele părţii.</div>")
             ElseIf actiune = "adauga" Then

@@ -16,6 +16,15 @@ Public Class DosarPartiTests
         DosarTests.Sterge()
     End Sub
 
+    ' A civil dossier registered from the menu's creation page (054); its id.
+    Private Shared Function Inregistreaza(ByVal b As Browser, ByVal obiect As String) As Long
+        b.Get(Regex.Match(b.Get("Default.aspx"), "href=""([^""]*dosar_creare.aspx)""").Groups(1).Value)
+        b.PostBack("id_tipcategoriecaz_cnt", "", "id_tipcategoriecaz_cnt", "2", "uiSecondaryObjectsList", Nothing)
+        b.Post("btnSalveaza", "actiune", "adauga", "id_stadiuprocesual", "1", "id_tipobiect_cnt", "1", "completare_obiect", obiect,
+               "id_tipdocument", "3", "tip_sursa", "1", "text_src", "Ion Popescu", "uiSecondaryObjectsList", Nothing)
+        Return CLng(Db.Scalar("SELECT id_dosar FROM Dosar WHERE obiectdosar = N'" & obiect & "'"))
+    End Function
+
     ' A list framed by the page last read (creaza_tabel.aspx), as its frame loads it: the page's
     ' script names the page to the frame.
     Private Shared Function Lista(ByVal b As Browser, ByVal name As String) As String
@@ -30,11 +39,7 @@ Public Class DosarPartiTests
         ' standing for a party is added, listed, modified and deleted.
         Try
             Dim b As Browser = LogIn("admin")
-            b.Get(Regex.Match(b.Get("Default.aspx"), "href=""([^""]*dosar_creare.aspx)""").Groups(1).Value)
-            b.PostBack("id_tipcategoriecaz_cnt", "", "id_tipcategoriecaz_cnt", "2", "uiSecondaryObjectsList", Nothing)
-            b.Post("btnSalveaza", "actiune", "adauga", "id_stadiuprocesual", "1", "id_tipobiect_cnt", "1", "completare_obiect", "T9 parti",
-                   "id_tipdocument", "3", "tip_sursa", "1", "text_src", "Ion Popescu", "uiSecondaryObjectsList", Nothing)
-            Dim d As Long = CLng(Db.Scalar("SELECT id_dosar FROM Dosar WHERE obiectdosar = N'T9 parti'"))
+            Dim d As Long = Inregistreaza(b, "T9 parti")
             Dim meniu As String = b.Get("dosar_info_generale.aspx?id_dosar=" & d)
             b.Get(Regex.Match(meniu, "href=""([^""]*dosar_parti\.aspx\?id_dosar=" & d & ")""").Groups(1).Value)
             Assert.Contains("<option value=""2"">Pârât", b.Html)
@@ -88,6 +93,27 @@ Public Class DosarPartiTests
             Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Participant WHERE id_dosar = " & d)))
             Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Adresa WHERE id_participant = " & participant)))
         Finally
+            Sterge()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub APartyAddedHereIsSentToAProbationServiceForEvaluation()
+        ' Its address is kept as text too, which the request to the probation service (083) carries.
+        Try
+            Dim b As Browser = LogIn("admin")
+            Dim d As Long = Inregistreaza(b, "T9 parte probatiune")
+            b.Get("dosar_parti.aspx?id_dosar=" & d)
+            b.Post("btn_adauga", "actiune", "adauga", "ordine", "2", "id_tipcalitateparte", "2", "nume", "Popescu Ion", "localitate", "Iaşi", "strada", "Str. Mare", "numar", "1")
+            Dim parte As String = CStr(Db.Scalar("SELECT id_parte FROM Parte WHERE id_dosar = " & d))
+            Const F As String = "ctl00$ContentPlaceHolder1$"
+            b.Get("InteractionProbation.aspx?id_dosar=" & d)
+            b.PostBack(F & "WcComboParte$DropDownList1", "", F & "WcComboParte$DropDownList1", parte)
+            Assert.Contains(">Iaşi, Str. Mare, nr. 1<", b.Html)
+            b.Post(F & "btnFiltreaza", F & "WcComboProbationOffice$DropDownList1", "1603|127.0.0.1:8093", F & "ddlTemeiulCererii", "1", F & "txtObiectulCererii", "evaluare")
+            Assert.Equal(1, CInt(Db.Scalar("SELECT COUNT(*) FROM EvaluationRequests WHERE DosarID = " & d & " AND ParteID = " & parte)))
+        Finally
+            Db.Exec("DELETE FROM EvaluationRequests WHERE DosarID IN (SELECT id_dosar FROM Dosar WHERE obiectdosar LIKE N'T9%')")
             Sterge()
         End Try
     End Sub
