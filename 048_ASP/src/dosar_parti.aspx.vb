@@ -23,6 +23,8 @@ Public Class DosarParti
         Dim id_parte As Long = GetParamValueAsLong("id_parte"), id_adresa As Long = GetParamValueAsLong("id_adresa")
         Dim parte As Parte = If(id_parte = 0, New Parte(), New ParteController().GetFullParteObject(id_parte))
         Dim adresa As Address = If(id_adresa = 0, New Address(), New AddressController().GetAddressObjectWithDetails(id_adresa))
+        ' The e-mail address (082 offers the parties that have one), which ParteController does not carry.
+        Dim email As String = If(actiune = "" And id_parte <> 0, GetScalarValueAsString("SELECT email_address FROM Parte WHERE id_parte = @id_parte", New SqlParameter("@id_parte", id_parte)), Trim(GetParamValue("email_address")))
         Dim ales = Function(name As String) As Integer?
                        If GetParamValueAsInt(name) = 0 Then Return Nothing
                        Return GetParamValueAsInt(name)
@@ -42,12 +44,14 @@ Public Class DosarParti
                     cn.Open()
                     Dim t As SqlTransaction = cn.BeginTransaction()
                     Call New ParteController().Insert(parte, adresa, t)
+                    SqlHelper.ExecuteNonQuery(t, CommandType.Text, "UPDATE Parte SET email_address = NULLIF(@email, '') WHERE id_parte = (SELECT MAX(id_parte) FROM Parte WHERE id_dosar = @id_dosar)", New SqlParameter("@email", email), New SqlParameter("@id_dosar", parte.Id_dosar))
                     t.Commit()
                 End Using
                 Response.Write("<div class=""mesajInformare"">Partea a fost adăugată.</div>")
-                parte = New Parte() : adresa = New Address() : id_parte = 0 : id_adresa = 0
+                parte = New Parte() : adresa = New Address() : id_parte = 0 : id_adresa = 0 : email = ""
             Else
                 Call New ParteController().Update(parte, adresa)
+                SqlHelper.ExecuteNonQuery(ConnectionString, CommandType.Text, "UPDATE Parte SET email_address = NULLIF(@email, '') WHERE id_parte = @id_parte", New SqlParameter("@email", email), New SqlParameter("@id_parte", id_parte))
                 Response.Write("<div class=""mesajInformare"">Partea a fost modificată.</div>")
             End If
         End If
@@ -68,7 +72,7 @@ Public Class DosarParti
         cb.AddDefaultOption = False
         rand("Persoană", Sub() cb.FillCombo("id_tiporganizatieparte", "SELECT id, nume FROM v_N_TipOrganizatieParte WHERE activ = 1 ORDER BY id", parte.Parte_detalii.Id_tiporganizatieparte))
         camp("Nume", "nume", parte.Nume) : camp("Localitate", "localitate", adresa.AdresaDetalii.Localitate)
-        camp("Strada", "strada", adresa.AdresaDetalii.Strada) : camp("Număr", "numar", adresa.AdresaDetalii.Numar)
+        camp("Strada", "strada", adresa.AdresaDetalii.Strada) : camp("Număr", "numar", adresa.AdresaDetalii.Numar) : camp("E-mail", "email_address", email)
         rand("Adresa de domiciliu", Sub() Response.Write("<input type=""checkbox"" name=""este_domiciliu"" value=""1""" & If(adresa.Este_domiciliu.GetValueOrDefault(), " checked", "") & " />"))
         rand("Se emit citaţii", Sub() Response.Write("<input type=""checkbox"" name=""se_emit_citatii"" value=""1""" & If(adresa.Se_emit_citatii.GetValueOrDefault(), " checked", "") & " />"))
         Response.Write("</table>")

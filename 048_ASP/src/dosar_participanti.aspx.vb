@@ -22,6 +22,8 @@ Public Class DosarParticipanti
         libSecurity_load() : libSecurity_check() : libHeader()
         Dim id_participant As Long = GetParamValueAsLong("id_participant"), pc As New ParticipantController()
         Dim participant As Participant = If(id_participant = 0, New Participant(), pc.GetFullParticipantWithAdresa(id_participant))
+        ' The e-mail address (082 offers the participants that have one), which ParticipantController does not carry.
+        Dim email As String = If(actiune = "" And id_participant <> 0, GetScalarValueAsString("SELECT email_address FROM Participant WHERE id_participant = @id_participant", New SqlClient.SqlParameter("@id_participant", id_participant)), Trim(GetParamValue("email_address")))
         If actiune = "adauga" Or actiune = "modifica" Then
             participant.Id_dosar = CLng(id_dosar) : participant.Nume = Trim(GetParamValue("nume")) : participant.Id_tipparticipant = GetParamValueAsInt("id_tipparticipant")
             Dim institutie As Integer = GetParamValueAsInt("id_institutie_src") : participant.Id_institutie_src = If(institutie = 0, New Integer?(), institutie)
@@ -33,16 +35,18 @@ Public Class DosarParticipanti
                 Response.Write("<div class=""mesajEroare"">Scrieţi numele participantului.</div>")
             ElseIf actiune = "adauga" Then
                 pc.Insert(participant)
+                SqlHelper.ExecuteNonQuery(ConnectionString, CommandType.Text, "UPDATE Participant SET email_address = NULLIF(@email, '') WHERE id_participant = (SELECT MAX(id_participant) FROM Participant WHERE id_dosar = @id_dosar)", New SqlClient.SqlParameter("@email", email), New SqlClient.SqlParameter("@id_dosar", participant.Id_dosar))
                 Response.Write("<div class=""mesajInformare"">Participantul a fost adăugat.</div>")
-                participant = New Participant() : id_participant = 0
+                participant = New Participant() : id_participant = 0 : email = ""
             Else
                 pc.Update(participant)
+                SqlHelper.ExecuteNonQuery(ConnectionString, CommandType.Text, "UPDATE Participant SET email_address = NULLIF(@email, '') WHERE id_participant = @id_participant", New SqlClient.SqlParameter("@email", email), New SqlClient.SqlParameter("@id_participant", id_participant))
                 Response.Write("<div class=""mesajInformare"">Participantul a fost modificat.</div>")
             End If
         ElseIf actiune = "sterge" Then
             pc.Delete(participant)
             Response.Write("<div class=""mesajInformare"">Participantul a fost şters.</div>")
-            participant = New Participant() : id_participant = 0
+            participant = New Participant() : id_participant = 0 : email = ""
         End If
         Dim cb As New CCombo(Me), rand = Sub(titlu As String, scrie As Action)
                                              Response.Write("<tr><td>" & titlu & "</td><td>") : scrie() : Response.Write("</td></tr>")
@@ -58,7 +62,7 @@ Public Class DosarParticipanti
         rand("Reprezintă partea", Sub() cb.FillCombo("id_parte", "SELECT id_parte, nume FROM v_Parte WHERE id_dosar = " & CLng(id_dosar) & " ORDER BY nume",
             participant.Dosar_Participant.Select(Function(d) d.Id_parte).FirstOrDefault()))
         camp("Localitate", "localitate", participant.Adresa.AdresaDetalii.Localitate)
-        camp("Strada", "strada", participant.Adresa.AdresaDetalii.Strada) : camp("Număr", "numar", participant.Adresa.AdresaDetalii.Numar)
+        camp("Strada", "strada", participant.Adresa.AdresaDetalii.Strada) : camp("Număr", "numar", participant.Adresa.AdresaDetalii.Numar) : camp("E-mail", "email_address", email)
         rand("Adresa de domiciliu", Sub() Response.Write("<input type=""checkbox"" name=""este_domiciliu"" value=""1""" & If(participant.Adresa.Este_domiciliu.GetValueOrDefault(), " checked", "") & " />"))
         Response.Write("</table>")
         For Each a As String() In If(id_participant = 0, {New String() {"adauga", "Adaugă"}}, {New String() {"adauga", "Adaugă"}, New String() {"modifica", "Modifică"}, New String() {"sterge", "Şterge"}})

@@ -1,3 +1,4 @@
+Imports System.Net
 Imports System.Text.RegularExpressions
 Imports Xunit
 
@@ -114,6 +115,35 @@ Public Class DosarPartiTests
             Assert.Equal(1, CInt(Db.Scalar("SELECT COUNT(*) FROM EvaluationRequests WHERE DosarID = " & d & " AND ParteID = " & parte)))
         Finally
             Db.Exec("DELETE FROM EvaluationRequests WHERE DosarID IN (SELECT id_dosar FROM Dosar WHERE obiectdosar LIKE N'T9%')")
+            Sterge()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub APartyAndAParticipantGivenAnEmailAreMailedADocument()
+        ' Their e-mail addresses, given at the parties' and the participants' pages, make them the
+        ' recipients 082 offers for an outgoing document (its file stored as Word's save would).
+        Try
+            Dim b As Browser = LogIn("admin")
+            Dim d As Long = Inregistreaza(b, "T9 parti email")
+            b.Get("dosar_parti.aspx?id_dosar=" & d)
+            b.Post("btn_adauga", "actiune", "adauga", "ordine", "1", "id_tipcalitateparte", "1", "nume", "Popescu Ion", "email_address", "ion@exemplu.ro")
+            b.Get("dosar_participanti.aspx?id_dosar=" & d)
+            b.Post("btn_adauga", "actiune", "adauga", "id_tipparticipant", "7", "nume", "Georgescu Mihai", "email_address", "mihai@exemplu.ro")
+            Const P As String = "ctl00$ContentPlaceHolder1$"
+            b.Get("dosar_documente.aspx?id_dosar=" & d)
+            b.PostBack(P & "rblDocument$1", "", P & "rblDocument", "1")
+            b.Post(P & "btnAddDocument", P & "lbTipDocumente", "5", P & "txtNumar", "18")
+            Dim doc As Long = CLng(Db.Scalar("SELECT id_document FROM Document WHERE id_tipdocument = 5 AND id_dosar = " & d))
+            Db.Exec("UPDATE Document SET DocumentContent = 0x01 WHERE id_document = " & doc)
+            b.Get(WebUtility.HtmlDecode(Regex.Match(b.Get("dosar_documente.aspx?id_dosar=" & d & "&id_document=" & doc), "href=""(SendMail.aspx[^""]*)"">Trimite e-mail<").Groups(1).Value))
+            Assert.Matches(">Popescu Ion</label>[\s\S]*>Georgescu Mihai</label>", b.Html)
+            b.Post(Regex.Match(b.Html, "name=""([^""]*\$btnSend)""").Groups(1).Value, Regex.Match(b.Html, "name=""([^""]*\$ddlSendToType)""").Groups(1).Value, "0")
+            Assert.Equal("ion@exemplu.ro|mihai@exemplu.ro", String.Join("|", Db.Table("SELECT m.adrese_email FROM MailSendingDetail m INNER JOIN MailSending s ON s.id_mailsending = m.id_mailsending " &
+                "WHERE s.id_dosar = " & d & " ORDER BY m.adrese_email").Rows.Cast(Of System.Data.DataRow)().Select(Function(r) CStr(r(0)))))
+        Finally
+            Db.Exec("DELETE FROM MailSendingDetail WHERE id_mailsending IN (SELECT id_mailsending FROM MailSending WHERE id_dosar IN (SELECT id_dosar FROM Dosar WHERE obiectdosar LIKE N'T9%')) " &
+                    "DELETE FROM MailSending WHERE id_dosar IN (SELECT id_dosar FROM Dosar WHERE obiectdosar LIKE N'T9%')")
             Sterge()
         End Try
     End Sub
