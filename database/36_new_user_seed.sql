@@ -18,3 +18,7 @@ GO
 INSERT INTO SendMailXTipObiectDosar (id_tipdocument, id_tipobiectdosar)
 SELECT t.id, o.id_tipobiectdosar FROM N_TipDocument t CROSS JOIN N_TipObiectDosar o WHERE t.outgoing = 1
 GO
+-- The object types' complexity, as the national nomenclature gives it (095 shows it; a dossier's is its
+-- objects', which the automatic distribution weighs against a panel's most).
+UPDATE N_TipObiectDosar SET complexitate = CASE id_tipobiectdosar WHEN 1 THEN 2 WHEN 2 THEN 3 WHEN 3 THEN 1 WHEN 4 THEN 1 WHEN 5 THEN 2 WHEN 6 THEN 4 END
+GO

@@ -271,6 +271,27 @@ Public Class DistributionTests
     End Sub
 
     <Fact>
+    Public Sub DossiersOfTheSeedsObjectsExceedAPanelsComplexity()
+        ' The seed's "divorţ" carries its complexity (2); given the urgent term at its page (095),
+        ' one registered at the creation page is put by hand on a panel's hearing in three days,
+        ' which takes at most 3: a second one would exceed it, and the automatic distribution asks.
+        Dim b As Browser = LogIn("admin")
+        Const P As String = "ctl00$ContentPlaceHolder1$"
+        Try
+            b.Get("obiect.aspx?id_tipobiectdosar=5")
+            b.Post(P & "btnModifica", P & "WcComboIdTiptermen$DropDownList1", "1", P & "cmbPerioadaArhivare", "0")
+            TermGiven(b, Registered(b, "14231/2/2099", 5), PanelAdded(b, "T14 L", "3"), Date.Today.AddDays(3))
+            Registered(b, "14232/2/2099", 5)
+            b.Get("repartizare_dosare.aspx")
+            b.Post("btnRepartizare")
+            Assert.Contains("Complexitatea maximă va fi depăşită cu 1.", b.Html)
+        Finally
+            Db.Exec("UPDATE N_TipObiectDosar SET id_tiptermen = NULL, perioda_archivare = NULL WHERE id_tipobiectdosar = 5")
+            Clean("1423_/2/2099", "T14 L")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub HistoryOfAssignmentsFiltersPrintsAndExports()
         ' A dossier distributed to a hearing, then moved by hand to another: both changes are in
         ' the history, the first flagged as changed later; the mode filters them, the export
