@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="Executions_CreateSearch" MasterPageFile="~/ClientMasterPageForExecutions.Master" AutoEventWireup="false" Culture="ro-RO" %>
+<%@ Page Language="C#" Inherits="Executions_CreateSearch" MasterPageFile="~/ClientMasterPageForExecutions.Master" AutoEventWireup="false" %>
 <%@ Register TagPrefix="uc" TagName="ExpandableSectionTitle" Src="~/controls/Executions/ExpandableSectionTitle.ascx" %>
 <%@ Register TagPrefix="uc" TagName="wcDateInput" Src="~/controls/wcDateInput.ascx" %>
 <%@ Register TagPrefix="ecris" Namespace="EcrisControl" Assembly="ECRIS" %>

@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="DosarStatisticalParte" MasterPageFile="~/ClientMasterPageSimple.master" AutoEventWireup="false" Culture="ro-RO" %>
+<%@ Page Language="C#" Inherits="DosarStatisticalParte" MasterPageFile="~/ClientMasterPageSimple.master" AutoEventWireup="false" %>
 <%@ Register TagPrefix="uc" TagName="wcAltNrDosar" Src="~/controls/wcAltNrDosar.ascx" %>
 <%@ Register TagPrefix="uc" TagName="wcFMenu" Src="~/controls/wcFMenu.ascx" %>
 <%@ Register TagPrefix="court" Namespace="ECRIS.Court.Controls" Assembly="ECRIS" %>

@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="DosarCreare" AutoEventWireup="true" Culture="ro-RO" EnableEventValidation="false" %>
+<%@ Page Language="C#" Inherits="DosarCreare" AutoEventWireup="true" EnableEventValidation="false" %>
 <%@ Register TagPrefix="uc" TagName="TopMenu" Src="~/controls/TopMenu.ascx" %>
 <%@ Register TagPrefix="ecris" Namespace="EcrisControl" Assembly="ECRIS" %>
 <%@ Register TagPrefix="ajax" Namespace="AjaxControlToolkit" Assembly="AjaxControlToolkit" %>

@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="DosarInfoGenerale" AutoEventWireup="false" Culture="ro-RO" %>
+<%@ Page Language="C#" Inherits="DosarInfoGenerale" AutoEventWireup="false" %>
 <%@ Register TagPrefix="uc" TagName="wcAltNrDosar" Src="~/controls/wcAltNrDosar.ascx" %>
 <%@ Register TagPrefix="uc" TagName="wcFMenu" Src="~/controls/wcFMenu.ascx" %>
 <%@ Register TagPrefix="uc" TagName="wcMessagePlaceholder" Src="~/controls/wcMessagePlaceholder.ascx" %>

@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="DosarParteStatistica" MasterPageFile="~/ClientMasterPageSimple.master" AutoEventWireup="false" Culture="ro-RO" %>
+<%@ Page Language="C#" Inherits="DosarParteStatistica" MasterPageFile="~/ClientMasterPageSimple.master" AutoEventWireup="false" %>
 <%@ Register TagPrefix="uc" TagName="wcFMenu" Src="~/controls/wcFMenu.ascx" %>
 <%@ Register TagPrefix="uc" TagName="wcDateInput" Src="~/controls/wcDateInput.ascx" %>
 <%@ Register TagPrefix="court" Namespace="ECRIS.Court.Controls" Assembly="ECRIS" %>

@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Culture="ro-RO" Inherits="DosarSedintaRezultat" MasterPageFile="~/ClientMasterPageSimple.master" AutoEventWireup="false" %>
+<%@ Page Language="C#" Inherits="DosarSedintaRezultat" MasterPageFile="~/ClientMasterPageSimple.master" AutoEventWireup="false" %>
 <%@ Register TagPrefix="uc" TagName="wcMessagePlaceholder" Src="~/controls/wcMessagePlaceholder.ascx" %>
 <%@ Register TagPrefix="uc" TagName="wcFMenu" Src="~/controls/wcFMenu.ascx" %>
 <%@ Register TagPrefix="uc" TagName="wcDateInput" Src="~/controls/wcDateInput.ascx" %>

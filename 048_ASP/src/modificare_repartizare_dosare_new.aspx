@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="ModificareRepartizareDosare" AutoEventWireup="false" Culture="ro-RO" %>
+<%@ Page Language="C#" Inherits="ModificareRepartizareDosare" AutoEventWireup="false" %>
 <%@ Register TagPrefix="uc" TagName="TopMenu" Src="~/controls/TopMenu.ascx" %>
 <%@ Register TagPrefix="uc" TagName="wcMessagePlaceholder" Src="~/controls/wcMessagePlaceholder.ascx" %>
 <%@ Register TagPrefix="court" Namespace="ECRIS.Court.Controls" Assembly="ECRIS" %>

@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="rap_registru_termene" MasterPageFile="~/ClientMasterPageSimple.master" AutoEventWireup="false" Culture="ro-RO" %>
+<%@ Page Language="C#" Inherits="rap_registru_termene" MasterPageFile="~/ClientMasterPageSimple.master" AutoEventWireup="false" %>
 <%@ Register TagPrefix="uc" TagName="wcMessagePlaceholder" Src="~/controls/wcMessagePlaceholder.ascx" %>
 <%@ Register TagPrefix="uc" TagName="wcDateInput" Src="~/controls/wcDateInput.ascx" %>
 <%@ Register TagPrefix="uc" TagName="wcCombo" Src="~/controls/wcCombo.ascx" %>

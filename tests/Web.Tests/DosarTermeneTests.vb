@@ -91,6 +91,7 @@ Public Class DosarTermeneTests
             b.PostBack(P & "uxDocumentsList", "", P & "uxDocumentsList", Regex.Match(b.Html, "<option value=""(\d+)"">Hotăr").Groups(1).Value)
             b.Post(P & "uxCreateButton", "actiune", "adauga", P & "uxPersonList", Regex.Match(b.Html, "<option value=""(\d+)"">Popescu Ion").Groups(1).Value)
             Assert.EndsWith("/Executions_Details_ncpp.aspx?id_execution=" & CStr(Db.Scalar("SELECT id_execution FROM Executions_Penal WHERE Dossier_ID = " & d)), b.Url)
+            Assert.Matches("uxGeneralInfoDateOfSessionValue""[^>]*>" & Regex.Escape(zi(40).ToString("dd.MM.yyyy")) & "<", b.Html)
         Finally
             Curata()
         End Try

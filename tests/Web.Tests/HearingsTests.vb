@@ -353,7 +353,7 @@ Public Class HearingsTests
             b.Get(url)
             Assert.Contains("LISTA CAUZELOR AFLATE PE ROL LA DATA DE " & Date.Today.ToString("dd/MM/yyyy") & "<br /> C1 ORA 10:30", b.Html)
             Assert.Matches("1\.</span></td>\s*<td>1171/2/\d+<br />Fond</td>\s*<td>pretenţii<br />furt</td>\s*<td>Pârât: Vasile1171\|Ana1171<br />Reclamant: Ion1171<br /></td>\s*<td>" &
-                           Date.Today.AddDays(-30).ToString("dd/MM/yyyy") & "<br /></td>\s*<td><table id=""table4NestedDocuments"" style=""WIDTH:100%;""><tr><td>Cerere de chemare în judecată</td><td>C-1171</td>", b.Html)
+                           Regex.Escape(Date.Today.AddDays(-30).ToString("dd.MM.yyyy")) & "<br /></td>\s*<td><table id=""table4NestedDocuments"" style=""WIDTH:100%;""><tr><td>Cerere de chemare în judecată</td><td>C-1171</td>", b.Html)
             Assert.Matches("2\.</span></td>\s*<td>1172/2/", b.Html)
             ' The Word export holds the list.
             Dim doc As String = Regex.Match(b.Html, "hypDownloadDocument"" href=""([^""]+)""").Groups(1).Value.Replace("\", "/")

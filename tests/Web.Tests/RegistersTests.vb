@@ -172,7 +172,7 @@ Public Class RegistersTests
         Try
             Dim b As Browser = LogIn("admin")
             b.Get("rap_registru_redactare.aspx")
-            Dim today As String = Date.Today.ToString("dd/MM/yyyy")
+            Dim today As String = Regex.Escape(Date.Today.ToString("dd.MM.yyyy"))
             Assert.Matches("<td>" & today & "</td><td>1811/2/\d+</td><td>&nbsp;</td><td>&nbsp;</td><td>&nbsp;</td><td>Redactor 1811</td><td>" & today & "</td><td>C1811</td><td>Fond</td><td>&nbsp;</td><td>admite acţiunea 1811</td><td>30</td>", b.Html)
             ' The first number of the register free this year, in the live and in the archived dossiers.
             Dim grid As String = Regex.Match(b.Html, "__doPostBack\(&#39;([^&]*CourtsGridView1)&#39;,&#39;EditButtonField\$0&#39;").Groups(1).Value
@@ -217,7 +217,7 @@ Public Class RegistersTests
             Dim b As Browser = LogIn("admin")
             b.Get("rap_registru_warrants.aspx")
             Dim grid As String = Regex.Match(b.Html, "__doPostBack\(&#39;([^&]*CourtsGridView1)&#39;,&#39;EditButtonField\$0&#39;").Groups(1).Value
-            Assert.Matches("1821/2/\d+</td><td>Mandat de executare a pedepsei</td><td>02/03/2025</td><td>Redactor 1821</td>", b.Html)
+            Assert.Matches("1821/2/\d+</td><td>Mandat de executare a pedepsei</td><td>02\.03\.2025</td><td>Redactor 1821</td>", b.Html)
             b.PostBack(grid, "EditButtonField$0")
             Dim numar As String = FieldName(b.Html, "txbNumar")
             Assert.Contains("value=""2"" name=""" & numar & """", b.Html)

@@ -129,7 +129,7 @@ Public Class ReportsTests
         Dim b As Browser = LogIn()
         FromMenu(b, "Duplicate")
         b.Post("btbGenerate", DateBoxes("dataInceput", "01/01/2098").Concat(DateBoxes("dataSfarsit", "11/01/2098")).ToArray())
-        Assert.Matches("<td>19101/2/2098</td><td>10/01/2098</td><td>pretenţii</td><td>\s*<a [^>]*href=""dosar_detalii.aspx\?id_dosar=" & d2 & """>19102/2/2098</a>\s*</td>", b.Html)
+        Assert.Matches("<td>19101/2/2098</td><td>10\.01\.2098</td><td>pretenţii</td><td>\s*<a [^>]*href=""dosar_detalii.aspx\?id_dosar=" & d2 & """>19102/2/2098</a>\s*</td>", b.Html)
         Assert.DoesNotContain("<td>19102/2/2098</td>", b.Html)
         Assert.DoesNotContain("19103/2/2098", b.Html)
         Assert.DoesNotContain("19104/2/2098", b.Html)
@@ -151,23 +151,23 @@ Public Class ReportsTests
         Dim b As Browser = LogIn()
         FromMenu(b, "Circuitul dosarelor")
         b.Post("btnFiltreaza", "tbxNrDosar", "19201/2/2098")
-        Assert.Contains("<td>19201/2/2098</td><td>15/01/2098</td><td>Registratură</td><td>Arhivă</td>", b.Html)
-        Assert.Contains("<td>19201/2/2098</td><td>20/01/2098</td><td>Arhivă</td><td>Registratură</td>", b.Html)
+        Assert.Contains("<td>19201/2/2098</td><td>15.01.2098</td><td>Registratură</td><td>Arhivă</td>", b.Html)
+        Assert.Contains("<td>19201/2/2098</td><td>20.01.2098</td><td>Arhivă</td><td>Registratură</td>", b.Html)
         ' Sorted by date one way then the other.
         b.PostBack("CourtsGridView1", "Sort$DataInregistrarii")
-        Assert.Matches("<td>15/01/2098</td>[\s\S]*<td>20/01/2098</td>", b.Html)
+        Assert.Matches("<td>15\.01\.2098</td>[\s\S]*<td>20\.01\.2098</td>", b.Html)
         b.PostBack("CourtsGridView1", "Sort$DataInregistrarii")
-        Assert.Matches("<td>20/01/2098</td>[\s\S]*<td>15/01/2098</td>", b.Html)
+        Assert.Matches("<td>20\.01\.2098</td>[\s\S]*<td>15\.01\.2098</td>", b.Html)
         ' Out of the archive, then into it.
         b.Post("btnFiltreaza", "ddlLocatie", archive, "rbDirectie", "1")
-        Assert.Contains("<td>20/01/2098</td>", b.Html)
-        Assert.DoesNotContain("<td>15/01/2098</td>", b.Html)
+        Assert.Contains("<td>20.01.2098</td>", b.Html)
+        Assert.DoesNotContain("<td>15.01.2098</td>", b.Html)
         b.Post("btnFiltreaza", "ddlLocatie", archive, "rbDirectie", "2")
-        Assert.Contains("<td>15/01/2098</td>", b.Html)
-        Assert.DoesNotContain("<td>20/01/2098</td>", b.Html)
+        Assert.Contains("<td>15.01.2098</td>", b.Html)
+        Assert.DoesNotContain("<td>20.01.2098</td>", b.Html)
         b.Post("btnFiltreaza", {"ddlLocatie", "0"}.Concat(DateBoxes("WcDateOfRecord", "20/01/2098")).ToArray())
-        Assert.Contains("<td>20/01/2098</td>", b.Html)
-        Assert.DoesNotContain("<td>15/01/2098</td>", b.Html)
+        Assert.Contains("<td>20.01.2098</td>", b.Html)
+        Assert.DoesNotContain("<td>15.01.2098</td>", b.Html)
     End Sub
 
     <Fact>
@@ -189,7 +189,7 @@ Public Class ReportsTests
         Next
         FromMenu(b, "Taxe")
         b.Post("btnSearch", "txbNumarNational", "19301/2/2098")
-        Assert.Contains("<td>19301/2/2098</td><td>OUG 80/2013 art. 4</td><td>150.50</td><td>50.00</td><td>Da</td>", b.Html)
+        Assert.Contains("<td>19301/2/2098</td><td>OUG 80/2013 art. 4</td><td>150,50</td><td>50,00</td><td>Da</td>", b.Html)
         ' The legal basis, the dossier's date and stage narrow the list.
         Dim basis As String = Regex.Match(b.Html, "name=""(chkTemei\$\d+)"" value=""2""").Groups(1).Value
         b.Post("btnSearch", "txbNumarNational", "", basis, "2")
@@ -240,7 +240,7 @@ Public Class ReportsTests
         FromMenu(b, "Mandate de arestare preventivă")
         b.Post("btnFiltreaza", DateBoxes("WcDateFrom", "01/02/2098").Concat(DateBoxes("WcDateTo", "28/02/2098")).Concat({"format", "rbA3", "orientare", "rbPortrait"}).ToArray())
         Dim rows As String = Preview(b.Html)
-        Assert.Contains("în perioada: 01/02/2098 - 28/02/2098", rows)
+        Assert.Contains("în perioada: 01.02.2098 - 28.02.2098", rows)
         Assert.Contains("1. 19401/2/2098 01.02.2098 15 05.02.2098 T19 Popa Dan", rows)
         Assert.Contains("7/M / 06/02/2098", rows)
         Assert.DoesNotContain(" 100 ", rows)
@@ -382,7 +382,7 @@ Public Class ReportsTests
         b.Post("btnInapoi")
         b.Post("btnFiltreaza", {"txtNumarNational", "19801/2/2098"}.Concat(DateBoxes("WcDateFrom", "01/02/2098")).ToArray())
         rows = Preview(b.Html)
-        Assert.Contains("în perioada: 01/02/2098 - ...", rows)
+        Assert.Contains("în perioada: 01.02.2098 - ...", rows)
         Assert.DoesNotContain("Cerere de chemare", rows)
         Assert.Contains("Încheiere", WordFile(b))
     End Sub
@@ -451,9 +451,9 @@ Public Class ReportsTests
         Assert.Contains("19/2098 19950/2/2098 Hotărâre 55 / 10.03.2098", rows)
         Assert.Contains("T19 Stan Vasile Domiciliul: Str. Mare 1", rows)
         Assert.Contains("Obiectul principal: furt", rows)
-        Assert.Contains("20/03/2098 Recurs în casaţie T19 Stan Vasile Altă modalitate (curier T19) Apel/recurs în/peste termen", rows)
-        Assert.Contains("15/03/2098 16/03/2098 01.04.2098", rows)
-        Assert.Contains("05/04/2098 DA (T19 executată)", rows)
+        Assert.Contains("20.03.2098 Recurs în casaţie T19 Stan Vasile Altă modalitate (curier T19) Apel/recurs în/peste termen", rows)
+        Assert.Contains("15.03.2098 16.03.2098 01.04.2098", rows)
+        Assert.Contains("05.04.2098 DA (T19 executată)", rows)
         ' The registry book of the first instance has none of them, that of the appeals has it.
         b.Post("btnInapoi")
         b.Post("btnFiltreaza", "WcComboExecutionsRegistryBooks$DropDownList1", "1")

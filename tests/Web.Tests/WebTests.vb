@@ -63,7 +63,8 @@ Public Class WebTests
             Dim html As String = LogIn("admin").Html
             Assert.Matches("uxAlertsCount""[^>]*>0</a>", html)
             Assert.Contains("Documente de redactat: 1, din care cu termenul depăşit: 0", html)
-            Assert.Matches("9999/\d+/" & Date.Today.Year, html)
+            ' The dossier's date, day first (the site runs in the courts' culture).
+            Assert.Matches("9999/\d+/" & Date.Today.Year & "</td><td>[^<]*</td><td>" & Regex.Escape(Date.Today.ToString("dd.MM.yyyy")), html)
             Assert.Matches("contract de (î|&#238;)mprumut", html)
         Finally
             cmd.CommandText = "DELETE FROM Document WHERE id_dosar IN (SELECT id_dosar FROM Dosar WHERE numar = 9999) " &
