@@ -46,16 +46,16 @@ Public Class DistributionTests
             Assert.Contains("Data nu este validă.Motivul trebuie să aibă între 1 şi 200 de caractere.", b.Html)
             b.Post("btnAdd", day.Concat({"txaReason", "T14 Crăciun"}).ToArray())
             Assert.Contains("Adăugare reuşită.", b.Html)
-            Assert.Contains(">25/12/2099</a>", b.Html)
+            Assert.Contains(">25.12.2099</a>", b.Html)
             b.Post("btnAdd", day.Concat({"txaReason", "T14 alt motiv"}).ToArray())
             Assert.Contains("Ziua este deja exclusă de la repartizare.", b.Html)
-            b.PostBack(Regex.Match(b.Html, "__doPostBack\(&#39;([^&]*lbDate)&#39;,&#39;&#39;\)"">25/12/2099").Groups(1).Value, "")
+            b.PostBack(Regex.Match(b.Html, "__doPostBack\(&#39;([^&]*lbDate)&#39;,&#39;&#39;\)"">25\.12\.2099").Groups(1).Value, "")
             Assert.Contains("T14 Crăciun</textarea>", b.Html)
             Assert.Contains("value=""2099"" name=""dpDate$date_a""", b.Html)
             b.Post("btnModify", "txaReason", "T14 Crăciunul")
             Assert.Contains("Modificare reuşită.", b.Html)
             Assert.Equal("T14 Crăciunul", Db.Scalar("SELECT Reason FROM ExcludedDistributionDays WHERE ExcludedDay = '20991225'"))
-            b.PostBack(Regex.Match(b.Html, "__doPostBack\(&#39;([^&]*lbDate)&#39;,&#39;&#39;\)"">25/12/2099").Groups(1).Value, "")
+            b.PostBack(Regex.Match(b.Html, "__doPostBack\(&#39;([^&]*lbDate)&#39;,&#39;&#39;\)"">25\.12\.2099").Groups(1).Value, "")
             b.Post("btnDelete")
             Assert.Contains("Ştergere reuşită.", b.Html)
             Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM ExcludedDistributionDays WHERE Reason LIKE 'T14%'")))
@@ -140,7 +140,7 @@ Public Class DistributionTests
             Assert.Equal(7, CInt(Db.Scalar("SELECT zile_amanare_repartizare FROM Dosar WHERE id_dosar = " & d3)))
             Assert.Equal(8, CInt(Db.Scalar("SELECT DATEDIFF(day, GETDATE(), RecommendedDate) FROM DosareAlocateComplet WHERE DosarId = " & d3)))
             Assert.Equal(10, CInt(Db.Scalar("SELECT DATEDIFF(day, GETDATE(), RecommendedDate) FROM DosareAlocateComplet WHERE DosarId = " & d4)))
-            Assert.Matches("14202/2/2099</td><td>Fond</td><td>T14 obiect 9141</td><td>T14 A</td><td>\d\d/\d\d/\d{4}</td><td><span[^>]*><input[^>]*checked", b.Html)
+            Assert.Matches("14202/2/2099</td><td>Fond</td><td>T14 obiect 9141</td><td>T14 A</td><td>\d\d\.\d\d\.\d{4}</td><td><span[^>]*><input[^>]*checked", b.Html)
             Assert.Contains("Repartizat fără prim termen pe completul", b.Html)
             b.Post("btnPrint")
             Assert.DoesNotContain("name=""btnRepartizare""", b.Html)
@@ -239,6 +239,58 @@ Public Class DistributionTests
         End Try
     End Sub
 
+    ' A panel of the department added at its page (003), taking at most maxComplexity on a hearing; its id.
+    Private Shared Function PanelAdded(ByVal b As Browser, ByVal name As String, ByVal maxComplexity As String) As String
+        b.Get("complete2.aspx")
+        b.Post("btn_adauga", "actiune", "adauga", "nume", name, "ora", "09:00", "complexitate_cumulata", maxComplexity)
+        Return CStr(Db.Scalar("SELECT id_complet FROM Complet WHERE nume = N'" & name & "'"))
+    End Function
+
+    ' The dossier's term given by hand at its terms page, on the panel's hearing of the day.
+    Private Shared Sub TermGiven(ByVal b As Browser, ByVal dossier As Long, ByVal panelId As String, ByVal day As Date)
+        b.Get("dosar_termene.aspx?id_dosar=" & dossier)
+        b.Post("btn_adauga", "actiune", "adauga", "ora", "09:00", "id_complet", panelId, "data_z", CStr(day.Day), "data_l", CStr(day.Month), "data_a", CStr(day.Year))
+    End Sub
+
+    <Fact>
+    Public Sub ADossierGivenItsFirstTermByHandIsListedAndFoundForManualAssignment()
+        ' Registered at the creation page and given its first term at the terms page, not by the
+        ' automatic distribution, the dossier is distributed by hand: listed, and found by its
+        ' number, its hearing's date and panel.
+        Dim b As Browser = LogIn("admin")
+        Dim day As Date = Date.Today.AddDays(5)
+        Try
+            Dim c As String = PanelAdded(b, "T14 K", "")
+            TermGiven(b, Registered(b, "14221/2/2099", 1), c, day)
+            Assert.Contains(">14221/2/2099</a>", b.Get("modificare_repartizare_dosare_new.aspx"))
+            b.Post("btnSearch", "actiune", "cauta", "numar_dosar", "14221/2/2099", "dt_z", CStr(day.Day), "dt_l", CStr(day.Month), "dt_a", CStr(day.Year), "id_complet", c)
+            Assert.Contains(">14221/2/2099</a>", b.Html)
+        Finally
+            Clean("1422_/2/2099", "T14 K")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DossiersOfTheSeedsObjectsExceedAPanelsComplexity()
+        ' The seed's "divorţ" carries its complexity (2); given the urgent term at its page (095),
+        ' one registered at the creation page is put by hand on a panel's hearing in three days,
+        ' which takes at most 3: a second one would exceed it, and the automatic distribution asks.
+        Dim b As Browser = LogIn("admin")
+        Const P As String = "ctl00$ContentPlaceHolder1$"
+        Try
+            b.Get("obiect.aspx?id_tipobiectdosar=5")
+            b.Post(P & "btnModifica", P & "WcComboIdTiptermen$DropDownList1", "1", P & "cmbPerioadaArhivare", "0")
+            TermGiven(b, Registered(b, "14231/2/2099", 5), PanelAdded(b, "T14 L", "3"), Date.Today.AddDays(3))
+            Registered(b, "14232/2/2099", 5)
+            b.Get("repartizare_dosare.aspx")
+            b.Post("btnRepartizare")
+            Assert.Contains("Complexitatea maximă va fi depăşită cu 1.", b.Html)
+        Finally
+            Db.Exec("UPDATE N_TipObiectDosar SET id_tiptermen = NULL, perioda_archivare = NULL WHERE id_tipobiectdosar = 5")
+            Clean("1423_/2/2099", "T14 L")
+        End Try
+    End Sub
+
     <Fact>
     Public Sub HistoryOfAssignmentsFiltersPrintsAndExports()
         ' A dossier distributed to a hearing, then moved by hand to another: both changes are in
@@ -297,7 +349,7 @@ Public Class DistributionTests
             Assert.Contains("afişate: <b>11</b> - <b>11</b>", b.Html)
             Dim panelId As String = CStr(Db.Scalar("SELECT complet_responsabil FROM Dosar WHERE numar_national = '14503/2/2099'"))
             b.Post("btnSearch", "nrDosar", "14503/2/2099", "id_complet", panelId)
-            Assert.Matches("<td>14503/2/2099</td><td>\d\d/\d\d/2\d{3}</td><td>Fond</td><td>pretenţii</td><td>[^<]+</td><td>[^<]*</td><td>" & Date.Today.AddDays(10).ToString("dd\/MM\/yyyy") & "</td>", b.Html)
+            Assert.Matches("<td>14503/2/2099</td><td>\d\d\.\d\d\.2\d{3}</td><td>Fond</td><td>pretenţii</td><td>[^<]+</td><td>[^<]*</td><td>" & Regex.Escape(Date.Today.AddDays(10).ToString("dd.MM.yyyy")) & "</td>", b.Html)
             Assert.DoesNotContain("14504/2/2099", b.Html)
             b.Post("btnPrint")
             Assert.DoesNotContain("name=""btnSearch""", b.Html)
@@ -331,7 +383,7 @@ Public Class DistributionTests
             Db.Exec("UPDATE Dosar SET acte_prealabile_finalizate = 1 WHERE id_dosar = " & d2)
             b.Get("istoric_repartizare_faraprim.aspx")
             b.Post("btnFilter", "ddlDepartement", "1", "txbNumarNational", "14602/2/2099")
-            Assert.Matches("<td>14602/2/2099</td><td>14602/2/2099</td><td>\d\d/\d\d/\d{4}</td><td>T14 H</td><td>Administrator Sistem</td>(<td>[^<]*</td>){2}<td>4</td><td>" & Date.Today.AddDays(10).ToString("dd\/MM\/yyyy") & "</td><td>7</td><td>A</td>", b.Html)
+            Assert.Matches("<td>14602/2/2099</td><td>14602/2/2099</td><td>\d\d\.\d\d\.\d{4}</td><td>T14 H</td><td>Administrator Sistem</td>(<td>[^<]*</td>){2}<td>4</td><td>" & Regex.Escape(Date.Today.AddDays(10).ToString("dd.MM.yyyy")) & "</td><td>7</td><td>A</td>", b.Html)
             b.Post("btnFilter", "ddlDepartement", "1", "txbNumarNational", "", "acte_prealabile", "on")
             Assert.Contains("<td>14602/2/2099</td>", b.Html)
             Assert.DoesNotContain("<td>14601/2/2099</td>", b.Html)
@@ -358,7 +410,7 @@ Public Class DistributionTests
             b.Get("istoric_repartizare_faraprim_complet.aspx")
             Assert.Contains(">T14 P1</option>", b.Html)
             b.Post("btnFilter", "ddlComplet", CStr(c2))
-            Assert.Matches("<td>14702/2/2099</td><td>14702/2/2099</td><td>\d\d/\d\d/\d{4}</td><td>T14 P2</td>(<td>[^<]*</td>){2}<td>5</td><td>" & Date.Today.AddDays(10).ToString("dd\/MM\/yyyy") & "</td><td>5</td><td>A</td>", b.Html)
+            Assert.Matches("<td>14702/2/2099</td><td>14702/2/2099</td><td>\d\d\.\d\d\.\d{4}</td><td>T14 P2</td>(<td>[^<]*</td>){2}<td>5</td><td>" & Regex.Escape(Date.Today.AddDays(10).ToString("dd.MM.yyyy")) & "</td><td>5</td><td>A</td>", b.Html)
             Assert.DoesNotContain("<td>14701/2/2099</td>", b.Html)
             b.Post("btnPrint")
             Assert.Contains("<td>14702/2/2099</td>", b.Html)
@@ -420,7 +472,7 @@ Public Class DistributionTests
             Dim t As Date = Date.Today
             Dim range As String = "?dt_z=" & t.Day & "&dt_l=" & t.Month & "&dt_a=" & t.Year & "&dtTo_z=" & t.Day & "&dtTo_l=" & t.Month & "&dtTo_a=" & t.Year & "&id_complet=" & c
             b.Get("situatie_repartizare_zilnica_show.aspx" & range)
-            Assert.Matches("Dosare înregistrate la " & t.ToString("dd\/MM\/yyyy") & "[\s\S]*" & t.AddDays(5).ToString("dd\/MM\/yyyy") & "</td><td>T14 Z</td>", b.Html)
+            Assert.Matches("Dosare înregistrate la " & Regex.Escape(t.ToString("dd.MM.yyyy")) & "[\s\S]*" & Regex.Escape(t.AddDays(5).ToString("dd.MM.yyyy")) & "</td><td>T14 Z</td>", b.Html)
             Assert.Matches("<b>Dosare nou intrate</b><br />14901/2/2099 Fond automat: True modificat: False<br />\s*<br /><b>Dosare aflate pe rol</b><br />14902/2/2099 Fond automat: True modificat: True", b.Html)
             b.PostBack("lbWordExport", "")
             Assert.Contains("filename=a.doc", b.Headers("Content-Disposition"))
