@@ -72,7 +72,7 @@ Public Class CitativeTests
             ' The print (128) and the publication (126) of the list.
             Dim tiparire As String = WebUtility.HtmlDecode(Regex.Match(b.Html, "href=""(dosar_citativ_tiparire2.aspx[^""]*)""").Groups(1).Value)
             Assert.Equal("dosar_citativ_tiparire2.aspx?id_dosar=" & d & "&id_sedinta=" & s & "&id_citativ=" & c, tiparire)
-            Assert.Contains("<td>Popescu Ion</td><td>Reclamant </td><td>", WebUtility.HtmlDecode(b.Get(tiparire)))
+            Assert.Contains("<td>Popescu Ion</td><td>Reclamant </td><td>Bucureşti, Str. Lungă, nr. 7</td>", WebUtility.HtmlDecode(b.Get(tiparire)))
             Assert.Contains("<td>Ionescu Ana</td><td>Pârât </td>", WebUtility.HtmlDecode(b.Html))
             Assert.Contains("<td>Georgescu Mihai</td><td>Avocat </td>", WebUtility.HtmlDecode(b.Html))
             b.Get("dosar_citative.aspx?id_dosar=" & d)
