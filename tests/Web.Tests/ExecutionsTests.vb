@@ -64,7 +64,8 @@ Public Module ExecutionsData
     Public Sub Clean()
         Db.Exec("DELETE FROM Executions_Penal_Alerts WHERE Message LIKE N'alerta 16%'")
         Const dossiers As String = "(SELECT id_dosar FROM Dosar WHERE numar BETWEEN 1600 AND 1699)"
-        Const executions As String = "(SELECT id_execution FROM Executions_Penal WHERE Dossier_ID IN " & dossiers & ")"
+        ' An execution the transfer service delivers after its dossier was removed keeps the dossier's number.
+        Const executions As String = "(SELECT id_execution FROM Executions_Penal WHERE Dossier_ID IN " & dossiers & " OR DossierNumarNational LIKE '16__/%')"
         Db.Exec("DELETE FROM Executions_Penal_PreviousObjectsUnmerged WHERE PreviousObjectID IN (SELECT id FROM Executions_Penal_PreviousObjects WHERE Execution_ID IN " & executions & ") " &
                 "DELETE FROM Executions_Penal_PreviousObjects WHERE Execution_ID IN " & executions & " " &
                 "DELETE FROM Executions_Penal_Alerts WHERE ExecutionID IN " & executions & " " &
