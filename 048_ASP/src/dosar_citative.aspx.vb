@@ -33,6 +33,8 @@ Public Class DosarCitative
             "UNION ALL SELECT 'r', r.id_participant, r.nume, t.nume, ISNULL(a.id_adresa, 0), a.adresa, 3 FROM Participant r " &
             "LEFT OUTER JOIN N_TipParteInDosar t ON t.id = r.id_tipparticipant LEFT OUTER JOIN v_Adresa_Adresa_Detalii a ON a.id_participant = r.id_participant " &
             "WHERE r.id_dosar = @id_dosar ORDER BY ordine, nume")
+        ' A person's row at an address, as the form names its box and its notes.
+        Dim cheie = Function(r As DataRow) r("tip") & "_" & r("id") & "_" & r("id_adresa")
         If actiune = "adauga" Then
             If sedinta = 0 Then
                 w.Write("<div class=mesajEroare>Alegeţi şedinţa pentru care se face citativul.</div>")
@@ -41,13 +43,13 @@ Public Class DosarCitative
                 cmd.AddRetVal() : cmd.AddBigInt("id_dosar", id_dosar) : cmd.AddBigInt("id_sedinta", sedinta) : cmd.AddBigIntOut("id_citativ")
                 cmd.AddBoolean("cu_complet", GetParamValue("cu_complet") = "1") : cmd.AddBoolean("IncludeMatter", GetParamValue("IncludeMatter") = "1")
                 cmd.Run()
+                Dim alese As String() = Split(GetParamValue("citat"), ", ")
                 For Each r As DataRow In persoane.Rows
-                    Dim cheie As String = r("tip") & "_" & r("id") & "_" & r("id_adresa")
-                    If Array.IndexOf(Split(GetParamValue("citat"), ", "), cheie) < 0 Then Continue For
+                    If Array.IndexOf(alese, cheie(r)) < 0 Then Continue For
                     Dim c As New CStoredProcSQL(Me, "Citatie_Adauga")
                     c.AddRetVal() : c.AddBigInt("id_citativ", cmd.Param("id_citativ")) : c.AddBigInt("id_parte", If(r("tip") = "p", r("id"), DBNull.Value))
                     c.AddBigInt("id_participant", If(r("tip") = "r", r("id"), DBNull.Value)) : c.AddBigInt("id_adresa", If(r("id_adresa") = 0, DBNull.Value, r("id_adresa")))
-                    c.AddParam("informatii", SqlDbType.NVarChar, ParameterDirection.Input, 1000) : c.Param("informatii") = GetParamValue("informatii_" & cheie)
+                    c.AddParam("informatii", SqlDbType.NVarChar, ParameterDirection.Input, 1000) : c.Param("informatii") = GetParamValue("informatii_" & cheie(r))
                     c.Run()
                 Next
                 w.Write("<div class=mesajInformare>Citativul a fost creat.</div>")
@@ -74,10 +76,9 @@ Public Class DosarCitative
         cb.CmbEnd()
         w.Write("</td></tr></table><table>")
         For Each r As DataRow In persoane.Rows
-            Dim cheie As String = r("tip") & "_" & r("id") & "_" & r("id_adresa")
             Dim note As String = If(sedinta = 0, "", Utilities.GetPartyNotesFromPreviousCitativ(id_dosar, sedinta, r("id").ToString(), r("id_adresa"), False))
-            w.Write("<tr><td><input type=""checkbox"" name=""citat"" value=""" & cheie & """ /></td><td>" & Inloc(r("nume")) & "</td><td>" & Inloc(r("calitate")) & "</td><td>" & Inloc(r("adresa")) &
-                    "</td><td><input type=""text"" name=""informatii_" & cheie & """ value=""" & Inloc(note) & """ /></td></tr>")
+            w.Write("<tr><td><input type=""checkbox"" name=""citat"" value=""" & cheie(r) & """ /></td><td>" & Inloc(r("nume")) & "</td><td>" & Inloc(r("calitate")) & "</td><td>" & Inloc(r("adresa")) &
+                    "</td><td><input type=""text"" name=""informatii_" & cheie(r) & """ value=""" & Inloc(note) & """ /></td></tr>")
         Next
         w.Write("</table>Cu completul <input type=""checkbox"" name=""cu_complet"" value=""1"" /> Cu materia <input type=""checkbox"" name=""IncludeMatter"" value=""1"" /> " &
                 "<input type=""submit"" name=""btn_adauga"" value=""Creează citativul"" onclick=""this.form.actiune.value='adauga';"" />")

@@ -11,11 +11,7 @@ Public Class CitativeTests
     ' A civil dossier registered from the menu's creation page, with a claimant, a defendant and a
     ' lawyer, opened at the menu's summons page; its id.
     Private Shared Function Dosar(ByVal b As Browser, ByVal obiect As String) As Long
-        b.Get(Regex.Match(b.Get("Default.aspx"), "href=""([^""]*dosar_creare.aspx)""").Groups(1).Value)
-        b.PostBack("id_tipcategoriecaz_cnt", "", "id_tipcategoriecaz_cnt", "2", "uiSecondaryObjectsList", Nothing)
-        b.Post("btnSalveaza", "actiune", "adauga", "id_stadiuprocesual", "1", "id_tipobiect_cnt", "1", "completare_obiect", obiect,
-               "id_tipdocument", "3", "tip_sursa", "1", "text_src", "Ion Popescu", "uiSecondaryObjectsList", Nothing)
-        Dim d As Long = CLng(Db.Scalar("SELECT id_dosar FROM Dosar WHERE obiectdosar = N'" & obiect & "'"))
+        Dim d As Long = DosarPartiTests.Inregistreaza(b, obiect)
         b.Get("dosar_parti.aspx?id_dosar=" & d)
         b.Post("btn_adauga", "actiune", "adauga", "ordine", "1", "id_tipcalitateparte", "1", "nume", "Popescu Ion", "localitate", "Bucureşti", "strada", "Str. Lungă", "numar", "7", "se_emit_citatii", "1")
         b.Post("btn_adauga", "actiune", "adauga", "ordine", "2", "id_tipcalitateparte", "2", "nume", "Ionescu Ana")

@@ -18,7 +18,7 @@ Public Class DosarPartiTests
     End Sub
 
     ' A civil dossier registered from the menu's creation page (054); its id.
-    Private Shared Function Inregistreaza(ByVal b As Browser, ByVal obiect As String) As Long
+    Friend Shared Function Inregistreaza(ByVal b As Browser, ByVal obiect As String) As Long
         b.Get(Regex.Match(b.Get("Default.aspx"), "href=""([^""]*dosar_creare.aspx)""").Groups(1).Value)
         b.PostBack("id_tipcategoriecaz_cnt", "", "id_tipcategoriecaz_cnt", "2", "uiSecondaryObjectsList", Nothing)
         b.Post("btnSalveaza", "actiune", "adauga", "id_stadiuprocesual", "1", "id_tipobiect_cnt", "1", "completare_obiect", obiect,
