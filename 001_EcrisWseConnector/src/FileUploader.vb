@@ -109,10 +109,11 @@ Public Class FileUploader
         CByteString = i
     End Function
 
+    ' Latin-1 maps each byte to the character of the same code, so a file's bytes above 127 come through.
     Private Function CWideString(ByVal bsString As Byte()) As Object
         Dim s As Object
-        Dim ascii As New System.Text.ASCIIEncoding
-        s = ascii.GetString(bsString)
+        Dim latin1 As System.Text.Encoding = System.Text.Encoding.GetEncoding(28591)
+        s = latin1.GetString(bsString)
         CWideString = s
     End Function
 

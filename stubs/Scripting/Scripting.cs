@@ -87,5 +87,7 @@ namespace Scripting
         }
 
         public bool Exists(object Key) { return items.ContainsKey(Key); }
+
+        public object[] Items() { return new List<object>(items.Values).ToArray(); }
     }
 }

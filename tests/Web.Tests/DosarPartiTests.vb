@@ -122,7 +122,7 @@ Public Class DosarPartiTests
     <Fact>
     Public Sub APartyAndAParticipantGivenAnEmailAreMailedADocument()
         ' Their e-mail addresses, given at the parties' and the participants' pages, make them the
-        ' recipients 082 offers for an outgoing document (its file stored as Word's save would).
+        ' recipients 082 offers for an outgoing document (its file saved by Word), and its mail history (124) lists them.
         Try
             Dim b As Browser = LogIn("admin")
             Dim d As Long = Inregistreaza(b, "T9 parti email")
@@ -135,12 +135,15 @@ Public Class DosarPartiTests
             b.PostBack(P & "rblDocument$1", "", P & "rblDocument", "1")
             b.Post(P & "btnAddDocument", P & "lbTipDocumente", "5", P & "txtNumar", "18")
             Dim doc As Long = CLng(Db.Scalar("SELECT id_document FROM Document WHERE id_tipdocument = 5 AND id_dosar = " & d))
-            Db.Exec("UPDATE Document SET DocumentContent = 0x01 WHERE id_document = " & doc)
+            StoreFromWord(b, doc, New Byte() {&HD0, &HCF, &H11, &HE0})
             b.Get(WebUtility.HtmlDecode(Regex.Match(b.Get("dosar_documente.aspx?id_dosar=" & d & "&id_document=" & doc), "href=""(SendMail.aspx[^""]*)"">Trimite e-mail<").Groups(1).Value))
             Assert.Matches(">Popescu Ion</label>[\s\S]*>Georgescu Mihai</label>", b.Html)
             b.Post(Regex.Match(b.Html, "name=""([^""]*\$btnSend)""").Groups(1).Value, Regex.Match(b.Html, "name=""([^""]*\$ddlSendToType)""").Groups(1).Value, "0")
             Assert.Equal("ion@exemplu.ro|mihai@exemplu.ro", String.Join("|", Db.Table("SELECT m.adrese_email FROM MailSendingDetail m INNER JOIN MailSending s ON s.id_mailsending = m.id_mailsending " &
                 "WHERE s.id_dosar = " & d & " ORDER BY m.adrese_email").Rows.Cast(Of System.Data.DataRow)().Select(Function(r) CStr(r(0)))))
+            b.Get(WebUtility.HtmlDecode(Regex.Match(b.Get("dosar_documente.aspx?id_dosar=" & d & "&id_document=" & doc), "href=""(dosar_istoric_mail.aspx[^""]*)"">Istoric e-mail<").Groups(1).Value))
+            b.PostBack("ctl00$ContentPlaceHolder1$grdMail$ctl02$lnkSelect", "")
+            Assert.Matches("<td>ion@exemplu.ro</td>[\s\S]*<td>mihai@exemplu.ro</td>", b.Html)
         Finally
             Db.Exec("DELETE FROM MailSendingDetail WHERE id_mailsending IN (SELECT id_mailsending FROM MailSending WHERE id_dosar IN (SELECT id_dosar FROM Dosar WHERE obiectdosar LIKE N'T9%')) " &
                     "DELETE FROM MailSending WHERE id_dosar IN (SELECT id_dosar FROM Dosar WHERE obiectdosar LIKE N'T9%')")

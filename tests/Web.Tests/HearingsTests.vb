@@ -268,16 +268,17 @@ Public Class HearingsTests
 
     <Fact>
     Public Sub MailOfADocumentIsQueuedForTheChosenRecipients()
-        ' Two parties with an address and one without, a lawyer with an address; a document with
-        ' its file and one without.
+        ' Two parties with an address and one without, a lawyer with an address; a document whose
+        ' file Word saved and one without.
         Dim d As String = NewHearing(1150, 0)(0).ToString()
         Db.Exec("INSERT INTO Parte (id_dosar, nume, email_address) VALUES (" & d & ", N'Parte1150A', 'a1150@exemplu.ro'), (" & d & ", N'Parte1150B', 'b1150@exemplu.ro'), (" & d & ", N'Parte1150C', NULL) " &
                 "INSERT INTO Participant (id_dosar, nume, id_tipparticipant, email_address) VALUES (" & d & ", N'Avocat1150', 7, 'c1150@exemplu.ro') " &
-                "INSERT INTO Document (id_dosar, id_tipdocument, numar_full, DocumentContent) VALUES (" & d & ", 1, 'M-1150', 0x01), (" & d & ", 1, 'M-1151', NULL)")
+                "INSERT INTO Document (id_dosar, id_tipdocument, numar_full) VALUES (" & d & ", 1, 'M-1150'), (" & d & ", 1, 'M-1151')")
         Dim withFile As String = Db.Scalar("SELECT id_document FROM Document WHERE numar_full = 'M-1150'").ToString()
         Dim noFile As String = Db.Scalar("SELECT id_document FROM Document WHERE numar_full = 'M-1151'").ToString()
         Try
             Dim b As Browser = LogIn("admin")
+            StoreFromWord(b, withFile, New Byte() {1})
             b.Get("SendMail.aspx?id_dosar=" & d & "&id_document=" & withFile)
             Assert.DoesNotContain("Parte1150C", b.Html)
             ' A box of the list, ticked: its field and value.
@@ -415,9 +416,9 @@ Public Class HearingsTests
             b.Post(f("btn_adauga"), dateFields("WcDateInput2", "9"))
             Assert.Contains("Documentul a fost modificat cu succes.", b.Html)
             Assert.Equal("09/03/2026", Db.Scalar("SELECT CONVERT(varchar(10), data_redactare, 103) FROM Document WHERE id_document = " & doc))
-            ' Once its file is stored, it is sent to the prosecutor's office: a package in the
+            ' Once Word has saved its file, it is sent to the prosecutor's office: a package in the
             ' transfer log.
-            Db.Exec("UPDATE Document SET DocumentContent = 0x0102 WHERE id_document = " & doc)
+            StoreFromWord(b, doc, New Byte() {1, 2})
             b.Get("dosar_sedinta_rezultat.aspx?id_dosar=" & d & "&id_sedinta=" & s)
             Dim before As Integer = CInt(Db.Scalar("SELECT COUNT(*) FROM WebTransactionLog WHERE DataIdentity = 'Court->Prosecutor:DocumentFromCourts'"))
             b.Post(f("btnSend"), f("ddlParchet"), Regex.Match(b.Html, "ddlParchet""[^>]*>\s*<option value=""(\d+)"">Parchetul").Groups(1).Value)

@@ -228,18 +228,19 @@ Public Class DocumentToThePenitentiaryTests
         CleanTransfers()
     End Sub
 
-    ' The decision of dossier numar, its file stored, whose party is the prisoner numbered prisoner
+    ' The decision of dossier numar, its file saved by Word, whose party is the prisoner numbered prisoner
     ' in the penitentiary's register, with his address at that penitentiary (1602): the page opened
     ' on the decision, the party chosen and the penitentiary asked for.
     Private Shared Function Send(ByVal numar As Integer, ByVal prisoner As Integer, ByRef party As Long) As Browser
         Dim id_dosar As Long = Dossier(numar)
         party = CLng(Db.Scalar("SELECT id_parte FROM Parte WHERE id_dosar = " & id_dosar))
-        Db.Exec("UPDATE Document SET DocumentContent = 0x0102 WHERE id_dosar = " & id_dosar & " UPDATE Parte SET ordine = 1 WHERE id_parte = " & party & " " &
+        Db.Exec("UPDATE Parte SET ordine = 1 WHERE id_parte = " & party & " " &
                 "INSERT INTO Parte_Detalii (id_parte, pf_nume, pf_prenume, EvdetPrisonerId, IsCompleted) VALUES (" & party & ", N'Popescu', N'Ion', " & prisoner & ", 1) " &
                 "INSERT INTO Adresa (id_parte, adresa) VALUES (" & party & ", N'Penitenciarul Exemplu') " &
                 "INSERT INTO Adresa_Detalii (id_adresa, tip_adresa, id_institutie_penitenciar) VALUES (SCOPE_IDENTITY(), 1, 1602)")
         Dim row As DataRow = Db.Table("SELECT id_sedinta, id_document FROM Sedinta_Dosar_Document WHERE id_dosar = " & id_dosar).Rows(0)
         Dim b As Browser = LogIn()
+        StoreFromWord(b, row(1), New Byte() {1, 2})
         b.Get("dosar_sedinta_rezultat.aspx?id_dosar=" & id_dosar & "&id_sedinta=" & CStr(row(0)) & "&id_document=" & CStr(row(1)) & "&id_tipdocument=1")
         Dim combo As String = Regex.Match(b.Html, "name=""([^""]*WcComboParte\$DropDownList1)""").Groups(1).Value
         b.PostBack(combo, "", combo, CStr(party))
