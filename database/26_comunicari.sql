@@ -548,7 +548,7 @@ FROM Citatie c
 INNER JOIN Citativ ct ON ct.id_citativ = c.id_citativ
 LEFT OUTER JOIN Parte p ON p.id_parte = c.id_parte
 LEFT OUTER JOIN Participant r ON r.id_participant = c.id_participant
-LEFT OUTER JOIN N_TipParteInDosar t ON t.id = p.id_tipcalitateparte
+LEFT OUTER JOIN N_TipParteInDosar t ON t.id = ISNULL(r.id_tipparticipant, p.id_tipcalitateparte)
 LEFT OUTER JOIN v_Adresa_Adresa_Detalii a ON a.id_adresa = c.id_adresa
 LEFT OUTER JOIN L_Cale_Fisier l ON l.id_cale_fisier = c.id_cale_fisier
 GO

@@ -250,7 +250,7 @@ namespace ECRIS.Court.BusinessLogic
         /// <summary>
         /// Returns whatever the client reports for the update. Parte_detalii and AdresaDetalii must
         /// be non-null, or building the arguments throws a NullReferenceException. The argument
-        /// order must match the client signature exactly, including the null passed after
+        /// order must match the client signature exactly, the address's text coming after
         /// Apartament.
         /// </summary>
         public int Update(Parte parte, Address address)
@@ -262,7 +262,7 @@ namespace ECRIS.Court.BusinessLogic
                     parte.Completare_tipcalitateparte, parte.Parte_detalii.Id_tiporganizatieparte, parte.Parte_detalii.Pf_nume,
                     parte.Parte_detalii.Pf_initiala, parte.Parte_detalii.Pf_prenume, parte.Nume, address.Id_judet, address.AdresaDetalii.Localitate,
                     address.AdresaDetalii.Sector, address.AdresaDetalii.Strada, address.AdresaDetalii.Numar, address.AdresaDetalii.Bloc, address.AdresaDetalii.Scara,
-                    address.AdresaDetalii.Etaj, address.AdresaDetalii.Apartament, null, address.AdresaDetalii.Id_tara, address.Se_emit_citatii, address.Este_domiciliu,
+                    address.AdresaDetalii.Etaj, address.AdresaDetalii.Apartament, address.Adresa, address.AdresaDetalii.Id_tara, address.Se_emit_citatii, address.Este_domiciliu,
                     parte.Id_tipnumaridentificare, parte.Numar_identificare, parte.Ordine, address.AdresaDetalii.Cod_postal, address.AdresaDetalii.Tip_adresa,
                     address.AdresaDetalii.Id_institutie_penitenciar, address.AdresaDetalii.Nume_penitenciar,
                     parte.Parte_detalii.Loc_nastere, parte.Parte_detalii.Id_judet_nastere, parte.Parte_detalii.Minor, parte.Parte_detalii.Sex,

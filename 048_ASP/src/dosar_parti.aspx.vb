@@ -5,7 +5,8 @@ Imports ECRIS.Court.Entities
 ''' <summary>
 ''' The parties of a dossier (the dossier menu's "Părţi"): a party of one side of the dossier with
 ''' its address is added or, opened from a row of the sides' lists (id_parte, id_adresa), modified;
-''' below, the lists of the two sides (ordine 1 and 2), whose rows open 009's statistical form too.
+''' a natural person's name is made of his surname, initial and first name, as 009 shows it; below,
+''' the lists of the two sides (ordine 1 and 2), whose rows open 009's statistical form too.
 ''' </summary>
 Public Class DosarParti
     Inherits PageBase
@@ -33,10 +34,14 @@ Public Class DosarParti
             parte.Id_dosar = CLng(id_dosar) : parte.Nume = Trim(GetParamValue("nume")) : parte.Ordine = GetParamValueAsInt("ordine")
             parte.Id_tipcalitateparte = ales("id_tipcalitateparte") : parte.Completare_tipcalitateparte = GetParamValue("completare_tipcalitateparte")
             parte.Id_tipclass_fond = ales("id_tipclass_fond") : parte.Parte_detalii.Id_tiporganizatieparte = ales("id_tiporganizatieparte")
+            Dim fizica As Boolean = parte.Parte_detalii.Id_tiporganizatieparte.GetValueOrDefault() = 1 ' a natural person, as 009 reads it
+            parte.Parte_detalii.Pf_nume = If(fizica, parte.Nume, Nothing) : parte.Parte_detalii.Pf_initiala = If(fizica, Trim(GetParamValue("pf_initiala")), Nothing)
+            parte.Parte_detalii.Pf_prenume = If(fizica, Trim(GetParamValue("pf_prenume")), Nothing)
+            If fizica Then parte.Nume = String.Join(" ", {parte.Nume, parte.Parte_detalii.Pf_initiala, parte.Parte_detalii.Pf_prenume}.Where(Function(n) n <> ""))
             adresa.AdresaDetalii.Localitate = GetParamValue("localitate") : adresa.AdresaDetalii.Strada = GetParamValue("strada")
             adresa.AdresaDetalii.Numar = GetParamValue("numar") : adresa.Este_domiciliu = GetParamValue("este_domiciliu") = "1"
             adresa.Se_emit_citatii = GetParamValue("se_emit_citatii") = "1"
-            adresa.Adresa = String.Join(", ", {adresa.AdresaDetalii.Localitate, adresa.AdresaDetalii.Strada, If(adresa.AdresaDetalii.Numar = "", "", "nr. " & adresa.AdresaDetalii.Numar)}.Where(Function(a) a <> ""))
+            adresa.Adresa = TextAdresa(adresa)
             If parte.Nume = "" Then
                 Response.Write("<div class=""mesajEroare"">Scrieţi numele părţii.</div>")
             ElseIf actiune = "adauga" Then
@@ -71,7 +76,10 @@ Public Class DosarParti
         rand("Clasa statistică", Sub() cb.FillCombo("id_tipclass_fond", "SELECT id, nume FROM v_N_TipClass WHERE activ = 1 ORDER BY id", parte.Id_tipclass_fond))
         cb.AddDefaultOption = False
         rand("Persoană", Sub() cb.FillCombo("id_tiporganizatieparte", "SELECT id, nume FROM v_N_TipOrganizatieParte WHERE activ = 1 ORDER BY id", parte.Parte_detalii.Id_tiporganizatieparte))
-        camp("Nume", "nume", parte.Nume) : camp("Localitate", "localitate", adresa.AdresaDetalii.Localitate)
+        ' A natural person's surname, initial and first name; a legal person's one name.
+        camp("Nume", "nume", If(String.IsNullOrEmpty(parte.Parte_detalii.Pf_nume), parte.Nume, parte.Parte_detalii.Pf_nume))
+        camp("Iniţiala (persoană fizică)", "pf_initiala", parte.Parte_detalii.Pf_initiala) : camp("Prenume (persoană fizică)", "pf_prenume", parte.Parte_detalii.Pf_prenume)
+        camp("Localitate", "localitate", adresa.AdresaDetalii.Localitate)
         camp("Strada", "strada", adresa.AdresaDetalii.Strada) : camp("Număr", "numar", adresa.AdresaDetalii.Numar) : camp("E-mail", "email_address", email)
         rand("Adresa de domiciliu", Sub() Response.Write("<input type=""checkbox"" name=""este_domiciliu"" value=""1""" & If(adresa.Este_domiciliu.GetValueOrDefault(), " checked", "") & " />"))
         rand("Se emit citaţii", Sub() Response.Write("<input type=""checkbox"" name=""se_emit_citatii"" value=""1""" & If(adresa.Se_emit_citatii.GetValueOrDefault(), " checked", "") & " />"))
@@ -83,5 +91,10 @@ Public Class DosarParti
         AddTable("dosar_parti_stanga", "id_dosar = " & CLng(id_dosar), 10, 250)
         AddTable("dosar_parti_dreapta", "id_dosar = " & CLng(id_dosar), 10, 250)
     End Sub
+
+    ' The address as text (locality, street, number), which the summons, their print (128) and 083 read.
+    Friend Shared Function TextAdresa(ByVal adresa As Address) As String
+        Return String.Join(", ", {adresa.AdresaDetalii.Localitate, adresa.AdresaDetalii.Strada, If(adresa.AdresaDetalii.Numar = "", "", "nr. " & adresa.AdresaDetalii.Numar)}.Where(Function(a) a <> ""))
+    End Function
 
 End Class

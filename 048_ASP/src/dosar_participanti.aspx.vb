@@ -31,6 +31,7 @@ Public Class DosarParticipanti
             If GetParamValueAsLong("id_parte") <> 0 Then participant.Dosar_Participant.Add(New Participant.DosarParticipant With {.Id_parte = GetParamValueAsLong("id_parte")})
             participant.Adresa.AdresaDetalii.Localitate = GetParamValue("localitate") : participant.Adresa.AdresaDetalii.Strada = GetParamValue("strada")
             participant.Adresa.AdresaDetalii.Numar = GetParamValue("numar") : participant.Adresa.Este_domiciliu = GetParamValue("este_domiciliu") = "1"
+            participant.Adresa.Adresa = DosarParti.TextAdresa(participant.Adresa)
             If participant.Nume = "" Then
                 Response.Write("<div class=""mesajEroare"">Scrieţi numele participantului.</div>")
             ElseIf actiune = "adauga" Then

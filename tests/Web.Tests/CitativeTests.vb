@@ -97,6 +97,31 @@ Public Class CitativeTests
     End Sub
 
     <Fact>
+    Public Sub ChangedAddressesAreTheOnesSummonedAndTheLawyerWithHisRole()
+        ' The claimant's address changed at Părţi and the lawyer moved at Participanţi: a list shows
+        ' and 128 prints their new addresses, and the lawyer's role.
+        Try
+            Dim b As Browser = LogIn()
+            Dim d As Long = Dosar(b, "T9 T28 adrese")
+            b.Get("dosar_parti.aspx?id_dosar=" & d)
+            b.Get(Regex.Match(DosarPartiTests.Lista(b, "dosar_parti_stanga"), "dosar_parti\.aspx\?id_dosar=" & d & "&id_parte=\d+&id_adresa=\d+(?='\);"">Popescu Ion<)").Value)
+            b.Post("btn_modifica", "actiune", "modifica", "localitate", "Iaşi", "strada", "Str. Nouă", "numar", "12")
+            b.Get("dosar_participanti.aspx?id_dosar=" & d)
+            b.Get(Regex.Match(DosarPartiTests.Lista(b, "dosar_participanti"), "dosar_participanti\.aspx\?id_dosar=" & d & "&id_participant=\d+&id_adresa=\d+").Value)
+            b.Post("btn_modifica", "actiune", "modifica", "strada", "Str. Teilor", "numar", "3")
+            Dim s As String = Termen(b, d, 42)
+            Dim alese As String = String.Join(Browser.Many, Regex.Matches(b.Get("dosar_citative.aspx?id_dosar=" & d), "value=""([pr]_\d+_\d+)"" /></td><td>(Popescu Ion|Georgescu Mihai)").Cast(Of Match)().Select(Function(m) m.Groups(1).Value))
+            b.Post("btn_adauga", "actiune", "adauga", "id_sedinta", s, "citat", alese)
+            Assert.Contains("<td>Georgescu Mihai</td><td>Avocat</td><td>Cluj, Str. Teilor, nr. 3</td>", b.Html)
+            b.Get(WebUtility.HtmlDecode(Regex.Match(b.Html, "href=""(dosar_citativ_tiparire2.aspx[^""]*)""").Groups(1).Value))
+            Assert.Contains("<td>Popescu Ion</td><td>Reclamant </td><td>Iaşi, Str. Nouă, nr. 12</td>", WebUtility.HtmlDecode(b.Html))
+            Assert.Contains("<td>Georgescu Mihai</td><td>Avocat </td><td>Cluj, Str. Teilor, nr. 3</td>", WebUtility.HtmlDecode(b.Html))
+        Finally
+            Curata()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub CommunicationsAreListedAndTheirDeleteReturnsHere()
         Try
             Dim b As Browser = LogIn()

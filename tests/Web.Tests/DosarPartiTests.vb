@@ -28,7 +28,7 @@ Public Class DosarPartiTests
 
     ' A list framed by the page last read (creaza_tabel.aspx), as its frame loads it: the page's
     ' script names the page to the frame.
-    Private Shared Function Lista(ByVal b As Browser, ByVal name As String) As String
+    Friend Shared Function Lista(ByVal b As Browser, ByVal name As String) As String
         If Not b.Url.Contains("creaza_tabel.aspx") Then b.Cookie("URLReferer", b.Url)
         Return b.Get("creaza_tabel.aspx?cmd=init&name=" & name)
     End Function
@@ -100,19 +100,26 @@ Public Class DosarPartiTests
 
     <Fact>
     Public Sub APartyAddedHereIsSentToAProbationServiceForEvaluation()
-        ' Its address is kept as text too, which the request to the probation service (083) carries.
+        ' A natural person's surname and first name, and his address kept as text, changed here,
+        ' which the request to the probation service (083) and its report carry.
         Try
             Dim b As Browser = LogIn("admin")
             Dim d As Long = Inregistreaza(b, "T9 parte probatiune")
             b.Get("dosar_parti.aspx?id_dosar=" & d)
-            b.Post("btn_adauga", "actiune", "adauga", "ordine", "2", "id_tipcalitateparte", "2", "nume", "Popescu Ion", "localitate", "Iaşi", "strada", "Str. Mare", "numar", "1")
+            b.Post("btn_adauga", "actiune", "adauga", "ordine", "2", "id_tipcalitateparte", "2", "nume", "Popescu", "pf_prenume", "Iosif", "localitate", "Bucureşti", "strada", "Str. Lungă", "numar", "9")
+            b.Get(Regex.Match(Lista(b, "dosar_parti_dreapta"), "dosar_parti\.aspx\?id_dosar=" & d & "&id_parte=\d+&id_adresa=\d+").Value)
+            b.Post("btn_modifica", "actiune", "modifica", "localitate", "Iaşi", "strada", "Str. Mare", "numar", "1")
             Dim parte As String = CStr(Db.Scalar("SELECT id_parte FROM Parte WHERE id_dosar = " & d))
             Const F As String = "ctl00$ContentPlaceHolder1$"
             b.Get("InteractionProbation.aspx?id_dosar=" & d)
             b.PostBack(F & "WcComboParte$DropDownList1", "", F & "WcComboParte$DropDownList1", parte)
             Assert.Contains(">Iaşi, Str. Mare, nr. 1<", b.Html)
             b.Post(F & "btnFiltreaza", F & "WcComboProbationOffice$DropDownList1", "1603|127.0.0.1:8093", F & "ddlTemeiulCererii", "1", F & "txtObiectulCererii", "evaluare")
-            Assert.Equal(1, CInt(Db.Scalar("SELECT COUNT(*) FROM EvaluationRequests WHERE DosarID = " & d & " AND ParteID = " & parte)))
+            Assert.Contains("<td>Popescu</td><td>Iosif</td>", b.Html)
+            Dim cerere As String = Db.Scalar("SELECT RequestGUID FROM EvaluationRequests WHERE DosarID = " & d & " AND ParteID = " & parte).ToString()
+            WaitFor("SELECT SolutionID FROM EvaluationRequests WHERE Status = 4 AND RequestGUID = '" & cerere & "'")
+            b.Get("lib/GetEvaluationReport.aspx?RequestGUID=" & cerere)
+            Assert.Matches("Persoana evaluată: Popescu Iosif,[\s\S]*Adresa: Iaşi, Str. Mare, nr. 1", Text.Encoding.UTF8.GetString(b.Bytes))
         Finally
             Db.Exec("DELETE FROM EvaluationRequests WHERE DosarID IN (SELECT id_dosar FROM Dosar WHERE obiectdosar LIKE N'T9%')")
             Sterge()
@@ -147,6 +154,32 @@ Public Class DosarPartiTests
         Finally
             Db.Exec("DELETE FROM MailSendingDetail WHERE id_mailsending IN (SELECT id_mailsending FROM MailSending WHERE id_dosar IN (SELECT id_dosar FROM Dosar WHERE obiectdosar LIKE N'T9%')) " &
                     "DELETE FROM MailSending WHERE id_dosar IN (SELECT id_dosar FROM Dosar WHERE obiectdosar LIKE N'T9%')")
+            Sterge()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ANaturalPersonIsNamedByHisNamesPartsAndFoundByHisFirstName()
+        ' Two natural persons given surname, initial and first name, one then changed, and a legal
+        ' person with its one name: listed by the names made of the parts, found at 005 by a first name.
+        Try
+            Dim b As Browser = LogIn("admin")
+            Dim d As Long = Inregistreaza(b, "T9 parti nume")
+            b.Get("dosar_parti.aspx?id_dosar=" & d)
+            b.Post("btn_adauga", "actiune", "adauga", "ordine", "1", "id_tipcalitateparte", "1", "nume", "Popescu", "pf_initiala", "I.", "pf_prenume", "Iosif")
+            b.Post("btn_adauga", "actiune", "adauga", "ordine", "2", "id_tipcalitateparte", "2", "nume", "Vasilescu", "pf_prenume", "Dan")
+            b.Post("btn_adauga", "actiune", "adauga", "ordine", "2", "id_tipcalitateparte", "2", "id_tiporganizatieparte", "2", "nume", "SC Exemplu SRL", "pf_prenume", "Dan")
+            b.Get(Regex.Match(Lista(b, "dosar_parti_dreapta"), "dosar_parti\.aspx\?id_dosar=" & d & "&id_parte=\d+&id_adresa=\d+(?='\);"">Vasilescu Dan<)").Value)
+            Assert.Contains("name=""nume"" value=""Vasilescu""", b.Html)
+            b.Post("btn_modifica", "actiune", "modifica", "pf_initiala", "M.", "pf_prenume", "Dana")
+            Assert.Contains(">Popescu I. Iosif</a>", Lista(b, "dosar_parti_stanga"))
+            Dim dreapta As String = Lista(b, "dosar_parti_dreapta")
+            Assert.Contains(">Vasilescu M. Dana</a>", dreapta)
+            Assert.Contains(">SC Exemplu SRL</a>", dreapta)
+            b.Get("Dosar_cautare.aspx")
+            b.Post("btnSearch", "prenume_parte_in_dosar", "Iosif")
+            Assert.Matches("dosar_info_generale\.aspx\?id_dosar=" & d & "\D", b.Html)
+        Finally
             Sterge()
         End Try
     End Sub
