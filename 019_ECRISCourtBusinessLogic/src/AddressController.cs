@@ -245,9 +245,10 @@ namespace ECRIS.Court.BusinessLogic
 
                     // now get the address details
                     ds = sca.GetAddressDetails(adresa.Id_adresa);
-                    // Unlike GetAddressObjectsWithDetails, nothing checks here that a details row
-                    // exists. Rows[0] throws when the details table is empty.
-                    adresa.AdresaDetalii = CreateAddressDetailsFromRow(ds.Tables[0].Rows[0]);
+                    // Unlike GetAddressObjectsWithDetails, an address without a details row is
+                    // still returned, with its details left unset.
+                    if (ds.Tables[0].Rows.Count > 0)
+                        adresa.AdresaDetalii = CreateAddressDetailsFromRow(ds.Tables[0].Rows[0]);
 
                 }
 
@@ -298,9 +299,8 @@ namespace ECRIS.Court.BusinessLogic
             try
             {
                 SqlClientAddress sca = new SqlClientAddress();
-                // Only id_participant is passed to the data layer. id_adresa is accepted but not
-                // forwarded, and the query runs with a null address filter.
-                return sca.GetAddressWithAddressDetails(null, id_participant, null, null);
+                // id_adresa and id_participant are passed to the data layer as filters.
+                return sca.GetAddressWithAddressDetails(id_adresa, id_participant, null, null);
             }
             catch (Exception ex)
             {
