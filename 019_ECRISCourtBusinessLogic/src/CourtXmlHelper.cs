@@ -595,12 +595,12 @@ namespace ECRIS.Court.BusinessLogic
                 if (updateWhereCmdText.Length > 0)
                     selectCmdText.AppendFormat("WHERE {0} ", updateWhereCmdText.ToString());
 
-                // The insert text is rebuilt around itself, so it appears twice. For example,
-                // "INSERT INTO T (...) VALUES (...) " becomes "INSERT INTO T (...) VALUES (...)
-                // BEGIN SET IDENTITY_INSERT T ON; INSERT INTO T ... OFF; END".
+                // The insert text is wrapped in IDENTITY_INSERT ON and OFF. For example,
+                // "INSERT INTO T (...) VALUES (...)" becomes "BEGIN SET IDENTITY_INSERT T ON;
+                // INSERT INTO T ...; SET IDENTITY_INSERT T OFF; END".
                 if (setIdentityInsert.Length > 0)
-                    insertCmdText.AppendFormat("BEGIN {0} ON; {1} OFF; END ", setIdentityInsert,
-                        insertCmdText.ToString());
+                    insertCmdText = new StringBuilder(string.Format("BEGIN {0} ON; {1}; {0} OFF; END ", setIdentityInsert,
+                        insertCmdText.ToString()));
 
                 // With no primary key there is no WHERE clause, so the command is a plain insert
                 // with no existence check.
