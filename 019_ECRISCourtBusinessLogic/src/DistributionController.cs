@@ -23,7 +23,8 @@ namespace ECRIS.Court.BusinessLogic
             try
             {
                 SqlClientDistribution sqlClientDistribution = new SqlClientDistribution();
-                SqlDataReader dr = sqlClientDistribution.GetPostponeDetails(dosarID, sedintaID);
+                using (SqlDataReader dr = sqlClientDistribution.GetPostponeDetails(dosarID, sedintaID))
+                {
 
                 if (dr.Read())
                 {
@@ -48,6 +49,7 @@ namespace ECRIS.Court.BusinessLogic
                     panelName = string.Empty;
                     isUrgent = false;
                 } 
+                }
             }
             catch (Exception)
             {
