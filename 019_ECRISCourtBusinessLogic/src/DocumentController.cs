@@ -387,6 +387,9 @@ namespace ECRIS.Court.BusinessLogic
                 {
                     // Only the first row is used if the query returns several.
                     Document document = CreateDocumentFromRow(ds.Tables[0].Rows[0]);
+                    Document storedDocument = sqlClientDosar.GetDocumentById(id_document);
+                    document.Id_sediu_instanta = storedDocument.Id_sediu_instanta;
+                    document.CodECLI = storedDocument.CodECLI;
                     document.Inchis = false;
 
                     Update(document);

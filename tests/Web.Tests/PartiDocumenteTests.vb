@@ -260,8 +260,9 @@ Public Class PartiDocumenteTests
 
     <Fact>
     Public Sub ClosedSolutionIsSentToTheCourtsOfTheCircuitAndReopened()
-        ' A solution of a hearing, closed from its document, is queued for the court the dossier came
-        ' from and its closing recorded; reopening it with a reason opens it again.
+        ' A solution of a hearing, closed from its document at a secondary seat, is queued for the
+        ' court the dossier came from and its closing recorded; reopening it with a reason opens it
+        ' again and keeps its seat.
         Dim d As Long = NewDossier(9108)
         Dim doc As Long = NewDocument(d, 1)
         Try
@@ -270,11 +271,13 @@ Public Class PartiDocumenteTests
                     "INSERT INTO Sedinta_Dosar_Document (id_sedinta, id_dosar, id_document) VALUES (@s, " & d & ", " & doc & ") " &
                     "UPDATE Document SET tip = 1 WHERE id_document = " & doc & " " &
                     "INSERT INTO Dosar_Circuit_Extern (id_dosar, id_institutie_sursa, data_intrare) VALUES (" & d & ", 4, '2024-01-10') " &
-                    "UPDATE Institutie SET ECRIS_appserver = '127.0.0.4' WHERE id = 4")
+                    "UPDATE Institutie SET ECRIS_appserver = '127.0.0.4' WHERE id = 4 " &
+                    "INSERT INTO N_SediuSecundar (nume, id_institutie) SELECT N'Sediul secundar', id FROM Institutie WHERE curenta = 1")
+            Dim sediu As Integer = CInt(Db.Scalar("SELECT MAX(id_sediusecundar) FROM N_SediuSecundar"))
             Dim before As Integer = CInt(Db.Scalar("SELECT COUNT(*) FROM WebTransactionLog WHERE LogType = 'Output' AND TargetIP = '127.0.0.4'"))
             Dim b As Browser = LogIn("admin")
             b.Get("dosar_documente.aspx?id_dosar=" & d & "&id_document=" & doc)
-            b.Post(P & "btnEditDocument", P & "chkInchis", "on")
+            b.Post(P & "btnEditDocument", P & "chkInchis", "on", P & "ddlSediu", CStr(sediu))
             Assert.Contains("Documentul a fost modificat.", b.Html)
             Assert.Equal(before + 1, CInt(Db.Scalar("SELECT COUNT(*) FROM WebTransactionLog WHERE LogType = 'Output' AND TargetIP = '127.0.0.4'")))
             Assert.Equal(1, CInt(Db.Scalar("SELECT COUNT(*) FROM DocumentReopeningHistory WHERE id_document = " & doc & " AND is_reopening = 0 AND data_inchidere IS NOT NULL")))
@@ -284,8 +287,10 @@ Public Class PartiDocumenteTests
             Assert.Contains("Documentul este redeschis.", b.Html)
             Assert.False(CBool(Db.Scalar("SELECT inchis FROM Document WHERE id_document = " & doc)))
             Assert.Equal("eroare materială", CStr(Db.Scalar("SELECT motiv_redeschidere FROM DocumentReopeningHistory WHERE id_document = " & doc & " AND is_reopening = 1")))
+            Assert.Equal(sediu, CInt(Db.Scalar("SELECT id_sediu FROM Document WHERE id_document = " & doc)))
         Finally
-            Db.Exec("UPDATE Institutie SET ECRIS_appserver = NULL WHERE id = 4 DELETE FROM WebTransactionLog WHERE TargetIP = '127.0.0.4'")
+            Db.Exec("UPDATE Institutie SET ECRIS_appserver = NULL WHERE id = 4 DELETE FROM WebTransactionLog WHERE TargetIP = '127.0.0.4' " &
+                    "DELETE FROM N_SediuSecundar WHERE nume = N'Sediul secundar'")
             Clean(9108)
         End Try
     End Sub
