@@ -590,6 +590,8 @@ namespace ECRIS.Court.BusinessLogic
                 // This makes one query for the institution, then up to two more for its county and
                 // locality.
                 N_Institutie nn = Get_N_InstitutieById(id);
+                if (nn == null)
+                    return null;
                 // The county and locality objects are loaded only when their ids are set.
                 // Otherwise the navigation properties keep their defaults.
                 if (nn.Id_judet != null)
