@@ -65,6 +65,24 @@ namespace ECRIS.Court.BusinessLogic
 
         }
 
+        //True if name occurs in list as a whole file name, not as part of a longer one.
+        static private bool ContainsFileName(string list, string name)
+        {
+            if (name.Length == 0)
+                return false;
+            int index = list.IndexOf(name);
+            while (index >= 0)
+            {
+                int end = index + name.Length;
+                bool startOk = index == 0 || !(char.IsLetterOrDigit(list[index - 1]) || "._-".IndexOf(list[index - 1]) >= 0);
+                bool endOk = end == list.Length || !(char.IsLetterOrDigit(list[end]) || "._-".IndexOf(list[end]) >= 0);
+                if (startOk && endOk)
+                    return true;
+                index = list.IndexOf(name, index + 1);
+            }
+            return false;
+        }
+
         /*Function checks off permission for current page, action, userID and given departamentID*/
         static public Hashtable CheckPermission(string currentPage, string action, string personalID, string departamentID)
         {
@@ -78,7 +96,7 @@ namespace ECRIS.Court.BusinessLogic
             foreach (DataRow row in LocalInterfaces.Rows)
             {
                 //search for current page in the current interface (fisiere_asoc from the permisiuni_interface)
-                if ((row["fisiere_asoc"].ToString().ToLower().IndexOf(currentPage.ToLower()) >= 0) && (!(Boolean)row["admin"]))
+                if (ContainsFileName(row["fisiere_asoc"].ToString().ToLower(), currentPage.ToLower()) && (!(Boolean)row["admin"]))
                 {
                     //skip this interface if it's an administrator interface, administrators permissions are ignored.
                     //found it, so save the ID and leave the loop

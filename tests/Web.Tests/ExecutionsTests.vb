@@ -597,6 +597,7 @@ Public Class ExecutionPreviousObjectsTests
 
     Private Shared Function Previous(ByVal id As Long) As Browser
         Dim b As Browser = LogIn()
+        b.Cookie("URLReferer", b.Url)
         b.Get("Executions_Details_ncpp.aspx?id_execution=" & id)
         b.PostBack(P & "butLeft1", "")
         b.Post(P & "uxJFMergingButton")

@@ -350,6 +350,7 @@ Public Class PartiDocumenteTests
             Db.Exec("UPDATE Parte_Detalii SET IsCompleted = 1 WHERE id_parte = " & ion)
             Dim b As Browser = LogIn("admin")
             b.Get("dosar_documente.aspx?id_dosar=" & d)
+            b.Cookie("URLReferer", b.Url)
             b.Get("pop_dosar_parti.aspx?id_dosar=" & d & "&ordine=1")
             Assert.Contains("Popescu Ion", b.Html)
             Assert.Contains("Ionescu Dan", b.Html)
@@ -377,6 +378,8 @@ Public Class PartiDocumenteTests
                 NewParty(d, "Parte" & i.ToString("00"), 1, 1)
             Next
             Dim b As Browser = LogIn("admin")
+            b.Get("dosar_parti.aspx?id_dosar=" & d)
+            b.Cookie("URLReferer", b.Url)
             b.Get("pop_dosar_parti.aspx?id_dosar=" & d & "&ordine=1")
             Assert.Equal(10, Regex.Matches(b.Html, "Parte\d\d").Count)
             b.PostBack("CourtsGridView1", "Page$2")
@@ -417,6 +420,7 @@ Public Class PartiDocumenteTests
             Assert.Equal({"True", "True", "True", "1", "2", "2", "1", "True", "False"}, r.ItemArray.Select(Function(x) CStr(x)).ToArray())
             Assert.Equal(109, CInt(Db.Scalar("SELECT id_tipcetatenie FROM Parte_Cetatenie WHERE id_parte = " & parte)))
             Assert.Equal(New Date(1980, 12, 25), CDate(Db.Scalar("SELECT data_nastere FROM Parte_Detalii WHERE id_parte = " & parte)))
+            b.Cookie("URLReferer", b.Url)
             b.Get("pop_dosar_parti.aspx?id_dosar=" & d & "&ordine=1")
             Assert.Contains("images/green_doc.gif", b.Html)
         Finally
