@@ -404,8 +404,8 @@ BEGIN
 END
 GO
 
--- Modifies a dossier's general data and its main object. @data and @data_initiala come as the
--- page's culture writes a date: dd.mm.yyyy [hh:mi:ss], or mm/dd/yyyy; '' leaves no date.
+-- Modifies a dossier's general data and its main object. @data comes as yyyy-mm-ddThh:mi:ss and
+-- @data_initiala as yyyymmdd, whatever the page's culture; '' leaves no date.
 -- RETURN 0; 1 when the dossier does not exist.
 CREATE PROCEDURE Dosar_Modifica
     @id bigint,
@@ -448,9 +448,9 @@ BEGIN
     IF NOT EXISTS (SELECT 1 FROM Dosar WHERE id_dosar = @id) RETURN 1
     DECLARE @d datetime, @di datetime
     IF ISNULL(@data, '') <> ''
-        SET @d = CASE WHEN CHARINDEX('.', @data) > 0 THEN CONVERT(datetime, @data, 104) ELSE CONVERT(datetime, @data, 101) END
+        SET @d = CONVERT(datetime, @data, 126)
     IF ISNULL(@data_initiala, '') <> ''
-        SET @di = CASE WHEN CHARINDEX('.', @data_initiala) > 0 THEN CONVERT(datetime, @data_initiala, 104) ELSE CONVERT(datetime, @data_initiala, 101) END
+        SET @di = CONVERT(datetime, @data_initiala, 112)
     UPDATE Dosar SET id_departament = @id_departament, numar = ISNULL(@numar, numar), numar_chr = @numar_chr, data = @d,
         data_initiala = @di, id_tipstadiuprocesual = @id_stadiu_procesual, id_tipcategoriecaz = @id_categorie_caz,
         confidential = ISNULL(@confidential, 0), minori_arestati = @minori_arestati, id_tipobiectdosar = @id_tipobiect,

@@ -3,6 +3,7 @@ using System.Data;
 using System.Data.SqlClient;
 using System.Configuration;
 using System.Text;
+using System.Globalization;
 using Microsoft.ApplicationBlocks.Data;
 using ECRIS.Court.Entities;
 
@@ -286,11 +287,11 @@ namespace ECRIS.Court.DAL
                 par[1] = new SqlParameter("@id_departament", dosar.Id_departament);
                 par[2] = new SqlParameter("@numar", dosar.Numar);
                 par[3] = new SqlParameter("@numar_chr", dosar.Numar_chr);
-                // Data is sent as text in the current culture's full date-time format and
-                // DataInitiala in its short date format. A missing date goes as an empty string,
+                // Data is sent as text in the ISO 8601 date-time format and DataInitiala in the
+                // yyyyMMdd date format, both independent of culture. A missing date goes as an empty string,
                 // so the procedure has to accept both forms.
-                par[4] = new SqlParameter("@data", dosar.Data.HasValue ? dosar.Data.Value.ToString() : string.Empty);
-                par[5] = new SqlParameter("@data_initiala", dosar.DataInitiala.HasValue ? dosar.DataInitiala.Value.ToShortDateString() : string.Empty);
+                par[4] = new SqlParameter("@data", dosar.Data.HasValue ? dosar.Data.Value.ToString("yyyy-MM-ddTHH:mm:ss", CultureInfo.InvariantCulture) : string.Empty);
+                par[5] = new SqlParameter("@data_initiala", dosar.DataInitiala.HasValue ? dosar.DataInitiala.Value.ToString("yyyyMMdd", CultureInfo.InvariantCulture) : string.Empty);
                 par[6] = new SqlParameter("@id_stadiu_procesual", dosar.Id_tipstadiuprocesual);
                 par[7] = new SqlParameter("@id_categorie_caz", dosar.Id_tipcategoriecaz);
                 par[8] = new SqlParameter("@confidential", dosar.Confidential);
