@@ -74,10 +74,16 @@ namespace ECRIS.Court.DAL
                 }
                 SqlDataReader dr = this.ExecuteReader(_select.ToString(), prmtr);
                 ECRIS.Court.Entities.Citatie citatie = new ECRIS.Court.Entities.Citatie();
-                if (dr.HasRows)
+                try
                 {
-                    dr.Read();
-                    citatie = CreateCitatieFromReader(dr);
+                    if (dr.HasRows)
+                    {
+                        dr.Read();
+                        citatie = CreateCitatieFromReader(dr);
+                    }
+                }
+                finally
+                {
                     dr.Close();
                 }
                 return citatie;
@@ -114,10 +120,16 @@ namespace ECRIS.Court.DAL
 
                 SqlDataReader dr = this.ExecuteReader(_select.ToString(), prmtr);
                 ECRIS.Court.Entities.Citatie citatie = new ECRIS.Court.Entities.Citatie();
-                if (dr.HasRows)
+                try
                 {
-                    dr.Read();
-                    citatie = CreateCitatieFromReader(dr);
+                    if (dr.HasRows)
+                    {
+                        dr.Read();
+                        citatie = CreateCitatieFromReader(dr);
+                    }
+                }
+                finally
+                {
                     dr.Close();
                 }
                 return citatie;
