@@ -146,11 +146,11 @@ namespace ECRIS.Court.DAL
             }
             catch (Exception)
             {
-                // Failures are not rethrown: the caller receives the status, which is 0 if the
-                // procedure never returned.
+                // On failure the transaction is rolled back, the connection closed and the error
+                // rethrown to the caller.
                 transaction.Rollback();
                 Connection.Close();
-                return status;
+                throw;
             }
             return status;
         }
