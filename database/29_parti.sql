@@ -144,14 +144,14 @@ SELECT id_tipobiectdosar AS id FROM N_TipObiectDosar WHERE IsRelatedToProfession
 GO
 
 -- Saves a party's statistical details (a row is made when it has none) and its citizenships
--- (@id_cetatenie: ids joined by commas, "1,5,"). @data_nasterii comes as the date's text.
+-- (@id_cetatenie: ids joined by commas, "1,5,").
 -- RETURN 0, 1 when the party does not exist.
 CREATE PROCEDURE Parte_Detalii_Modifica
     @id_parte bigint,
     @id_judet_nastere int,
     @fiul_lui_1 nvarchar(100),
     @fiul_lui_2 nvarchar(100),
-    @data_nasterii varchar(30),
+    @data_nasterii datetime,
     @locul_nasterii nvarchar(100),
     @minor bit,
     @sex bit,
@@ -190,7 +190,7 @@ BEGIN
         INSERT INTO Parte_Detalii (id_parte) VALUES (@id_parte)
     UPDATE Parte_Detalii
     SET id_judet_nastere = @id_judet_nastere, nume_tata = @fiul_lui_1, nume_mama = @fiul_lui_2,
-        data_nastere = CASE WHEN ISNULL(@data_nasterii, '') = '' THEN NULL ELSE CONVERT(datetime, @data_nasterii) END,
+        data_nastere = @data_nasterii,
         loc_nastere = @locul_nasterii, minor = ISNULL(@minor, 0), sex = @sex, ocupatie = @ocupatie, id_nationalitate = @id_nationalitate,
         id_tipantecedente = @id_tipantecedente, judecat_in_arest = @judecat_arest, stagiu_militar = @stagiu_militar,
         JudecatInArestDays = @JudecatInArestDays, JudecatInArestMonths = @JudecatInArestMonths, JudecatInArestYears = @JudecatInArestYears,

@@ -40,7 +40,7 @@ CREATE PROCEDURE Parte_Adauga
     @id_judet_nastere int = NULL,
     @minor bit = NULL,
     @sex bit = NULL,
-    @data_nasterii varchar(20) = NULL,
+    @data_nasterii datetime = NULL,
     @fiul_lui_1 nvarchar(100) = NULL,
     @fiul_lui_2 nvarchar(100) = NULL,
     @judecat_arest bit = NULL,
@@ -64,7 +64,7 @@ BEGIN
     INSERT INTO Parte_Detalii (id_parte, pf_nume, pf_prenume, pf_initiala, nume_tata, nume_mama, data_nastere, loc_nastere, minor, sex,
         id_tiporganizatieparte, id_judet_nastere, judecat_in_arest, JudecatInArestDays, JudecatInArestMonths, JudecatInArestYears,
         FiscalCriminalRecord)
-    VALUES (@p, @nume1, @nume3, @nume2, @fiul_lui_1, @fiul_lui_2, CONVERT(datetime, @data_nasterii), @locul_nasterii, ISNULL(@minor, 0), @sex,
+    VALUES (@p, @nume1, @nume3, @nume2, @fiul_lui_1, @fiul_lui_2, @data_nasterii, @locul_nasterii, ISNULL(@minor, 0), @sex,
         @id_tipparte, @id_judet_nastere, @judecat_arest, @JudecatInArestDays, @JudecatInArestMonths, @JudecatInArestYears, @FiscalCriminalRecord)
     INSERT INTO Adresa (id_parte, adresa, este_domiciliu, se_emit_citatii, id_judet)
     VALUES (@p, @inlocuitor_adresa, ISNULL(@este_domiciliu, 0), ISNULL(@se_emit_citatii, 0), @id_judet)

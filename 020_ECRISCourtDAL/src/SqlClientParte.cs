@@ -356,9 +356,8 @@ namespace ECRIS.Court.DAL
                 arParams[1] = new SqlParameter("@id_judet_nastere", id_judet_nastere);
                 arParams[2] = new SqlParameter("@fiul_lui_1", fiul_lui_1);
                 arParams[3] = new SqlParameter("@fiul_lui_2", fiul_lui_2);
-                // The birth date goes as a culture-dependent short date string, as in the
-                // transactional Insert. Update, by contrast, sends the DateTime directly.
-                arParams[4] = new SqlParameter("@data_nasterii", data_nasterii.HasValue ? data_nasterii.Value.ToShortDateString() : null);
+                // The birth date is sent as a DateTime, as in Update.
+                arParams[4] = new SqlParameter("@data_nasterii", data_nasterii);
                 arParams[5] = new SqlParameter("@locul_nasterii", locul_nasterii);
                 arParams[6] = new SqlParameter("@minor", minor);
                 arParams[7] = new SqlParameter("@sex", sex);
@@ -510,10 +509,9 @@ namespace ECRIS.Court.DAL
                 arParams[30] = new SqlParameter("@id_judet_nastere", parte.Parte_detalii.Id_judet_nastere);
                 arParams[31] = new SqlParameter("@minor", parte.Parte_detalii.Minor);
                 arParams[32] = new SqlParameter("@sex", parte.Parte_detalii.Sex);
-                // The birth date is sent as a short date string in the current thread culture, not
-                // as a DateTime. How the server parses it therefore depends on that culture. The
-                // Insert overload that takes separate arguments passes the DateTime itself.
-                arParams[33] = new SqlParameter("@data_nasterii", parte.Parte_detalii.Data_nastere.HasValue ? parte.Parte_detalii.Data_nastere.Value.ToShortDateString() : null);
+                // The birth date is sent as a DateTime, as in the Insert overload that takes
+                // separate arguments.
+                arParams[33] = new SqlParameter("@data_nasterii", parte.Parte_detalii.Data_nastere);
                 arParams[34] = new SqlParameter("@fiul_lui_1", parte.Parte_detalii.Nume_tata);
                 arParams[35] = new SqlParameter("@fiul_lui_2", parte.Parte_detalii.Nume_mama);
                 arParams[36] = new SqlParameter("@judecat_arest", parte.Parte_detalii.Judecat_in_arest);
