@@ -92,6 +92,7 @@ namespace ECRIS.Court.Entities
         /// Breakdown of an address into parts. The outer Adresa string is stored on its own and is
         /// not built from these fields.
         /// </summary>
+        [Serializable]
         public class AddressDetalii
         {
 
