@@ -247,6 +247,7 @@ namespace ECRIS.Court.Entities
         /// Personal and legal details for one party. Id_parte is not synced with the owning
         /// Parte.Id, so callers must copy it.
         /// </summary>
+        [System.SerializableAttribute()]
         public class ParteDetalii
         {
             private long _id_parte;
@@ -819,6 +820,7 @@ namespace ECRIS.Court.Entities
         /// Links a party to one citizenship type. Duplicate pairs in the owning list are not
         /// prevented.
         /// </summary>
+        [System.SerializableAttribute()]
         public class ParteCetatenie
         {
             private long _id_parte;
