@@ -46,6 +46,7 @@ namespace ECRIS.Court.Entities
         /// Per-participant personal details; Id_participant here is set separately and nothing in
         /// this class keeps it equal to the outer participant's id.
         /// </summary>
+        [Serializable]
         public class ParticipantDetalii
         {
             private Int64 _id_participant;
@@ -87,6 +88,7 @@ namespace ECRIS.Court.Entities
      /// Links a participant to a case, optionally to a party with a relationship type; both stay
      /// null when there is no party link.
      /// </summary>
+     [Serializable]
      public class DosarParticipant
      {
          private Int64 _id;
