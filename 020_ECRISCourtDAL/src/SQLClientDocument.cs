@@ -620,19 +620,21 @@ namespace ECRIS.Court.DAL
 
                 parameters[0] = new SqlParameter("@documentId", documentId);
 
-                // The reader is opened here and closed in both branches once the row has been
-                // mapped.
+                // The reader is opened here and closed once the row has been mapped, or when
+                // there is none.
                 SqlDataReader dr = SqlHelper.ExecuteReader(ConnectionString, CommandType.Text, selectQuery.ToString(), parameters);
                 // Returns a new, empty Document rather than null when the id matches no row, so
                 // callers must check Id_document and not test for null.
                 Document doc = new Document();
-                if (dr.HasRows)
+                try
                 {
-                    dr.Read();
-                    doc = CreateDocumentFromReader(dr);
-                    dr.Close();
+                    if (dr.HasRows)
+                    {
+                        dr.Read();
+                        doc = CreateDocumentFromReader(dr);
+                    }
                 }
-                else
+                finally
                 {
                     dr.Close();
                 }

@@ -139,13 +139,19 @@ namespace ECRIS.Court.DAL
                 Dossier dosar = new Dossier();
                 // When no row matches, an empty Dossier is returned instead of null, so callers
                 // can't tell "not found" by a null check.
-                if (dr.HasRows)
+                try
                 {
-                    dr.Read();
-                    dosar = CreateDosarFromReader(dr);
+                    if (dr.HasRows)
+                    {
+                        dr.Read();
+                        dosar = CreateDosarFromReader(dr);
+                    }
                 }
-                // Only the first row is read. The reader is closed here on the normal path only.
-                dr.Close();
+                finally
+                {
+                    // Only the first row is read.
+                    dr.Close();
+                }
                 return dosar;
             }
             catch (Exception)
