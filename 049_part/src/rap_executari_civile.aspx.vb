@@ -488,6 +488,7 @@ Public Class rap_executari_civile2
                 emitdest = emitdest & rd("emitdest").ToString()
             End If
         End While
+        rd.Close()
         Return nuNULL(emitdest)
     End Function
 

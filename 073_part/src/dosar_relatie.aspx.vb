@@ -227,6 +227,7 @@ Partial Class DosarRelatie
             txbTipRelatie.Text = Convert.ToString(dr("tiprelatie"))
             WcComboWaysOfRelatingDossiers.combo.SelectedValue = IIf(dr("WayOfRelatingDossiers") Is DBNull.Value, "0", dr("WayOfRelatingDossiers"))
         End If
+        dr.Close()
     End Sub
 
     Private Sub GridDatabind()
