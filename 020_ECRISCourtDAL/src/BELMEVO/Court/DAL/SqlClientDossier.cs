@@ -3,6 +3,7 @@ using System.Data;
 using System.Data.SqlClient;
 using System.Configuration;
 using System.Text;
+using System.Globalization;
 using Microsoft.ApplicationBlocks.Data;
 using ECRIS.Court.Entities;
 
@@ -138,13 +139,19 @@ namespace ECRIS.Court.DAL
                 Dossier dosar = new Dossier();
                 // When no row matches, an empty Dossier is returned instead of null, so callers
                 // can't tell "not found" by a null check.
-                if (dr.HasRows)
+                try
                 {
-                    dr.Read();
-                    dosar = CreateDosarFromReader(dr);
+                    if (dr.HasRows)
+                    {
+                        dr.Read();
+                        dosar = CreateDosarFromReader(dr);
+                    }
                 }
-                // Only the first row is read. The reader is closed here on the normal path only.
-                dr.Close();
+                finally
+                {
+                    // Only the first row is read.
+                    dr.Close();
+                }
                 return dosar;
             }
             catch (Exception)
@@ -286,11 +293,11 @@ namespace ECRIS.Court.DAL
                 par[1] = new SqlParameter("@id_departament", dosar.Id_departament);
                 par[2] = new SqlParameter("@numar", dosar.Numar);
                 par[3] = new SqlParameter("@numar_chr", dosar.Numar_chr);
-                // Data is sent as text in the current culture's full date-time format and
-                // DataInitiala in its short date format. A missing date goes as an empty string,
+                // Data is sent as text in the ISO 8601 date-time format and DataInitiala in the
+                // yyyyMMdd date format, both independent of culture. A missing date goes as an empty string,
                 // so the procedure has to accept both forms.
-                par[4] = new SqlParameter("@data", dosar.Data.HasValue ? dosar.Data.Value.ToString() : string.Empty);
-                par[5] = new SqlParameter("@data_initiala", dosar.DataInitiala.HasValue ? dosar.DataInitiala.Value.ToShortDateString() : string.Empty);
+                par[4] = new SqlParameter("@data", dosar.Data.HasValue ? dosar.Data.Value.ToString("yyyy-MM-ddTHH:mm:ss", CultureInfo.InvariantCulture) : string.Empty);
+                par[5] = new SqlParameter("@data_initiala", dosar.DataInitiala.HasValue ? dosar.DataInitiala.Value.ToString("yyyyMMdd", CultureInfo.InvariantCulture) : string.Empty);
                 par[6] = new SqlParameter("@id_stadiu_procesual", dosar.Id_tipstadiuprocesual);
                 par[7] = new SqlParameter("@id_categorie_caz", dosar.Id_tipcategoriecaz);
                 par[8] = new SqlParameter("@confidential", dosar.Confidential);
