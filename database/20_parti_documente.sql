@@ -1,5 +1,5 @@
 -- Objects of the pages of a dossier's parties, panels, components, documents, attachments and
--- movements (issue 10): the movements of dossiers between departments (dosar_movements.aspx,
+-- movements: the movements of dossiers between departments (dosar_movements.aspx,
 -- departament_movements.aspx).
 USE ecris_cdms_2007
 GO

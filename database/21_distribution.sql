@@ -1,4 +1,4 @@
--- Objects of the distribution of dossiers to panels (issue 14): the distribution terms
+-- Objects of the distribution of dossiers to panels: the distribution terms
 -- (admin/termen_distribuire.aspx, 057), the days excluded from distribution
 -- (admin/excludeddistributiondays.aspx, 115, through 019/020), the automatic distribution
 -- (repartizare_dosare.aspx, 027, through 019/020's DistributionController), the manual

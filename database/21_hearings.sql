@@ -1,4 +1,4 @@
--- Objects of the hearing pages (issue 11): a hearing's summary and result (dosar_sedinta,
+-- Objects of the hearing pages: a hearing's summary and result (dosar_sedinta,
 -- dosar_sedinta_rezultat), the court fees of a dossier (dosar_taxe_edit), the hearing list print
 -- (sedinta_lista_print2), the document editor (DocumentEditView), the summons print
 -- (dosar_citativ_tiparire2), solutions from other courts, the alerts, the mail queue

@@ -1,4 +1,4 @@
--- Penal executions (issue 16): the execution records of penal solutions with their persons,
+-- Penal executions: the execution records of penal solutions with their persons,
 -- punishments, objects and alerts, the nomenclatures they name, and the objects of the dossier
 -- they start from (parties, the documents of a hearing) that the creation page reads.
 USE ecris_cdms_2007

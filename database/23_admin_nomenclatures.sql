@@ -1,4 +1,4 @@
--- Nomenclatures and settings of the administration (issue 12): the file paths (AdminCaleFisiere),
+-- Nomenclatures and settings of the administration: the file paths (AdminCaleFisiere),
 -- the court rooms (sala), the internal locations of the dossier circuit (circuit_intern), the
 -- job titles (functie), the local document types (tipdocument_local), the dossier-object
 -- nomenclature with its deadline type (obiect; L_TipTermen is in 21_distribution.sql) and the

@@ -1,4 +1,4 @@
--- Objects of the hearing pages (issue 11) that build on those of the executions (22): the result
+-- Objects of the hearing pages that build on those of the executions (22): the result
 -- of a dossier's hearing and the alerts. The group's first objects are in 21_hearings.sql.
 USE ecris_cdms_2007
 GO

@@ -1,4 +1,4 @@
--- Objects of the administration's logs and settings (issue pages-admin-users): the log of deleted
+-- Objects of the administration's logs and settings: the log of deleted
 -- secondary objects of dossiers (logofsecondaryobjectdeletions.aspx), the archive of the operation
 -- log (log.aspx, log_users.aspx), the info kiosk's competences (InfoKiosk/Competences.aspx), the
 -- configuration of the backup (Backup.aspx) and the permission groups' editor (grup_permisiuni.aspx).

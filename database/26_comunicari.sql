@@ -1,4 +1,4 @@
--- Communications (issue 15): the publication requests sent to the insolvency bulletin and the
+-- Communications: the publication requests sent to the insolvency bulletin and the
 -- proofs of publication it sends back (041, 061, 126, SIMOWebService).
 
 -- A publication request the bulletin admitted (SqlClientIxridex.AdaugaCerere): IdMesaj is the

@@ -1,4 +1,4 @@
--- Objects of the transfers between institutions (issue 17): what the transfer service
+-- Objects of the transfers between institutions: what the transfer service
 -- (stubs/transferservice) and the court's data-transfer web service read and write of the
 -- transfer log of 016's DataTransporter; the partner institutions and their addresses; the
 -- evaluation requests sent to the probation services (InteractionProbation.aspx) and their answers.

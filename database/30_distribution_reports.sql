@@ -1,6 +1,6 @@
--- Objects of the daily distribution situation (situatie_repartizare_zilnica_show.aspx, 130, issue
--- 14): the hearings of the dossiers with the time each dossier was put on its hearing, and the
--- dossiers of each hearing, new (on their first hearing) or ongoing.
+-- Objects of the daily distribution situation (situatie_repartizare_zilnica_show.aspx, 130): the
+-- hearings of the dossiers with the time each dossier was put on its hearing, and the dossiers of
+-- each hearing, new (on their first hearing) or ongoing.
 USE ecris_cdms_2007
 GO
 

@@ -1,4 +1,4 @@
--- The forms of the communications (issue 15): the prior communications (comunicarep_tiparire.aspx,
+-- The forms of the communications: the prior communications (comunicarep_tiparire.aspx,
 -- 007) and the preliminary chamber (CameraPreliminaraTiparire.aspx, 004), over the objects of
 -- 26_comunicari.sql and the parties' addresses and secondary seats of 28_documente.sql and
 -- 29_parti.sql.

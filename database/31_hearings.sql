@@ -1,4 +1,4 @@
--- Objects of the hearing pages (issue 11) that build on the dossier, documents and parties
+-- Objects of the hearing pages that build on the dossier, documents and parties
 -- objects (25, 28, 29): the hearing list print and the hearing result. The group's other
 -- objects are in 21_hearings.sql and 23_hearings.sql.
 USE ecris_cdms_2007

@@ -1,4 +1,4 @@
--- Objects of the transfers between institutions (issue 17) over the parties' details
+-- Objects of the transfers between institutions over the parties' details
 -- (29_parti.sql): the party a dossier received from a prosecutor's office brings.
 USE ecris_cdms_2007
 GO

@@ -1,4 +1,4 @@
--- Statistical reports (issue 19): the duplicate dossiers (rap_duplicate.aspx), the dossiers'
+-- Statistical reports: the duplicate dossiers (rap_duplicate.aspx), the dossiers'
 -- internal movements (rap_circuit.aspx) and the registers the RapPar pages page through
 -- ReportsUtilities.GetRegistryDataSet (the prosecutor's sheet, ProsecutorFisa.aspx, reads
 -- v_ProsecutorDossiers of 31_hearings.sql).

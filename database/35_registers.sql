@@ -1,4 +1,4 @@
--- Objects of the registers exported to Word (issue 18): the drafters' administration
+-- Objects of the registers exported to Word: the drafters' administration
 -- (admin/redactorAdmin.aspx, 024), the drafting register (rap_registru_redactare.aspx, 029) and the
 -- warrants register (013) that number documents through the drafters, the general (079),
 -- information (035), terms (086) registers, the alphabetical index (066) and the postponements

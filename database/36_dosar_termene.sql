@@ -1,5 +1,5 @@
 -- Objects of a dossier's terms (dosar_termene.aspx), the archived dossiers (arhivare_dosar_cautare.aspx)
--- and the new dossiers (dosare_nou_intrate.aspx), issue 23. The archive's list reads
+-- and the new dossiers (dosare_nou_intrate.aspx). The archive's list reads
 -- v_Arhiva_Dosar_Cautare (25_dosar.sql), the new dossiers' v_Dosar_Lista_Repartizare (21_distribution.sql).
 USE ecris_cdms_2007
 GO

@@ -1,4 +1,4 @@
--- Seed a new installation's pages need (issue 25): the statistical attributes of the penal objects
+-- Seed a new installation's pages need: the statistical attributes of the penal objects
 -- (dosar_statistical_executions.aspx, 064, offers a first-level attribute's children and their
 -- leaves), and the outgoing document types a mail can be sent for, for every object
 -- (SendMailXTipObiectDosar: dosar_documente.aspx's "Trimite e-mail" and "Istoric e-mail", 074).

@@ -1,4 +1,4 @@
--- Objects of a dossier's summons lists (dosar_citative.aspx), issue 28: a list (Citativ) for a
+-- Objects of a dossier's summons lists (dosar_citative.aspx): a list (Citativ) for a
 -- hearing of the dossier, a summons (Citatie, 23_hearings.sql) for each party or participant
 -- chosen at an address, with the notes that the hearing's next list takes over
 -- (Utilities.GetPartyNotesFromPreviousCitativ); chosen summons deleted; the page's interface.

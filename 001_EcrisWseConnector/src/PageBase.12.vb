@@ -397,7 +397,7 @@ Partial Public Class PageBase
         ' whole block is compiled only when BATCH is not defined.
         If Not head Is Nothing Then
             '+ *********************************************************************************************************************
-            '+ BUG#4515: Setează prefixul tagului <title>.
+            '+ Setează prefixul tagului <title>.
             head.Title = Me.PageTitlePrefix & " " & Me.Page.Header.Title
             '+ *********************************************************************************************************************
 

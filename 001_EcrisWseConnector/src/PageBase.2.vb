@@ -373,7 +373,6 @@ Partial Public Class PageBase
         ' 2009.04.08 printing styles
         Response.Write("<style type=""text/css"" media=""print"">.noprint{display: none;}" & vbCrLf)
         ' 2010.07.12 printing page configuration
-        'bug 16014 - Pagina item_add.aspx pentru tabele nu se printeaza corect
         Response.Write("@page{ size: A4 portrait; margin: 0.236in 0.236in 0.236in 0.236in;}" & vbCrLf)
         Response.Write("</style>" & vbCrLf)
         ' 2010.02.18

@@ -88,7 +88,6 @@ Partial Public Class DosarInfoGenerale
         If (Not Page.IsPostBack) Then
             Binding()
 
-            'task 7336
             phSesizareICCJ.Visible = If(Session("id_institutie_curenta").ToString() <> "1" OrElse
                                         (CInt(_dossier.Id_tipstadiuprocesual) <> CInt(id_stadiu_sesizare) OrElse CInt(_dossier.Id_departament) <> CInt(id_dep_sesizare)) And
                                         (CInt(_dossier.Id_tipstadiuprocesual) <> CInt(id_stadiu_ril) OrElse CInt(_dossier.Id_departament) <> CInt(id_dep_ril)), False, True)
@@ -659,7 +658,6 @@ Partial Public Class DosarInfoGenerale
             Return False
         End If
 
-        'task 5325
         Dim array_date() As String = Split(lblNrUnicCaz.Text, "/")
         anulBaza = array_date(0)
         If (Len(tbxNumar.Text.Trim) <> 0) Then

@@ -83,7 +83,7 @@ Public Class rap_registru_informativ
         ReportsFolder = ApplicationPhysicalPath & "\Templates\Reports"
         ReportsURL = ApplicationVirtualFolder & "/Templates/Reports"
 
-        ' bug 2651 - 18 oct 2007 - dezactivare buton filtreaza la click
+        ' dezactivare buton filtreaza la click
         Me.btnFiltreaza.Attributes.Add("OnClick", _
                                         "javascript:" & btnFiltreaza.ClientID & ".disabled=true; " & Me.WcMessagePlaceholder1.ClientID & "_divSystemMessages.innerText = ''; " & Page.ClientScript.GetPostBackEventReference(btnFiltreaza, "") & ";")
 

@@ -3,7 +3,7 @@ Imports System.IO
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' The nomenclatures and settings of the administration (issue 12), run as the administrator does
+' The nomenclatures and settings of the administration, run as the administrator does
 ' them over HTTP from the administration menu. Their data is named "test12" and cleaned up after.
 Public Class AdminNomenclaturesTests
 

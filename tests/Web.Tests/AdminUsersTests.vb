@@ -1,8 +1,8 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' The administration's users, permissions, logs, info kiosk settings, backup and data reset
-' (issue 13), run as the administrator does them over HTTP, each page opened from the admin menu.
+' The administration's users, permissions, logs, info kiosk settings, backup and data reset,
+' run as the administrator does them over HTTP, each page opened from the admin menu.
 ' The data of these tests uses the numbers 13xxx and the names *13*.
 Public Class AdminUsersTests
 

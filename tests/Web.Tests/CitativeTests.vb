@@ -3,7 +3,7 @@ Imports System.Text.RegularExpressions
 Imports Xunit
 
 ' A dossier's summons lists and communications (dosar_citative.aspx, the dossier menu's
-' "Citaţii/Citative/Comunicări"), issue 28, as a user reaches them: the dossier registered (054), its
+' "Citaţii/Citative/Comunicări"), as a user reaches them: the dossier registered (054), its
 ' parties (dosar_parti.aspx) and terms (dosar_termene.aspx) made through the pages. Its object is
 ' completed "T9 T28 ...", so DosarTests.Sterge removes it.
 Public Class CitativeTests

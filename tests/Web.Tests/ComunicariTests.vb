@@ -3,7 +3,7 @@ Imports System.Text
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' The communications group (issue 15), run as a user does it over HTTP: the proofs of publication
+' The communications group, run as a user does it over HTTP: the proofs of publication
 ' in the insolvency bulletin (041) and the inbound SIMOWebService, the trade register's company
 ' search (043), the publication requests (061, 126), the prior communications (030, 007, 023) and
 ' the preliminary chamber (097, 004). The outside services are the stand-in of stubs/simo.

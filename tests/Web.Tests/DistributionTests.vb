@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' The distribution of dossiers to panels and its history (issue 14), run as a user does it over
+' The distribution of dossiers to panels and its history, run as a user does it over
 ' HTTP: the distribution terms and the excluded days (administration), the automatic
 ' distribution, the manual assignments, the allocations without a first hearing, the histories
 ' and the daily situation. The data of these tests is numbered 14xxx and named "T14".

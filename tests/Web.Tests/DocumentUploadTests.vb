@@ -2,7 +2,7 @@ Imports System.Net
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' A document edited in Word (issue 33): the editor (063, DocumentEditView.aspx) gives Word the
+' A document edited in Word: the editor (063, DocumentEditView.aspx) gives Word the
 ' document, and Word's editor, the host, sends the edited file back to DocumentUpload.aspx.
 Public Module WordEditor
     ' Word's save of a document: a multipart form of its own, the document's id, its title and the

@@ -1,6 +1,6 @@
 Imports Xunit
 
-' The dossier's creation (054) as a new user met it (issue 25): a day the month does not have, and
+' The dossier's creation (054) as a new user met it: a day the month does not have, and
 ' the page opened by its address by the clerk, who has no right on it, as the other pages of the
 ' menus that checked nothing.
 Public Class DosarCreareChecksTests

@@ -4,7 +4,7 @@ Imports Xunit
 
 ' A dossier's terms (dosar_termene.aspx) and the hearing they lead to, up to the execution made of
 ' its decision, the archived dossiers (arhivare_dosar_cautare.aspx) and the new dossiers
-' (dosare_nou_intrate.aspx), issue 23, as a user reaches them. The dossiers are registered through
+' (dosare_nou_intrate.aspx), as a user reaches them. The dossiers are registered through
 ' dosar_creare.aspx with an object completed "T9 T23 ...", so DosarTests.Sterge removes them too;
 ' the panel is "Complet T23".
 Public Class DosarTermeneTests

@@ -2,7 +2,7 @@ Imports System.Data
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' The dossier's pages (issue 9), as a user runs them over HTTP: the creation (054), the search (005),
+' The dossier's pages, as a user runs them over HTTP: the creation (054), the search (005),
 ' the general data (008), the associated (053), related (073) dossiers, the versions (080), the
 ' responsible judge (050).
 ' Every dossier a test makes has the completion of object "T9 ..." and is removed after.

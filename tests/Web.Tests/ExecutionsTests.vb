@@ -2,7 +2,7 @@ Imports System.Data
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' The data the executions' tests (issue 16) start from: penal dossiers numbered 1600-1699 of the
+' The data the executions' tests start from: penal dossiers numbered 1600-1699 of the
 ' first department, each with a party and a solution given in a hearing, and the executions made
 ' of them; Clean removes them all.
 Public Module ExecutionsData

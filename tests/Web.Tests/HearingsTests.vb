@@ -2,7 +2,7 @@ Imports System.Text.RegularExpressions
 Imports System.Net
 Imports Xunit
 
-' The hearing pages (issue 11), run as a user does them over HTTP: a hearing's summary and
+' The hearing pages, run as a user does them over HTTP: a hearing's summary and
 ' result, the court fees, the hearing list print, the document editor, the summons print, the
 ' solutions from other courts, the alerts, the mail queue, the forgotten dossiers and the
 ' evaluation reports. Each test brings its own dossier (numbers 1100..1199) and cleans up.

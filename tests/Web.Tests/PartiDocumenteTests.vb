@@ -2,8 +2,8 @@ Imports System.Text.RegularExpressions
 Imports System.Net
 Imports Xunit
 
-' The pages of a dossier's parties, panels, components, documents, attachments and movements
-' (issue 10), run as a user does them over HTTP. Each test makes its own dossier (numbers 9100 to
+' The pages of a dossier's parties, panels, components, documents, attachments and movements,
+' run as a user does them over HTTP. Each test makes its own dossier (numbers 9100 to
 ' 9199 of this group) through the database and removes what it made.
 Public Class PartiDocumenteTests
 

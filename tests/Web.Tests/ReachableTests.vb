@@ -2,7 +2,7 @@ Imports System.Net
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' Every page reached as a user reaches it (issue 24): the top menu's entries, and a dossier's pages
+' Every page reached as a user reaches it: the top menu's entries, and a dossier's pages
 ' from the dossier's page (dosar_detalii.aspx), opened from the creation list and from the search.
 Public Class ReachableTests
 

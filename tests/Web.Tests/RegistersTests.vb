@@ -2,7 +2,7 @@ Imports System.Text.RegularExpressions
 Imports System.Net
 Imports Xunit
 
-' The registers exported to Word and the drafters that number documents (issue 18), run as a user
+' The registers exported to Word and the drafters that number documents, run as a user
 ' does them over HTTP. Each test makes its own dossiers (numbers 1800 to 1899 of this group) and
 ' drafters (named "... 18nn") through the pages or the database, and removes what it made.
 Public Class RegistersTests

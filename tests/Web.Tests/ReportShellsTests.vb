@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' The user-defined report shells, the report export control and the grid exports (issue 20), over
+' The user-defined report shells, the report export control and the grid exports, over
 ' HTTP as a user reaches them. Their data is numbered 20xxx and cleaned up after.
 Public Class ReportShellsTests
 

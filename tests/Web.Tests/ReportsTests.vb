@@ -3,7 +3,7 @@ Imports System.Text
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' The statistical reports (issue 19), run as a user does over HTTP from the reports menu: each
+' The statistical reports, run as a user does over HTTP from the reports menu: each
 ' report's filter, the rows its procedure or query computes from the data the other pages enter,
 ' its pages, the Word file it writes and back. The data of these tests are the dossiers numbered
 ' 19000-19999 (19xxx/2/2098) and the courts 19901-19909; Clean removes them.

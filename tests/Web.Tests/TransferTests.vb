@@ -3,7 +3,7 @@ Imports System.Text.RegularExpressions
 Imports System.Threading
 Imports Xunit
 
-' The transfers between institutions (issue 17): what the pages put into the transfer log reaches
+' The transfers between institutions: what the pages put into the transfer log reaches
 ' the institution it is for through the transfer service (stubs/transferservice), and its answer
 ' comes back to the court's handlers. The dossiers here are numbered 1700-1799.
 Public Module TransferData
@@ -52,7 +52,7 @@ Public Module TransferData
     End Sub
 End Module
 
-' The executions' packages (page 104, issue 16) delivered and answered.
+' The executions' packages (page 104) delivered and answered.
 Public Class ExecutionPackagesTests
     Implements IDisposable
 

@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' The start jobs of the site (issue 6), run as a user does them over HTTP: log-in, refused log-in,
+' The start jobs of the site, run as a user does them over HTTP: log-in, refused log-in,
 ' the log-in check, the main page (133), the menus, refused access, change of department, log-out,
 ' the error page and request validation (global.asax).
 Public Class WebTests
