@@ -67,8 +67,8 @@ namespace ECRIS.Court.BusinessLogic
             try
             {
                 DocumentFluxExternController documentFluxExternController = new DocumentFluxExternController();
-                SqlClientDocument sqlClientDosar = new SqlClientDocument();
-                Document document = sqlClientDosar.GetDocumentById(documentId);
+                SqlClientDocument sqlClientDocument = new SqlClientDocument();
+                Document document = sqlClientDocument.GetDocumentById(documentId);
                 // The external flux list is attached here and in GetByDosarId, but
                 // GetDocumentObjectsByDossierId leaves DocumentFlux unset.
                 document.DocumentFlux = documentFluxExternController.Get(documentId);
@@ -88,12 +88,12 @@ namespace ECRIS.Court.BusinessLogic
         {
             try
             {
-                SqlClientDocument sqlClientDosar = new SqlClientDocument();
+                SqlClientDocument sqlClientDocument = new SqlClientDocument();
 
                 List<Document> documents = new List<Document>();
                 
                 DataSet dsDocument = new DataSet();
-                dsDocument = sqlClientDosar.GetByDossierId(dossierId);
+                dsDocument = sqlClientDocument.GetByDossierId(dossierId);
 
                 foreach (DataRow drow in dsDocument.Tables[0].Rows)
                 {
@@ -113,8 +113,8 @@ namespace ECRIS.Court.BusinessLogic
         {
             try
             {
-                SqlClientDocument sqlClientDose = new SqlClientDocument();
-                return sqlClientDose.GetByExecutionId(executionId);
+                SqlClientDocument sqlClientDocument = new SqlClientDocument();
+                return sqlClientDocument.GetByExecutionId(executionId);
             }
             catch (Exception)
             {
@@ -126,8 +126,8 @@ namespace ECRIS.Court.BusinessLogic
         {
             try
             {
-                SqlClientDocument sqlClientDose = new SqlClientDocument();
-                return sqlClientDose.GetByDossierId(dossierId);
+                SqlClientDocument sqlClientDocument = new SqlClientDocument();
+                return sqlClientDocument.GetByDossierId(dossierId);
             }
             catch (Exception)
             {
@@ -139,7 +139,7 @@ namespace ECRIS.Court.BusinessLogic
         {
             try
             {
-                SqlClientDocument sqlClientDose = new SqlClientDocument();
+                SqlClientDocument sqlClientDocument = new SqlClientDocument();
                 DataSet dsDocument = new DataSet();
 
                 // False returns every document of the case; true returns only those the data layer
@@ -147,12 +147,12 @@ namespace ECRIS.Court.BusinessLogic
                 if (flux == false)
                 {
                     // return all documents
-                    return sqlClientDose.GetByDossierId(dossierId);
+                    return sqlClientDocument.GetByDossierId(dossierId);
                 }
                 else
                 {
                     // return only relevant documents
-                    return sqlClientDose.GetDocumentWithFlux(dossierId);
+                    return sqlClientDocument.GetDocumentWithFlux(dossierId);
                 }
             }
             catch (Exception)
@@ -197,10 +197,10 @@ namespace ECRIS.Court.BusinessLogic
         {
             try
             {
-                SqlClientDocument sqlClientDosar = new SqlClientDocument();
+                SqlClientDocument sqlClientDocument = new SqlClientDocument();
 
                 // A document counts as a solution exactly when it has a session id.
-                return sqlClientDosar.GetDocumentSedintaID(id_document) != null ? true : false;
+                return sqlClientDocument.GetDocumentSedintaID(id_document) != null ? true : false;
 
             }
             catch (Exception)
@@ -213,9 +213,9 @@ namespace ECRIS.Court.BusinessLogic
         {
             try
             {
-                SqlClientDocument sqlClientDosar = new SqlClientDocument();
+                SqlClientDocument sqlClientDocument = new SqlClientDocument();
 
-                return sqlClientDosar.IsClosingDocument(id_document);
+                return sqlClientDocument.IsClosingDocument(id_document);
 
             }
             catch (Exception)
@@ -228,9 +228,9 @@ namespace ECRIS.Court.BusinessLogic
         {
             try
             {
-                SqlClientDocument sqlClientDosar = new SqlClientDocument();
+                SqlClientDocument sqlClientDocument = new SqlClientDocument();
 
-                return sqlClientDosar.IsHavingMail(id_document);
+                return sqlClientDocument.IsHavingMail(id_document);
 
             }
             catch (Exception)
@@ -243,11 +243,11 @@ namespace ECRIS.Court.BusinessLogic
         {
             try
             {
-                SqlClientDocument sqlClientDosar = new SqlClientDocument();
+                SqlClientDocument sqlClientDocument = new SqlClientDocument();
 
                 // Tip is a byte but the data layer expects a short; the conversion keeps null as
                 // null.
-                sqlClientDosar.Insert(document.Id_dosar,
+                sqlClientDocument.Insert(document.Id_dosar,
                                       document.Id_tipdocument,
                                       document.Id_departament,
                                       document.Numar,
@@ -334,11 +334,11 @@ namespace ECRIS.Court.BusinessLogic
         {
             try
             {
-                SqlClientDocument sqlClientDosar = new SqlClientDocument();
+                SqlClientDocument sqlClientDocument = new SqlClientDocument();
 
                 // Every mapped field is written back, so an object with fields left unset
                 // overwrites the stored values with empty or null ones.
-                sqlClientDosar.Update(document.Id_document,
+                sqlClientDocument.Update(document.Id_document,
                                       document.Id_tipdocument,
                                       document.Numar,
                                       document.Data,
@@ -379,15 +379,15 @@ namespace ECRIS.Court.BusinessLogic
         {
             try
             {
-                SqlClientDocument sqlClientDosar = new SqlClientDocument();
+                SqlClientDocument sqlClientDocument = new SqlClientDocument();
                 DataSet ds = new DataSet();
-                ds = sqlClientDosar.GetByDocumentId(id_document);
+                ds = sqlClientDocument.GetByDocumentId(id_document);
 
                 if (ds.Tables[0].Rows.Count > 0)
                 {
                     // Only the first row is used if the query returns several.
                     Document document = CreateDocumentFromRow(ds.Tables[0].Rows[0]);
-                    Document storedDocument = sqlClientDosar.GetDocumentById(id_document);
+                    Document storedDocument = sqlClientDocument.GetDocumentById(id_document);
                     document.Id_sediu_instanta = storedDocument.Id_sediu_instanta;
                     document.CodECLI = storedDocument.CodECLI;
                     document.Inchis = false;
@@ -405,9 +405,9 @@ namespace ECRIS.Court.BusinessLogic
         {
             try
             {
-                SqlClientDocument sqlClientDosar = new SqlClientDocument();
+                SqlClientDocument sqlClientDocument = new SqlClientDocument();
 
-                sqlClientDosar.Delete(document.Id_document);
+                sqlClientDocument.Delete(document.Id_document);
             }
             catch (Exception)
             {
