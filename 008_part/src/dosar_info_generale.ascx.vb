@@ -371,8 +371,17 @@ Partial Public Class DosarInfoGenerale
         Dim id_tipobiectdosar As Integer
         id_tipobiectdosar = WcComboObiectulPrincipal.combo.SelectedValue
         Select Case id_tipobiectdosar
-            Case 2720, 2681, 2691, 2701, 2706, 2711, 2721, 2731, 2741, 2744, 2746, 3053, 2730, 5450, 5490, 5530, 5600, 5610,
-                5617, 5618, 5672
+            Case PageBase.ID_CERERE_PRIVIND_INTERCEPTARI_SI_INREGISTRARI_AUDIOVIDEO,
+                PageBase.ID_supravegherea_tehnică, PageBase.ID_confirmare_supraveghere_tehnica,
+                PageBase.ID_prelungire_supraveghere_tehnica, PageBase.ID_retinerea_trimiterilor_postale,
+                PageBase.ID_predarea_trimiterilor_postale, PageBase.ID_perchezitionarea_trimiterilor_postale,
+                PageBase.ID_obtinere_date_comunicari_electronice, PageBase.ID_obtinere_date_financiare,
+                PageBase.ID_conservare_transmitere_date, PageBase.ID_perchezitie,
+                PageBase.ID_perchezitie_informatica, PageBase.ID_CERERE_PRIVIND_EFECTUAREA_DE_PERCHEZITII,
+                PageBase.ID_adoptie, PageBase.ID_deschidere_procedura_adoptie,
+                PageBase.ID_incredintare_pentru_adoptie, PageBase.ID_plasament, PageBase.ID_plasament_de_urgenta,
+                PageBase.ID_prelungire_incredintare_pentru_adoptie, PageBase.ID_punere_sub_interdictie,
+                PageBase.ID_revocare_incredintare_pentru_adoptie
                 chkConfidential.Enabled = False
         End Select
 
@@ -511,8 +520,17 @@ Partial Public Class DosarInfoGenerale
             .Rejudecare_ncpp = chkRejudecare.Checked
 
             Select Case CInt(WcComboObiectulPrincipal.combo.SelectedValue)
-                Case 2720, 2681, 2691, 2701, 2706, 2711, 2721, 2731, 2741, 2744, 2746, 3053, 2730, 5450, 5490,
-                    5530, 5600, 5610, 5617, 5618, 5672
+                Case PageBase.ID_CERERE_PRIVIND_INTERCEPTARI_SI_INREGISTRARI_AUDIOVIDEO,
+                    PageBase.ID_supravegherea_tehnică, PageBase.ID_confirmare_supraveghere_tehnica,
+                    PageBase.ID_prelungire_supraveghere_tehnica, PageBase.ID_retinerea_trimiterilor_postale,
+                    PageBase.ID_predarea_trimiterilor_postale, PageBase.ID_perchezitionarea_trimiterilor_postale,
+                    PageBase.ID_obtinere_date_comunicari_electronice, PageBase.ID_obtinere_date_financiare,
+                    PageBase.ID_conservare_transmitere_date, PageBase.ID_perchezitie,
+                    PageBase.ID_perchezitie_informatica, PageBase.ID_CERERE_PRIVIND_EFECTUAREA_DE_PERCHEZITII,
+                    PageBase.ID_adoptie, PageBase.ID_deschidere_procedura_adoptie,
+                    PageBase.ID_incredintare_pentru_adoptie, PageBase.ID_plasament, PageBase.ID_plasament_de_urgenta,
+                    PageBase.ID_prelungire_incredintare_pentru_adoptie, PageBase.ID_punere_sub_interdictie,
+                    PageBase.ID_revocare_incredintare_pentru_adoptie
                     .Confidential = True
             End Select
 
@@ -970,8 +988,17 @@ Partial Public Class DosarInfoGenerale
     ''' <remarks></remarks>
     Private Sub SetConfidentialField()
         Select Case CInt(WcComboObiectulPrincipal.combo.SelectedValue)
-            Case 2720, 2681, 2691, 2701, 2706, 2711, 2721, 2731, 2741, 2744, 2746, 3053, 2730, 5450, 5490,
-                5530, 5600, 5610, 5617, 5618, 5672
+            Case PageBase.ID_CERERE_PRIVIND_INTERCEPTARI_SI_INREGISTRARI_AUDIOVIDEO,
+                PageBase.ID_supravegherea_tehnică, PageBase.ID_confirmare_supraveghere_tehnica,
+                PageBase.ID_prelungire_supraveghere_tehnica, PageBase.ID_retinerea_trimiterilor_postale,
+                PageBase.ID_predarea_trimiterilor_postale, PageBase.ID_perchezitionarea_trimiterilor_postale,
+                PageBase.ID_obtinere_date_comunicari_electronice, PageBase.ID_obtinere_date_financiare,
+                PageBase.ID_conservare_transmitere_date, PageBase.ID_perchezitie,
+                PageBase.ID_perchezitie_informatica, PageBase.ID_CERERE_PRIVIND_EFECTUAREA_DE_PERCHEZITII,
+                PageBase.ID_adoptie, PageBase.ID_deschidere_procedura_adoptie,
+                PageBase.ID_incredintare_pentru_adoptie, PageBase.ID_plasament, PageBase.ID_plasament_de_urgenta,
+                PageBase.ID_prelungire_incredintare_pentru_adoptie, PageBase.ID_punere_sub_interdictie,
+                PageBase.ID_revocare_incredintare_pentru_adoptie
                 chkConfidential.Checked = True
                 chkConfidential.Enabled = False
             Case Else

@@ -247,10 +247,15 @@ Partial Class DosarCreare
 
     Private Sub setConfidentialField()
         Select Case CInt(Me.id_tipobiect_cnt.SelectedItem.Value)
-            Case 2720, 2681, 2691, 2701, 2706, 2711, 2721, 2731, _
-                 2741, 2744, 2746, 3053, 2730, _
-                 5450, 5490, 5530, 5600, 5610, 5617, 5618, _
-                 5672
+            Case ID_CERERE_PRIVIND_INTERCEPTARI_SI_INREGISTRARI_AUDIOVIDEO, ID_supravegherea_tehnică, _
+                 ID_confirmare_supraveghere_tehnica, ID_prelungire_supraveghere_tehnica, _
+                 ID_retinerea_trimiterilor_postale, ID_predarea_trimiterilor_postale, _
+                 ID_perchezitionarea_trimiterilor_postale, ID_obtinere_date_comunicari_electronice, _
+                 ID_obtinere_date_financiare, ID_conservare_transmitere_date, ID_perchezitie, _
+                 ID_perchezitie_informatica, ID_CERERE_PRIVIND_EFECTUAREA_DE_PERCHEZITII, ID_adoptie, _
+                 ID_deschidere_procedura_adoptie, ID_incredintare_pentru_adoptie, ID_plasament, _
+                 ID_plasament_de_urgenta, ID_prelungire_incredintare_pentru_adoptie, ID_punere_sub_interdictie, _
+                 ID_revocare_incredintare_pentru_adoptie
                 uxPrivateDossierCheckBox.Checked = True
         End Select
 

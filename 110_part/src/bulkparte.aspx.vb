@@ -269,7 +269,7 @@ Partial Public Class BulkParte
                 Dim parte_nume As String = Convert.ToString(reader("Nume"))
                 Dim pf_prenume As String = ""
                 Dim pf_initiala As String = ""
-                If idx_tiporganizatieparte = 1 Then
+                If idx_tiporganizatieparte = PERSOANA_FIZICA Then
                     pf_prenume = Convert.ToString(reader("Prenume"))
                     pf_initiala = Convert.ToString(reader("Iniţiala tatălui"))
                 End If
@@ -302,7 +302,7 @@ Partial Public Class BulkParte
                 partie = tip_parte + parte_nume + pf_prenume + tip_calitate_proc_curenta + tip_classa + tara + localitate + strada
 
                 If partie.Length > 0 Then
-                    If idx_tiporganizatieparte = 1 Then
+                    If idx_tiporganizatieparte = PERSOANA_FIZICA Then
                         If pf_initiala.Length > 0 And Not pf_initiala.EndsWith(".") Then
                             parte_nume_complet = parte_nume + " " + pf_initiala + ". " + pf_prenume
                         ElseIf pf_initiala.Length > 0 Then
@@ -351,7 +351,7 @@ Partial Public Class BulkParte
                             Else
                                 errors += ", nu aţi introdus numele"
                             End If
-                        ElseIf parte_nume.Length > 50 And idx_tiporganizatieparte = 1 Then
+                        ElseIf parte_nume.Length > 50 And idx_tiporganizatieparte = PERSOANA_FIZICA Then
                             If parteInserted = False Then
                                 errors += "numele depăşeşte 50 caractere"
                                 parteInserted = True
@@ -367,7 +367,7 @@ Partial Public Class BulkParte
                             End If
                         End If
                         'prenume verificare
-                        If idx_tiporganizatieparte = 1 Then
+                        If idx_tiporganizatieparte = PERSOANA_FIZICA Then
                             If pf_prenume.Length = 0 Then
                                 If parteInserted = False Then
                                     errors += "nu aţi introdus prenumele"
