@@ -61,7 +61,7 @@ Public Class CComboActiv
             End If
         End If
         ' In the CheckActiv branch this closes the onchange attribute opened above.
-        s = s + """"
+        If CheckActiv = True Then s = s + """"
 
         If Me.DisableCombo = True Then
             s = s & " disabled "
@@ -332,6 +332,9 @@ Public Class CComboActiv
                 db1.MoveNext()
                 i = i + 1
             End While
+            If (juridic = False) And (s1 <> "") Then
+                s = s & AddDefaultInactiv() & s1
+            End If
 
             If CheckActiv = True Then
                 sout = vbLf & "<script>" & vbLf & "var id_" & Nume & " = new Array(" & ids & "); " & vbLf & _
