@@ -44,11 +44,11 @@ Public Class CEditDate
     Public Sub Init(ByVal z, ByVal l, ByVal a, ByVal o, ByVal m, ByVal s, ByVal ValidateAndClear)
         ' Only single-character day and month values are padded, so "5" becomes "05". The year is
         ' stored as given.
-        If Len(z) = 1 Then
+        If Len(z & "") = 1 Then
             z = "0" & z
         End If
 
-        If Len(l) = 1 Then
+        If Len(l & "") = 1 Then
             l = "0" & l
         End If
 
