@@ -43,11 +43,12 @@ Public Class CFlatList
             Else
                 DataPtr(Index) = value
             End If
+            If Index >= LBound(DataPtr, 1) Then Count = Count + 1
         End Set
     End Property
 
     Public Sub Add(ByVal Value)
-        If Count = 0 Then
+        If Count = 0 And UBound(DataPtr, 1) >= 0 Then
             DataPtr(UBound(DataPtr, 1)) = Value
         Else
             ReDim Preserve DataPtr(UBound(DataPtr, 1) + 1)
