@@ -26,7 +26,7 @@ Public Class CNrDosar
             id_dosar = myPage.GetParamValue("id_dosar")
         End If
 
-    If id_dosar <> 0 Then
+    If Val(id_dosar) <> 0 Then
             Dim idTipCategorieCaz = Nothing
 
             If db.OpenX("SELECT ISNULL(cast(numar_chr as varchar(25)), numar_national) as numar_chr, numar_national, id_tipcategoriecaz, " & _
