@@ -125,7 +125,7 @@ Public Class CSQL
 
         'test types making the variable empty for error prevention
         If valoare = Nothing Or IsDBNull(valoare) Then valoare = ""
-        Return valoare()
+        Return valoare
     End Function
 
     Public Function DaBitAsInt(ByVal nume) As Integer
@@ -174,7 +174,6 @@ Public Class CSQL
             Else
                 MoveNext = True
             End If
-            MoveNext = True
         Else
             MoveNext = False
             myPage.Log_Error("Sunt pe EOF. Nu pot sa fac MoveNext()", "")
