@@ -179,7 +179,7 @@ Public Class CSQL_sql
         On Error Resume Next
 
         Dim value As Object
-        value = Me.Da(index).Value
+        value = Me.Da(index)
 
         If Err.Number <> 0 Then
             If Not ParentPage Is Nothing Then
@@ -433,7 +433,7 @@ Public Class CSQL_sql
 
     Public Function MoveTo(ByVal pos) As Boolean
         'verificam "pos"
-        If Utilities.HasValue(pos) AndAlso IsNumeric(pos) AndAlso Me.EOF = False Then
+        If Utilities.HasValue(pos) AndAlso IsNumeric(pos) AndAlso IsReaderOpen() AndAlso ds.Tables.Count > 0 AndAlso CLng(pos) >= 0 AndAlso CLng(pos) < ds.Tables(0).Rows.Count Then
             currentRecord = CLng(pos)
             Return True
         Else
@@ -483,7 +483,7 @@ Public Class CSQL_sql
     End Function
 
     Public Function BOF() As Boolean
-        ' True only for a negative position, and only MoveTo can set one.
+        ' True only for a negative position, which the Move methods do not set.
         Return (0 > currentRecord)
     End Function
 
@@ -588,7 +588,7 @@ Public Class CSQL_sql
                 Else
                     FieldValue2Parsed = Row.Item(FieldName2).ToString
                 End If
-                If FieldValue1Parsed = FieldValue1 AndAlso FieldValue2Parsed = FieldValue2 AndAlso Row.Item(FieldName3) = FieldValue3 Then
+                If FieldValue1Parsed = FieldValue1 AndAlso FieldValue2Parsed = FieldValue2 AndAlso Not IsDBNull(Row.Item(FieldName3)) AndAlso Row.Item(FieldName3) = FieldValue3 Then
                     'adaug row la data
                     Data.AddRow(Row)
                 End If
