@@ -68,6 +68,8 @@ Public Class CParam
 
     Public Sub SetParam(ByVal Name, ByVal Value)
         Dim I As Integer
+        Value = Replace(Value, ";", "&059#")
+        Value = Replace(Value, "=", "&061#")
         For I = ListParams.StartIndex To ListParams.StopIndex
             If Name = ListParams.Data(I) Then
                 ListValues.Data(I) = Value
