@@ -37,11 +37,6 @@ Public Class Combo_Ierarhic
 
     Public Sub Create()
 
-        ' These two hidden fields carry the posted item key and category key. update_valori_
-        ' overwrites both.
-        myPage.Response.Write("<input type='hidden' name='" & nume & "' value='" & valoare_cheie_selectata & "'>" & Chr(10))
-        myPage.Response.Write("<input type='hidden' name='" & nume & "_cheie_ierarhie' value='" & valoare_ierarhie_selectata & "'>" & Chr(10))
-
         'Generam scriptul de cautare
         myPage.Response.Write("<script>" & Chr(10))
         myPage.Response.Write("function combo_ierarhic_" & nume & "_cauta(form)" & Chr(10))
@@ -159,6 +154,10 @@ Public Class Combo_Ierarhic
                 v_BRESEDINTA_DOSARE = Replace(Replace(myPage.Inloc(SQL.Da(camp_denumire_ierarhie & "_0")) & " - " & myPage.Inloc(SQL.Da(camp_denumire)), Chr(34), "&quot;"), "'", "&quot;")
             End If
         End If
+        ' These two hidden fields carry the posted item key and category key. update_valori_
+        ' overwrites both.
+        myPage.Response.Write("<input type='hidden' name='" & nume & "' value='" & valoare_cheie_selectata & "'>" & Chr(10))
+        myPage.Response.Write("<input type='hidden' name='" & nume & "_cheie_ierarhie' value='" & valoare_ierarhie_selectata & "'>" & Chr(10))
         ' The search page gets the table, field and filter settings but no style or selection
         ' values.
         Dim url1 = "lib/fill_combo_ierarhic_cautare.aspx?" & _
