@@ -172,7 +172,8 @@ Public Class Combo_Tree
 		myPage.Response.Write("<div name=""layer_tree_" & nume_combo & """ id=""layer_tree_" & nume_combo & """ style=""background-color:#fffcf0; border:solid 1px #7f9db9; height:" & inaltime & "px; width:auto; z-Index:1000; overflow:scroll; position:absolute; visibility:hidden;"" align=left>" & vbLf)
 		myPage.Response.Write("<nobr><IMG src=""images/cerc.gif"" border=0 align=""absmiddle"">" & vbLf)
 		Dim color, bgcolor
-		If IsNullValue(valoare_id) = True Or CStr(valoare_id) = "0" Or CStr(valoare_id) = "" Then
+		If IsNullValue(valoare_id) = True OrElse CStr(valoare_id) = "0" OrElse CStr(valoare_id) = "" Then
+			If IsNullValue(valoare_id) Then valoare_id = ""
 			bgcolor = "#e0e0f0"
 			color = "#a00000"
 			myPage.Response.Write("<script>" & vbLf)
@@ -197,7 +198,7 @@ Public Class Combo_Tree
 		If Trim(camp_indice) <> "" Then
 			v_sql = v_sql & ", IsNull(" & camp_indice & ",'') AS " & camp_indice
 		End If
-		v_sql = v_sql & " FROM " & nume_tabela & " WITH (NOLOCK) WHERE IsNull(id_parinte,0) NOT IN (SELECT id FROM " & nume_tabela & " WITH (NOLOCK)"
+		v_sql = v_sql & " FROM " & nume_tabela & " WITH (NOLOCK) WHERE IsNull(" & camp_id_parinte & ",0) NOT IN (SELECT " & camp_id & " FROM " & nume_tabela & " WITH (NOLOCK)"
 		If (Not IsNullValue(filtru)) And Len(Trim(filtru)) > 0 Then
 			v_sql = v_sql & " WHERE " & filtru
 		End If
@@ -355,7 +356,7 @@ Public Class Combo_Tree
 		If Trim(camp_indice) <> "" Then
 			v_sql = v_sql & ", IsNull(" & camp_indice & ",'') AS " & camp_indice
 		End If
-		v_sql = v_sql & " FROM " & nume_tabela & " WITH (NOLOCK) WHERE IsNull(id_parinte,0) NOT IN (SELECT id FROM " & nume_tabela & " WITH (NOLOCK)"
+		v_sql = v_sql & " FROM " & nume_tabela & " WITH (NOLOCK) WHERE IsNull(" & camp_id_parinte & ",0) NOT IN (SELECT " & camp_id & " FROM " & nume_tabela & " WITH (NOLOCK)"
 		If (Not IsNullValue(filtru)) And Len(Trim(filtru)) > 0 Then
 			v_sql = v_sql & " WHERE " & filtru
 		End If
@@ -482,6 +483,9 @@ Public Class Combo_Tree
 
 			If dv_data.Count <> 0 Then
 				v_val_nume_combo = dv_data.Item(0).Row.Item(camp_nume)
+				If Trim(camp_calea_completa) <> "" Then
+					v_calea_completa = dv_data.Item(0).Row.Item(camp_calea_completa)
+				End If
 			End If
 		Else
 			v_val_nume_combo = "-- Alegeţi din listă --"
