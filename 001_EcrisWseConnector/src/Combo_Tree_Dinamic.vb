@@ -145,7 +145,7 @@ Public Class Combo_Tree_Dinamic
     myPage.Response.Write("<iframe src=""" & str & """ name='" & nume & "_iframe' id='" & nume & "_iframe' style=""height:" & inaltime & "; width:" & latime & "px; z-Index:100; position:absolute; display:none; border-left:'none'; border-right:'1px solid black'; border-bottom:'1px solid black';"" framespacing=0 frameborder=yes MARGINWIDTH=5></iframe>" & vbLf)
 
     If Len(camp_calea_completa) > 0 Then
-      myPage.Response.Write("<span id='span_" & nume & "_calea_completa' style=""width:" & latime_text & "px;"">" & calea_completa_curenta & "</span>")
+      myPage.Response.Write("<span id='span_" & nume & "_calea_completa' style=""width:" & latime_text & "px;"">" & myPage.Server.HtmlEncode(Convert.ToString(calea_completa_curenta)) & "</span>")
     End If
   End Sub
 
