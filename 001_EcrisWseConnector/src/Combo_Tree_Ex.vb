@@ -140,7 +140,7 @@ Public Class Combo_Tree_Ex
 
         myPage.Response.Write("<input type=hidden name=""" & nume_combo & "_id_categorie"" value=""" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(valoare_id_categorie)) & """>")
         myPage.Response.Write("<input type=hidden name=""" & nume_combo & """ value=""" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(valoare_id)) & """>")
-        myPage.Response.Write("<input type=""Text"" value=""" & aux & """ readonly name=""edit_area_" & nume_combo & """ style=""width:" & (latime - 16) & "px;"" onclick=""combo_tree_ex_afiseaza_tree('" & nume_combo & "');""><IMG src=""images/buton_combo.gif"" align=absmiddle onclick=""combo_tree_ex_afiseaza_tree('" & nume_combo & "');""><br>")
+        myPage.Response.Write("<input type=""Text"" value=""" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(aux)) & """ readonly name=""edit_area_" & nume_combo & """ style=""width:" & (latime - 16) & "px;"" onclick=""combo_tree_ex_afiseaza_tree('" & nume_combo & "');""><IMG src=""images/buton_combo.gif"" align=absmiddle onclick=""combo_tree_ex_afiseaza_tree('" & nume_combo & "');""><br>")
 
         myPage.Response.Write("<div name=""layer_tree_" & nume_combo & """ id=""layer_tree_" & nume_combo & """ style=""background-color:#fffcf0; border:'1 solid'; height:200; width:" & latime & "px; z-Index:10; overflow:scroll; position:absolute; visibility:hidden;"" align=left>")
         'acum afisez prima ramura
@@ -205,7 +205,7 @@ Public Class Combo_Tree_Ex
                 If IsNullValue(ordonare) = False And Len(Trim(ordonare)) > 0 Then v_startpos = v_startpos & " ORDER BY " & ordonare
                 rs_nc.OpenX(v_startpos)
                 While Not rs_nc.EOF
-                    v_startpos = "SELECT COUNT(" & camp_id & ") AS nr FROM " & nume_tabela & " WITH (NOLOCK) WHERE " & camp_id_parinte & "=" & rs_nc.Da(camp_id)
+                    v_startpos = "SELECT COUNT(" & camp_id & ") AS nr FROM " & nume_tabela & " WITH (NOLOCK) WHERE " & camp_id_parinte & "=" & rs_nc.Da(camp_id) & " AND " & camp_id_categorie & "=" & rs1.Da(camp_id_categorie)
                     If IsNullValue(filtru) = False And Len(Trim(filtru)) > 0 Then v_startpos = v_startpos & " AND " & filtru
                     
                     rs_temp.Open(v_startpos)
