@@ -474,6 +474,7 @@ Public Class Execution
         Me.DetailsFromHigherCourt.ReadValues(ds)
         SetObjectsData(ds)
 
+        Return True
     End Function
 
     ''' <summary>
@@ -951,8 +952,8 @@ Public Class Execution
 
                             If SaveObjects(oTransaction) = 0 Then
                                 Try
-                                    rez = True
                                     oTransaction.Commit()
+                                    rez = True
 
                                 Catch exTransaction As Exception
 
@@ -1654,6 +1655,7 @@ Public Class Execution
             execObject.SetAttributes(ds.Tables("ExecutionObjectsDetailsData"))
             Me.Objects.Add(execObject)
         Next
+        Return True
     End Function
     ''' <summary>
     ''' Returns the name of the way of execution from the lookup, or an empty string when none is
@@ -1713,7 +1715,7 @@ Public Class Execution
     End Function
 
     Private Sub CheckOutputDelimiter(ByRef value As String)
-        If Not String.IsNullOrEmpty(value) AndAlso value.Substring(0, value.Length - 1) <> "|" Then
+        If Not String.IsNullOrEmpty(value) AndAlso value.Substring(value.Length - 1) <> "|" Then
             value = value & "|"
         End If
     End Sub
