@@ -746,7 +746,7 @@ Public Class ExecutionAction
         action.UpdateOutgoingTransferStatus(GetNotificationStatusFromTransferMechanism(status))
         ' Only a Transfered status marks the action as sent. Any other status records the date
         ' with the sent flag cleared.
-        Dim hasBeenSent As Boolean = IIf(status = NotificationStatus.Transfered, True, False)
+        Dim hasBeenSent As Boolean = IIf(GetNotificationStatusFromTransferMechanism(status) = NotificationStatus.Transfered, True, False)
         action.UpdateSendState(hasBeenSent, Date.Now)
     End Function
     ''' <summary>
@@ -869,6 +869,7 @@ Public Class ExecutionAction
                         Catch ex As Exception
                             Return result
                         End Try
+                        Return result
                     End If
                 End If
             End If
@@ -879,8 +880,8 @@ Public Class ExecutionAction
             GetExecIDsParam(sp)
             sp.RunNoCheck(transaction)
             Try
-                result = True
                 transaction.Commit()
+                result = True
             Catch ex As Exception
 
             End Try
@@ -1038,8 +1039,8 @@ Public Class ExecutionAction
             ' The warrant date defaults to the execution's registration date.
             Dim penitentaryWarrantDate As Date = pex.DateOfRegistration
 
-            If ds.Tables.Count AndAlso ds.Tables(0).Rows.Count AndAlso Not ds.Tables(0).Rows(0).IsNull("v_document_id") Then
-                penitentaryWarrantDocumentID = Convert.ToInt64(ds.Tables(0).Rows(0)("v_document_id"))
+            If routedData IsNot Nothing AndAlso routedData.Tables.Count AndAlso routedData.Tables(0).Rows.Count AndAlso Not routedData.Tables(0).Rows(0).IsNull("v_document_id") Then
+                penitentaryWarrantDocumentID = Convert.ToInt64(routedData.Tables(0).Rows(0)("v_document_id"))
                 If penitentaryWarrantDocumentID > 0 Then
                     Dim documentControler As New DocumentController()
                     Dim penitentaryPopulliPermisDoc As Document = documentControler.GetById(penitentaryWarrantDocumentID)
