@@ -228,7 +228,7 @@ Public Class ExecutionAlert
         stp.AddVarChar("SystemData", Me.SystemData, 255)
 
         Dim objResult As Object = stp.Run()
-        Return 0
+        Return CInt(objResult)
     End Function
 
     Public Sub Delete()
@@ -286,7 +286,11 @@ Public Class ExecutionAlert
         stp.AddSmallDateTime("DateReaded", dReaded)
         stp.AddBigIntAsID("ReadedByUserID", uid)
 
-        Return stp.Run()
+        Dim result As Integer = stp.Run()
+        Me._IsReaded = IsReaded
+        Me._DateReaded = dReaded
+        Me._ReadedByUserID = uid
+        Return result
 
     End Function
 
