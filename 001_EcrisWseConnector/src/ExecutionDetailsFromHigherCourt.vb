@@ -41,7 +41,7 @@ Public Class ExecutionDetailsFromHigherCourt
     Public Function ReadValues(ByVal ds As DataSet) As Boolean
         Dim dt As DataTable = ds.Tables("ExecutionDetailsFromHigherCourt")
 
-        DossierNumarNational = dt.Rows(0)("DossierNumarNational")
+        DossierNumarNational = If(IsDBNull(dt.Rows(0)("DossierNumarNational")), Nothing, dt.Rows(0)("DossierNumarNational"))
         Execution_ID = dt.Rows(0)("Execution_ID")
         'If we changed the structure of the notification table,this would not be needed
         ExecutionNumber = If(IsDBNull(dt.Rows(0)("ExecutionNumber")), Nothing, dt.Rows(0)("ExecutionNumber"))
