@@ -110,6 +110,8 @@ Public Class ExecutionObject
       sql.MoveNext()
     End While
 
+    Return True
+
   End Function
 
   Public Function SetAttributes(ByRef dt As DataTable) As Boolean
@@ -126,6 +128,8 @@ Public Class ExecutionObject
         Me.ObjectDetails.Add(newAtt)
       End If
     Next
+
+    Return True
 
   End Function
 
@@ -157,13 +161,14 @@ Public Class ExecutionObject
 
     CreateNew = sql.RunNoCheck(transaction)
 
+    If CreateNew = 0 Then Me.id = sql("@ObjectUniq_id")
     If (CreateNew = 0 AndAlso SaveAttributes) Then
-      Me.id = sql("@ObjectUniq_id")
 
       For Each att As ExecutionObjectDetails In Me.ObjectDetails
         att.ExecutionObjectID = Me.id
         att.Execution_ID = Me.Execution_ID
         CreateNew = att.CreateNew(transaction)
+        If CreateNew <> 0 Then Exit For
       Next
     End If
 
