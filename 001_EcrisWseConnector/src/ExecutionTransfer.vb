@@ -170,7 +170,7 @@ Public Class ExecutionTransfer
     Public Shared Function UpdateExecutionOutgoingTransferStatus(ByVal BodyData As clBodyData, ByVal MetaData As clMetaData, ByVal status As Integer) As Integer
         Dim obj_id As Long = BodyData.UnpackedDataSet.Tables("ExecutionTransferObjectInfo").Rows(0).Item(("id"))
         Dim obj As New ExecutionTransfer(obj_id)
-        obj.UpdateOutgoingTransferStatus(GetNotificationStatusFromTransferMechanism(status))
+        Return If(obj.UpdateOutgoingTransferStatus(GetNotificationStatusFromTransferMechanism(status)), 0, 1)
     End Function
 
     ''' <summary>
@@ -228,6 +228,9 @@ Public Class ExecutionTransfer
                         lexecution.CreateAlertForIncomingExecution()
                         RetVal = 0
 
+                    Else
+                        trans.Rollback()
+                        conn.Close()
                     End If
                 Catch ex As Exception
                     ' The update exception is not rethrown, so RetVal stays 1 and the confirmation
@@ -265,7 +268,7 @@ Public Class ExecutionTransfer
         Dim SourceObjectID As Long = ds.Tables(0).Rows(0).Item("SourceID")
         Dim answer = CType(ds.Tables(0).Rows(0).Item("Status"), NotificationStatus)
         Dim obj As New ExecutionTransfer(SourceObjectID)
-        obj.UpdateOutgoingTransferStatus(answer)
+        Return If(obj.UpdateOutgoingTransferStatus(answer), 0, 1)
     End Function
 
     Public Shared Function SendExecutionConfirmation(ByVal SourceObjectID As Long, ByVal answer As NotificationStatus, ByVal destinationID As Integer, ByVal newgeneratedExecutionID As Long) As Integer
