@@ -157,7 +157,7 @@ Public Class ExecutionWarrantTrasnfer
 
         Dim exec_utils As New ExecutionsUtils
         Dim ReturnValue As Integer = 1
-        Dim data_transfer_object As ExecutionWarrantTrasnfer
+        Dim data_transfer_object As ExecutionWarrantTrasnfer = Nothing
 
         Try
 
@@ -193,10 +193,10 @@ Public Class ExecutionWarrantTrasnfer
 
         Catch ex As Exception
             log.Error("Error while recieving warrant confirmation", ex)
-            ' Any failure after the execution id was read marks the transfer row as "confirmed but
-            ' undefined error" before rethrowing. A failure before that point, with the id still
-            ' 0, leaves every row untouched.
-            If p_ExecutionID <> 0 Then
+            ' Any failure after the transfer row was found pending confirmation for this institution
+            ' marks it as "confirmed but undefined error" before rethrowing. A failure before that
+            ' point leaves every row untouched.
+            If data_transfer_object IsNot Nothing Then
                 UpdateWarrantOutgoingTransferStatus(p_ExecutionID, NotificationStatus.ConfirmedButUndefinedErrorOccured)
             End If
             Throw
