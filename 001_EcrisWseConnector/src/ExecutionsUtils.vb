@@ -498,7 +498,7 @@ Public Class ExecutionsUtils
                       " INNER JOIN v_Document_Informatii_Complete D ON ED.id_document = D.id_document" &
                       " WHERE id_execution=" & execution_id.ToString() &
                       " AND D.id_tipDocument in (" & strWarrantDocumentTypes & ")" &
-                      " AND id_parte LIKE '%" & person_id.ToString() & "%' "
+                      " AND id_parte LIKE '%|" & person_id.ToString() & "|%' "
             Dim sqlObject = New CSQL_sql
             sqlObject.Open(sql)
 
@@ -934,7 +934,7 @@ Public Class ExecutionsUtils
         sql.Open("SELECT AlertStartDate FROM v_Executions_Penal_Alerts_Grid WHERE IsReaded = 0 AND (Department_ID=" & Department_id & " OR ISNULL(ExecutionID,0)=0)")
         Dim result As Integer = 0
         For Each row As DataRow In sql.GetDataSet.Tables(0).Rows
-            If Not row.Item(0) Is Nothing Then
+            If Not row.Item(0) Is Nothing AndAlso Not IsDBNull(row.Item(0)) Then
                 If Dt1IsLessOrEqualThanDt2(CType(row.Item(0), Date), Date.Now()) Then
                     result += 1
                 End If
@@ -1037,7 +1037,7 @@ Public Class ExecutionsUtils
 
     Public Function GetMoneyValueAsDecimal(ByVal value As String, ByVal emptyValue As Object) As Object
         ' Returns the parsed amount, or emptyValue when the value is empty or cannot be parsed.
-        Dim result As Decimal = 0
+        Dim result As Object = 0
         If HasValue(value) Then
             Dim val As Decimal = 0
             If TryParseDecimal(value, val) Then
