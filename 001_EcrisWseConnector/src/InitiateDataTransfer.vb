@@ -326,7 +326,7 @@ Public Class InitiateDataTransfer
         Try
             RetDataSet = DTWebService.CallRemoteFunction(PackageSet.BodyData.PackedDataSet, PackageSet.MetaData.PackedMetaData)
         Catch ex As Exception
-            log.Error(":error:SynchronousLogic:Remote call to 'http://{0}/ECRISDataTransferWebService' failed!", ex)
+            log.Error(String.Format(":error:SynchronousLogic:Remote call to 'http://{0}/ECRISDataTransferWebService' failed!", PackageSet.MetaData.TargetIP), ex)
             ' The message ends in an HTML line break because it is shown in a page.
             Throw New Exception(String.Format(":error:SynchronousLogic:Remote call to 'http://{0}/ECRISDataTransferWebService' failed!<br>", PackageSet.MetaData.TargetIP), ex)
         End Try
@@ -384,7 +384,7 @@ Public Class InitiateDataTransfer
             TransferStatusName = TransferStatusIDtoName(Integer.Parse(Utilities.FormatHelper(rez.Tables(0).Rows(0).Item("TransferStatus"), "0")))
             DateOfResponseString = "-"
             If rez.Tables(0).Rows(0).Item("DateOfIssue") IsNot DBNull.Value Then
-                DateOfResponseString = CDate(rez.Tables(0).Rows(0).Item("DateOfIssue")).ToString("dd/MM/yyyy hh:mm")
+                DateOfResponseString = CDate(rez.Tables(0).Rows(0).Item("DateOfIssue")).ToString("dd/MM/yyyy HH:mm")
                 ' InitiationDate is set only when DateOfIssue is not null; otherwise it keeps
                 ' whatever the caller passed in.
                 InitiationDate = CDate(rez.Tables(0).Rows(0).Item("DateOfIssue"))
@@ -393,7 +393,7 @@ Public Class InitiateDataTransfer
             ' Reset so a null DateOfResponse does not reuse the issue date text.
             DateOfResponseString = "-"
             If rez.Tables(0).Rows(0).Item("DateOfResponse") IsNot DBNull.Value Then
-                DateOfResponseString = CDate(rez.Tables(0).Rows(0).Item("DateOfResponse")).ToString("dd/MM/yyyy hh:mm")
+                DateOfResponseString = CDate(rez.Tables(0).Rows(0).Item("DateOfResponse")).ToString("dd/MM/yyyy HH:mm")
             End If
             TransferStatusName &= "<br/>" & Resources.GlobalResources.Date_Confirmation & DateOfResponseString
             InfoMessage = Utilities.FormatHelper(rez.Tables(0).Rows(0).Item("InfoMessage"), "")
@@ -785,7 +785,7 @@ Public Class InitiateDataTransfer
         End If
 
 
-        ReDim b(CInt(fs.Length))
+        ReDim b(CInt(fs.Length) - 1)
         fs.Read(b, 0, CInt(fs.Length))
         fs.Close()
         Return b
@@ -1099,7 +1099,7 @@ Public Class InitiateDataTransfer
         If InFile.Exists Then
             FileLen = InFile.Length
         End If
-        ReDim docImageBuffer(CInt(FileLen))
+        ReDim docImageBuffer(CInt(FileLen) - 1)
 
         Dim fs As New FileStream(PathFileName, FileMode.Open)
         Dim reader As New BinaryReader(fs)
