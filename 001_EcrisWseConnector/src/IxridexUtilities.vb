@@ -206,12 +206,12 @@ Partial Public Class IxridexUtilities
                 ' dau quit in aplicatia de word
                 'daca avem document activ dam si close
 
-                If oWordApp.ActiveDocument IsNot Nothing Then
+                If oWordApp.Documents.Count > 0 Then
                     oWordApp.ActiveDocument.Close(Microsoft.Office.Interop.Word.WdSaveOptions.wdDoNotSaveChanges)
-                    oWordApp.Quit()
-
-                    oWordApp = Nothing
                 End If
+                oWordApp.Quit()
+
+                oWordApp = Nothing
             End If
 
 
@@ -302,7 +302,12 @@ Partial Public Class IxridexUtilities
             certStoreClient.Open(OpenFlags.[ReadOnly])
             ' True limits the search to certificates that pass validation, and every match is
             ' attached.
-            Dim certCollectionClient As X509Certificate2Collection = certStoreClient.Certificates.Find(X509FindType.FindBySubjectName, simoClientCertificateName, True)
+            Dim certCollectionClient As X509Certificate2Collection
+            Try
+                certCollectionClient = certStoreClient.Certificates.Find(X509FindType.FindBySubjectName, simoClientCertificateName, True)
+            Finally
+                certStoreClient.Close()
+            End Try
 
             If 0 = certCollectionClient.Count Then
                 Throw New Exception(String.Format("Nu s-a gasit certificatul de autentificare client"))

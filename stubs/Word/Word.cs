@@ -35,6 +35,8 @@ namespace Microsoft.Office.Interop.Word
         internal readonly List<Document> Open_ = new List<Document>();
         internal Documents(_Application app) { this.app = app; }
 
+        public int Count { get { return Open_.Count; } }
+
         public Document Open(object FileName)
         {
             string path = Convert.ToString(FileName);
