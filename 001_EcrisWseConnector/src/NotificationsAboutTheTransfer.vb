@@ -32,7 +32,8 @@ Public Class NotificationsAboutTheTransfer
         Throw New Exception("!error!::EvaluationRequestUpdate::")
       End If
     Catch ex As Exception
-
+      log.Error(String.Format("Error in method CourtProb_EvaluationRequest. Details: {0}", ex.Message), ex)
+      Throw
     End Try
 
 
