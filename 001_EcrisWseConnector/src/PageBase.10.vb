@@ -110,7 +110,7 @@ Partial Public Class PageBase
         Err.Clear()
 
         Dim rez As String
-        Dim rez2, a_zi As Integer, a_luna As Integer
+        Dim rez2 As String, a_zi As Integer, a_luna As Integer
 
         rez = ""
 
@@ -402,9 +402,11 @@ Partial Public Class PageBase
         Dim tmp As String
         If este_null(parametru) Then
             Elimina_taguri = ""
+            Exit Function
         End If
 
         tmp = Replace(parametru, Chr(34), " ")
+        parametru = tmp
 
         If parametru <> "" Then
             Dim flag As Boolean = True
@@ -521,6 +523,7 @@ Partial Public Class PageBase
             While rst.EOF = False
                 Response.Write("" & vbLf & "<option value='" & rst.Fields("name").Value & "'>" & rst.Fields("name").Value)
                 rst.MoveNext()
+                If Err.Number <> 0 Then Exit While
             End While
             Response.Write("" & vbLf & "</select>")
         End If
@@ -547,6 +550,7 @@ Partial Public Class PageBase
                 Response.Write("" & vbLf & "<option value='" & rst.Fields("name").Value & "'>" & rst.Fields("name").Value)
                 hidden_fields = hidden_fields & "<input type=hidden name='" & nume_alias & "_fields_typeof_" & rst.Fields("name").Value & "' value='" & rst.Fields("xtype").Value & "'>"
                 rst.MoveNext()
+                If Err.Number <> 0 Then Exit While
             End While
             Response.Write("" & vbLf & "</select>")
         End If
@@ -574,6 +578,7 @@ Partial Public Class PageBase
             While rst.EOF = False
                 Response.Write("" & vbLf & "<option value='" & rst.Fields("name").Value & "'>" & rst.Fields("name").Value)
                 rst.MoveNext()
+                If Err.Number <> 0 Then Exit While
             End While
             Response.Write("" & vbLf & "</select>")
         End If
