@@ -30,7 +30,7 @@ Partial Public Class PageBase
             f.Write(continut)
         Catch
             If Err.Number Then
-                Response.Write("<div class=mesajEroare>Eroare la crearea fişierului comunicării (" & nume_fisier & ".html" & "). " & Err.Description & "</div>")
+                Response.Write("<div class=mesajEroare>Eroare la crearea fişierului comunicării (" & id_comunicare & ".html" & "). " & Err.Description & "</div>")
                 SalvareComunicare = False
                 Exit Function
             End If
@@ -162,8 +162,11 @@ Partial Public Class PageBase
             Exit Function
         End If
 
-        f.Write(continut)
-        f.Close()
+        Try
+            f.Write(continut)
+        Finally
+            f.Close()
+        End Try
 
         ' marchează în baza de date că citaţia are text editat
         cmd = New CStoredProc(Page)
