@@ -390,7 +390,7 @@ Partial Public Class PageBase
     Public Shared Function IsMSIE8() As Boolean
         Dim res As Boolean
 
-        If System.Web.HttpContext.Current.Request.UserAgent.IndexOf("MSIE 8.0") > -1 Then
+        If System.Web.HttpContext.Current.Request.UserAgent IsNot Nothing AndAlso System.Web.HttpContext.Current.Request.UserAgent.IndexOf("MSIE 8.0") > -1 Then
             res = True
         Else
             res = False
