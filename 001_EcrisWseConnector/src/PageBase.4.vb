@@ -178,10 +178,10 @@ Partial Public Class PageBase
         End If
 
         'details
-        Response.Write("<TD><input type=""button"" name=""btx1"" class=""but"" value=""Detalii"" title=""Detalii despre dosar ...""onclick=""javascript:window.parent.navigate('Executions_Details.aspx?id_execution=" & sql.Da("id_execution") & "');""></TD>")
+        Response.Write("<TD><input type=""button"" name=""btx1"" class=""but"" value=""Detalii"" title=""Detalii despre dosar ...""onclick=""javascript:window.parent.navigate('Executions_Details.aspx?id_execution=" & sql.Da("id_execution") & "');"">")
 
         'update
-        Response.Write("<TD><input type=""button"" name=""btx1"" class=""but"" value=""Detalii"" title=""Detalii despre dosar ...""onclick=""javascript:window.parent.navigate('Executions_CreateSearch.aspx?id_execution=" & sql.Da("id_execution") & "');""></TD>")
+        Response.Write("<input type=""button"" name=""btx1"" class=""but"" value=""Modificare"" title=""Modificare executare ...""onclick=""javascript:window.parent.navigate('Executions_CreateSearch.aspx?id_execution=" & sql.Da("id_execution") & "');""></TD>")
     End Sub
 
 #End Region
