@@ -157,7 +157,7 @@ Partial Public Class PageBase
         Response.Write(sql.Da("tipparteindosar"))
         Dim c = sql.Da("completare_tipcalitateparte")
         If Utilities.HasValue(c) Then
-            Response.Write(" - " & c)
+            Response.Write(" - " & Inloc(c))
         End If
         Response.Write("</a>")
 
@@ -209,7 +209,7 @@ Partial Public Class PageBase
         Response.Write(sql.Da("tipparteindosar"))
         Dim c = sql.Da("completare_tipcalitateparte")
         If Utilities.HasValue(c) Then
-            Response.Write(" - " & c)
+            Response.Write(" - " & Inloc(c))
         End If
         Response.Write("</a>")
 
