@@ -9,7 +9,7 @@ Partial Public Class PageBase
     Public Sub lst_dosar_parte_infractiuni_InitList()
 
         If Len(order_by) > 0 Then
-            order_by = "stabilita_de, data asc" & order_by
+            order_by = "stabilita_de, data asc, " & order_by
         Else
             order_by = "stabilita_de,data asc "
         End If
