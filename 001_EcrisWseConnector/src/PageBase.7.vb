@@ -65,11 +65,11 @@ Partial Public Class PageBase
         If Len(sql.Da("sursa_declaratoare")) > 0 Then
             Response.Write(Me.Inloc(sql.Da("sursa_declaratoare")))
         End If
+        If (Len(sql.Da("sursa_declaratoare")) > 0 And Len(sql.Da("nume_declarator")) > 0) Then
+            Response.Write(" - ")
+        End If
         If Len(sql.Da("nume_declarator")) > 0 Then
             Response.Write(Me.Inloc(sql.Da("nume_declarator")))
-        End If
-        If (Len(sql.Da("sursa_declaratoare")) > 0 And Len(sql.Da("nume_declarator")) > 0) Then
-            Response.Write(Me.Inloc(sql.Da("sursa_declaratoare")))
         End If
         Response.Write("</TD><TD>")
         Response.Write(Date2String(sql.Da("data_declarare")))
@@ -151,7 +151,7 @@ Partial Public Class PageBase
         Response.Write("</TD>")
 
         Response.Write("<TD> ")
-        Response.Write("<a href=""javascript:window.parent.afisare_pagina('dosar_consultari.aspx?id_dosar=" & sql.Da("id_dosar") & "&id=" & sql.Da("id_consultare_dosar") & "');""><b>" & Me.Inloc(sql.Da("nume")) & "<b></a>")
+        Response.Write("<a href=""javascript:window.parent.afisare_pagina('dosar_consultari.aspx?id_dosar=" & sql.Da("id_dosar") & "&id=" & sql.Da("id_consultare_dosar") & "');""><b>" & Me.Inloc(sql.Da("nume")) & "</b></a>")
         Response.Write("</TD>")
 
         Response.Write("<TD width=""10%""> ")
