@@ -41,7 +41,7 @@ Partial Public Class PageBase
         End If
         Response.Write("</td>")
 
-        If IsNull(sql.DA("obiect")) Then
+        If IsNull(sql.DA("obiectdosar")) Then
 
             'obiectul cauzei este text liber
 

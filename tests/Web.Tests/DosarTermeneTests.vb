@@ -123,8 +123,11 @@ Public Class DosarTermeneTests
             b.Get("dosare_nou_intrate.aspx")
             Dim lista As String = Cadru(b, "dosare_nou_intrate")
             Assert.Contains("dosar_detalii.aspx?id_dosar=" & d & "');"">" & numar & "</a>", lista)
-            ' Its general data, opened from the list, return to it once saved.
-            b.Get(Regex.Match(lista, "(dosar_info_generale.aspx\?id_dosar=" & d & "&sursa=dosare_nou_intrate.aspx)'").Groups(1).Value)
+            ' Its object is the type chosen, so the list gives no quick change of it; its general
+            ' data, opened for the list, return to it once saved.
+            Assert.Contains(" - " & CStr(Db.Scalar("SELECT denumire FROM N_TipObiectDosar WHERE id_tipobiectdosar = 6")), lista)
+            Assert.DoesNotContain("dosar_info_generale.aspx?id_dosar=" & d & "&sursa=", lista)
+            b.Get("dosar_info_generale.aspx?id_dosar=" & d & "&sursa=dosare_nou_intrate.aspx")
             Dim liste() As String = {"lstMinoriArestati", Nothing, "lstAltePersAlertabile", Nothing, "lstDepartments", Nothing}
             b.Post("btnDosarModifica", liste)
             Assert.EndsWith("/dosare_nou_intrate.aspx", b.Url)
