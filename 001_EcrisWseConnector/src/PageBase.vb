@@ -338,8 +338,8 @@ Partial Public Class PageBase
     Public Function IsPenalCaseInAppealInCassation(ByVal dosar_id As Long) As Boolean
         sql_dosar = New CSQL(Page)
         Dim idDosarValue As Long
-        ' An id_dosar that is not a number becomes 0 and is sent in the query as 0.
-        Long.TryParse(Convert.ToString(Me.id_dosar), idDosarValue)
+        ' The dosar_id argument is sent in the query as given.
+        idDosarValue = dosar_id
         sql_dosar.OpenX("SELECT id_tipcategoriecaz, id_tipstadiuprocesual FROM v_dosar where id_dosar=" & idDosarValue)
         ' Side effect: overwrites the shared sql_dosar and id_tipcategoriecaz fields of the page.
         Me.id_tipcategoriecaz = sql_dosar.Da("id_tipcategoriecaz")
@@ -355,7 +355,7 @@ Partial Public Class PageBase
     Public Function IsCivilCaseInAppeal(ByVal dosar_id As Long) As Boolean
         sql_dosar = New CSQL(Page)
         Dim idDosarValue As Long
-        Long.TryParse(Convert.ToString(Me.id_dosar), idDosarValue)
+        idDosarValue = dosar_id
         sql_dosar.OpenX("SELECT id_tipcategoriecaz, id_tipstadiuprocesual FROM v_dosar where id_dosar=" & idDosarValue)
         Me.id_tipcategoriecaz = sql_dosar.Da("id_tipcategoriecaz")
         Dim tipStadiuProcesual As Integer = CInt(sql_dosar.Da("id_tipstadiuprocesual"))
@@ -592,6 +592,7 @@ Partial Public Class PageBase
                 Return True
             Catch ex As System.MissingMethodException
                 Response.Write(message)
+                Return True
             End Try
         End If
 
