@@ -52,7 +52,7 @@ Partial Public Class PageBase
                     sSql = operator1 & " " & camp & " " & cond & " '%" & Replace(val, "'", "''") & "%'"
                 Case "="
                     If IsNumeric(val) Then
-                        sSql = operator1 & " " & camp & " " & cond & " " & ConvertToInt(val)
+                        sSql = operator1 & " " & camp & " " & cond & " '" & Replace(val, "'", "''") & "'"
                     Else
                         sSql = operator1 & " " & camp & " " & cond & " '" & Replace(val, "'", "''") & "'"
                     End If
@@ -66,7 +66,7 @@ Partial Public Class PageBase
                     sSql = ""
                 Case "=", ">", "<", ">=", "<=", "<>", "!=", "!<", "!>"
                     If IsNumeric(val) Then
-                        sSql = operator1 & " " & camp & " " & cond & " " & ConvertToInt(val)
+                        sSql = operator1 & " " & camp & " " & cond & " " & CDec(val).ToString(System.Globalization.CultureInfo.InvariantCulture)
                     Else
                         sSql = ""
                     End If
@@ -99,12 +99,12 @@ Partial Public Class PageBase
                         Vect = Split(val, "/")
                         If Vect(0) <> 0 Then sSql = operator1 & " Day(" & camp & ") " & cond & " " & CInt(Vect(0))
                         If Vect(1) <> 0 Then sSql = sSql & " " & operator1 & " Month(" & camp & ") " & cond & " " & CInt(Vect(1))
-                        If Vect(2) <> 0 Then sSql = sSql & " " & operator1 & " Year(" & camp & ") " & cond & " " & CInt(Vect(2))
+                        If UBound(Vect) >= 2 AndAlso Vect(2) <> 0 Then sSql = sSql & " " & operator1 & " Year(" & camp & ") " & cond & " " & CInt(Vect(2))
                     End If
                 Case ">", "<", ">=", "<=", "<>", "!=", "!<", "!>"
                     If InStr(val, "/") <> 0 Then
                         Vect = Split(val, "/")
-                        If Vect(0) <> 0 And Vect(1) <> 0 And Vect(2) <> 0 Then
+                        If UBound(Vect) >= 2 AndAlso (Vect(0) <> 0 And Vect(1) <> 0 And Vect(2) <> 0) Then
                             sSql = operator1 & " " & camp & " " & cond & " convert(datetime, '" & CInt(Vect(0)) & "/" & CInt(Vect(1)) & "/" & CInt(Vect(2)) & "', 103) "
                         End If
                     End If
@@ -139,7 +139,7 @@ Partial Public Class PageBase
     Sub WriteButton(ByVal Caption As String, ByVal Fnc As String)
         Response.Write("<input type=""button"" size=""10"" value=""")
         Response.Write(Caption)
-        Response.Write(">"" class=but onclick=""")
+        Response.Write(""" class=but onclick=""")
         Response.Write(Fnc)
         Response.Write("(this.form);"">")
     End Sub
