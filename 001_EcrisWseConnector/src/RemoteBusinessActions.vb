@@ -599,6 +599,7 @@ Public Class RemoteBusinessActions
                 ' The success status written just above commits together with the dossier, the XML
                 ' copy, the attachment and the parties, so either all of them are kept or none.
                 tran.Commit()
+                tran = Nothing
 
                 ' acknowledgement
                 Dim pTransferID As Integer = Convert.ToInt32(.Tables("ProsecutorToCourt").Rows(0)("idTransfer"))
@@ -721,7 +722,7 @@ Public Class RemoteBusinessActions
         presetParams.Add("numar_national", drSettings("numar_national"))
         presetParams.Add("id_departament", drSettings("id_departament"))
         presetParams.Add("requesterId", drSettings("requesterId"))
-        presetParams.Add("id_dosar_transfer", drSettings("requesterId"))
+        presetParams.Add("id_dosar_transfer", drSettings("id_dosar_transfer"))
         presetParams.Add("sourceId", drSettings("sourceId"))
 
         presetParams.Add("id_tipcategoriecaz", drSettings("id_tipcategoriecaz"))
@@ -749,6 +750,7 @@ Public Class RemoteBusinessActions
         command.Connection = conn
         command.CommandText = query.ToString
         command.Parameters.AddWithValue("@numar_national", numar_national)
+        Try
         conn.Open()
 
         Dim dataReader As SqlClient.SqlDataReader = command.ExecuteReader()
@@ -799,9 +801,11 @@ Public Class RemoteBusinessActions
             dataReader.Close()
             dataReader = Nothing
         End If
+        Finally
         If conn.State = ConnectionState.Open Then
             conn.Close()
         End If
+        End Try
 
 
         Dim ds_Send As DataSet = Nothing
@@ -812,8 +816,9 @@ Public Class RemoteBusinessActions
                 ' MapPath resolves relative to the current request, so this needs
                 ' HttpContext.Current and fails outside a request.
                 Dim configStream As New FileStream(System.Web.HttpContext.Current.Server.MapPath("Config\\configurare.xml"), FileMode.Open, FileAccess.Read)
-                Dim bytes(Convert.ToInt32(configStream.Length)) As Byte
+                Dim bytes(Convert.ToInt32(configStream.Length) - 1) As Byte
                 configStream.Read(bytes, 0, bytes.Length)
+                configStream.Close()
                 ms = New MemoryStream(bytes)
                 ms.Position = 0
 
