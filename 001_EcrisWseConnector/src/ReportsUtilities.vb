@@ -185,6 +185,9 @@ Public Class ReportsUtilities
             total_count = Convert.ToInt32(arParms(3).Value)
             read_count = Convert.ToInt32(arParms(4).Value)   'this always returns the read count value that is equal with the number of records sent to browser/WebGrid
             ErrorCode = Convert.ToInt32(arParms(5).Value)
+            If ErrorCode <> 0 Then
+                Throw New ApplicationException("Stored procedure " & StoredProcedureName & " returned error code " & ErrorCode.ToString())
+            End If
 
             GetRegistryDataSet = registryDataSet
         Else
@@ -213,6 +216,9 @@ Public Class ReportsUtilities
             total_count = Convert.ToInt32(arParms(3).Value)
             read_count = Convert.ToInt32(arParms(4).Value)   'this always returns the read count value that is equal with the number of records sent to browser/WebGrid
             ErrorCode = Convert.ToInt32(arParms(5).Value)
+            If ErrorCode <> 0 Then
+                Throw New ApplicationException("Stored procedure " & StoredProcedureName & " returned error code " & ErrorCode.ToString())
+            End If
 
             GetRegistryDataSet = registryDataSet
         End If
