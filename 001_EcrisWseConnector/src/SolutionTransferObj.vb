@@ -73,7 +73,7 @@ Public Class SolutionTransferObj
   ''' walks the list that FindReceivers builds.
   ''' </summary>
   Public Sub SendNotifications()
-    ReadSourceData()
+    If Not ReadSourceData() Then Return
     FindReceivers()
     SendAllNotifications()
   End Sub
@@ -247,7 +247,9 @@ Public Class SolutionTransferObj
     Try
 
       data_obj = New SolutionTransferObj()
-      data_obj.SetReceivedSolutionNotification(ds)
+      If Not data_obj.SetReceivedSolutionNotification(ds) Then
+        PageBase.Log_Generic_Error("Incoming Solution Notification", "Solution notification was not saved.", -1)
+      End If
 
     Catch ex As Exception
       ' Errors are logged and not rethrown, so the sending side never receives a failure from this
