@@ -773,7 +773,7 @@ Public Class SupervisionRequest
         dt.Columns.Add("TypeOfSanction", GetType(String))
         dt.Columns.Add("TypeOfObligationsAndMeasures", GetType(String))
         dt.Columns.Add("IDCourtThatIssuedTheSanction", GetType(Integer))
-        dt.Columns.Add("document_image", GetType(Image))
+        dt.Columns.Add("document_image", GetType(Byte()))
         dt.Columns.Add("document_name", GetType(String))
 
         Dim reInforDes As String = Nothing
@@ -869,7 +869,7 @@ Public Class SupervisionRequest
             Me.Message = String.Empty
 
             ' build a message to show the notification result in probation into the court admin
-            If Not sql.Da("v_PersonAttended") = Nothing Then
+            If Me.v_PersonAttended.HasValue Then
                 If sql.DaBitAsBoolean("v_PersonAttended") Then
                     Me.Message += GlobalResources.Person_attended_the_probation_office_Date & " " & sql.DaAsDateString("v_DatePersonAttended")
                 Else
