@@ -43,7 +43,7 @@ Public Class Utilities
         Public Const ADDRESS_ID As String = "id_adresa"
     End Class
 
-    Private Shared _emailRegex As Regex = New Regex("((^|;\s?)(\w+(\.|-|\d|\w+)*\@\w(\w|-)*(\.\w+)?(\.[a-z]{2,4})))+$")
+    Private Shared _emailRegex As Regex = New Regex("((^|;\s?)(\w(\.|-|\w)*\@\w(\w|-)*(\.\w+)?(\.[a-z]{2,4})))+$")
     Private Shared _emailSeparator() As Char = {CType(";", Char), CType(" ", Char)}
     Public Shared ReadOnly Property emailRegex() As Regex
         Get
@@ -320,7 +320,7 @@ Public Class Utilities
                     Return False
                 End If
             Catch s As SqlException
-                Return False
+                Throw
             End Try
         End If
     End Function
@@ -337,12 +337,13 @@ Public Class Utilities
     Public Shared Sub WriteToFile(ByVal strPath As String, ByRef buffer() As Byte)
         ' Create a file
         Dim newFile As FileStream = New FileStream(strPath, FileMode.Create)
-
-        ' Write data to the file
-        newFile.Write(buffer, 0, buffer.Length)
-
-        ' Close file
-        newFile.Close()
+        Try
+            ' Write data to the file
+            newFile.Write(buffer, 0, buffer.Length)
+        Finally
+            ' Close file
+            newFile.Close()
+        End Try
     End Sub
 
     Public Shared Function RemoveSeparator(ByVal value As String) As String
@@ -1333,7 +1334,7 @@ Public Class Utilities
                 Try
                     'e.g. Option Explicit ' Main macro file (version 4)
 
-                    _wordMacroVersion = Convert.ToInt32(mainMacroFirstLine.Substring(InStr(mainMacroFirstLine, "version") + 7))
+                    _wordMacroVersion = Convert.ToInt32(mainMacroFirstLine.Substring(InStr(mainMacroFirstLine, "version") + 6).Trim().TrimEnd(")"c))
                 Catch ex As Exception
                     'wrong macro
                     _wordMacroVersion = 1
