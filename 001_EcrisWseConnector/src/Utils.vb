@@ -251,7 +251,7 @@ Public Class CStoredProc
     '						with AddRetVal; returns 1000 when RetVal is 0
     '						after a failed run.
     Public Function GetRetVal()
-        Dim retValParam As Object = Cmd_local.Parameters("RetVal")
+        Dim retValParam As Object = Cmd_local.Parameters("RetVal").Value
 
         ' Daca aparem exc RetVal = 0 pentru a semnala eroare, am facut modificarile astea pe 16.06.8
         If retValParam = 0 AndAlso Eroare = 1 Then
