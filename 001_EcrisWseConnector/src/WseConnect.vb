@@ -26,6 +26,7 @@ Public Class WseConnect
     Public Sub [Call](ByVal param As String)
 
         Dim chnl As TcpChannel = Nothing
+        Dim registered As Boolean = False
         Try
             Dim props As IDictionary = New Hashtable
             ' The channel name includes the request id, so concurrent calls with different ids
@@ -35,6 +36,7 @@ Public Class WseConnect
 
             chnl = New TcpChannel(props, Nothing, Nothing)
             ChannelServices.RegisterChannel(chnl, False)
+            registered = True
 
             Dim obj As IClientObject = CType(Activator.GetObject(GetType(IClientObject), LoadAddress()), IClientObject)
             If obj Is Nothing Then
@@ -49,7 +51,9 @@ Public Class WseConnect
         Finally
             ' This runs after success or failure, so the per-call channel never stays
             ' registered.
-            System.Runtime.Remoting.Channels.ChannelServices.UnregisterChannel(chnl)
+            If registered Then
+                System.Runtime.Remoting.Channels.ChannelServices.UnregisterChannel(chnl)
+            End If
             chnl = Nothing
         End Try
 
