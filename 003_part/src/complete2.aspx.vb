@@ -250,7 +250,7 @@ Partial Public Class complete2
 
 
         ' Adding requires a department from the session, plus the name and hour checked above.
-        If actiune = "adauga" AndAlso eroare_nr = 0 AndAlso id_departament <> 0 AndAlso nume <> "" AndAlso ora <> "" Then
+        If actiune = "adauga" AndAlso eroare_nr = 0 AndAlso ControlVisibility(GetCurrentPageName, "A") AndAlso id_departament <> 0 AndAlso nume <> "" AndAlso ora <> "" Then
             cmd_sql = New CStoredProcSQL(Page)
             cmd_sql.ProcedureName = "Complet_Salveaza"
             ' Add and modify share Complet_Salveaza. The null id_complet is what marks this call
@@ -323,7 +323,7 @@ Partial Public Class complete2
         End If
 
         ' Unlike add, modify also needs an existing id_complet.
-        If actiune = "modifica" AndAlso eroare_nr = 0 AndAlso Utilities.HasValue(id_complet) AndAlso id_departament <> 0 AndAlso nume <> "" AndAlso ora <> "" Then
+        If actiune = "modifica" AndAlso eroare_nr = 0 AndAlso ControlVisibility(GetCurrentPageName, "M") AndAlso Utilities.HasValue(id_complet) AndAlso id_departament <> 0 AndAlso nume <> "" AndAlso ora <> "" Then
             cmd_sql = New CStoredProcSQL(Page)
             cmd_sql.ProcedureName = "Complet_Salveaza"
             cmd_sql.AddInt("id_complet", id_complet)
@@ -386,7 +386,7 @@ Partial Public Class complete2
             cmd_sql = Nothing
         End If
 
-        If actiune = "sterge" AndAlso eroare_nr = 0 Then
+        If actiune = "sterge" AndAlso eroare_nr = 0 AndAlso ControlVisibility(GetCurrentPageName, "S") Then
 
             ' Both an empty id and "0" mean nothing is selected.
             If CStr(id_complet) <> "" And CStr(id_complet) <> "0" Then    'Se executa insert/update/delete
