@@ -60,7 +60,7 @@ Partial Public Class DosarInfoGenerale
         WcMessagePlaceholder1.ClearMessage()
 
         If IsNothing(_dossier) Then
-            WcMessagePlaceholder1.ErrorMessage = Resources.GlobalResources.dosar_info_generale_message_Dossie_does_not_exists & " NrDosar=" & GetParamValue("NrDosar")
+            WcMessagePlaceholder1.ErrorMessage = Resources.GlobalResources.dosar_info_generale_message_Dossie_does_not_exists & " NrDosar=" & Server.HtmlEncode(GetParamValue("NrDosar"))
             Exit Sub
         End If
 
