@@ -578,41 +578,42 @@ Partial Public Class DosarParteStatistica
                             Convert.ToBoolean(Integer.Parse(rblJudecatAltaCauza.SelectedValue))
                         End If
 
-                        'Interpret
-                        If rblInterpret.SelectedIndex >= 0 Then
-                            _parte.Parte_detalii.Interpret = Convert.ToBoolean(Integer.Parse(rblInterpret.SelectedValue))
-                            ' Limba is written only when interpreter is yes and a language other
-                            ' than the first entry is chosen. Answering no leaves the stored Limba
-                            ' untouched.
-                            If rblInterpret.SelectedValue = 1 And ddlLimba.SelectedIndex > 0 Then
-                                _parte.Parte_detalii.Limba = Integer.Parse(ddlLimba.SelectedValue)
-                            End If
-                        End If
-
-                        'Ocupatie
-                        If phOcupatieMandatory.Visible = True Then
-                            ' This branch relies on the placeholder visibility set by Binding on
-                            ' the first request and carried through view state. Binding does not
-                            ' run on postback, so a placeholder's Visible still reflects the first
-                            ' render.
-                            _parte.Parte_detalii.Professions = ddlOcupatieMandatory.SelectedValue
-                        Else
-                            If ddlOcupatieFacultative.SelectedIndex > 0 Then
-                                _parte.Parte_detalii.Professions = ddlOcupatieFacultative.SelectedValue
-                            End If
-                        End If
-
-                        'Studii
-                        If phStudiiMandatory.Visible = True Then
-                            _parte.Parte_detalii.StudiesId = Convert.ToInt32(ddlStudiiMandatory.SelectedValue)
-                        Else
-                            If ddlStudiiFacultative.SelectedIndex > 0 Then
-                                _parte.Parte_detalii.StudiesId = Convert.ToInt32(ddlStudiiFacultative.SelectedValue)
-                            End If
-                        End If
                     End If
                 End If
 
+            End If
+        End If
+
+        'Interpret
+        If rblInterpret.SelectedIndex >= 0 Then
+            _parte.Parte_detalii.Interpret = Convert.ToBoolean(Integer.Parse(rblInterpret.SelectedValue))
+            ' Limba is written only when interpreter is yes and a language other
+            ' than the first entry is chosen. Answering no leaves the stored Limba
+            ' untouched.
+            If rblInterpret.SelectedValue = 1 And ddlLimba.SelectedIndex > 0 Then
+                _parte.Parte_detalii.Limba = Integer.Parse(ddlLimba.SelectedValue)
+            End If
+        End If
+
+        'Ocupatie
+        If phOcupatieMandatory.Visible = True Then
+            ' This branch relies on the placeholder visibility set by Binding on
+            ' the first request and carried through view state. Binding does not
+            ' run on postback, so a placeholder's Visible still reflects the first
+            ' render.
+            _parte.Parte_detalii.Professions = ddlOcupatieMandatory.SelectedValue
+        Else
+            If ddlOcupatieFacultative.SelectedIndex > 0 Then
+                _parte.Parte_detalii.Professions = ddlOcupatieFacultative.SelectedValue
+            End If
+        End If
+
+        'Studii
+        If phStudiiMandatory.Visible = True Then
+            _parte.Parte_detalii.StudiesId = Convert.ToInt32(ddlStudiiMandatory.SelectedValue)
+        Else
+            If ddlStudiiFacultative.SelectedIndex > 0 Then
+                _parte.Parte_detalii.StudiesId = Convert.ToInt32(ddlStudiiFacultative.SelectedValue)
             End If
         End If
 
@@ -626,7 +627,7 @@ Partial Public Class DosarParteStatistica
         'Cetatenie
         Dim indices As Integer() = lbCetatenie.GetSelectedIndices
         If indices.Length > 0 Then
-            _parte.Parte_Cetatenie.Clear()
+            If Not _parte.Parte_Cetatenie Is Nothing Then _parte.Parte_Cetatenie.Clear()
             ' The old list is cleared and then replaced by a new one sized to the selection. This
             ' only happens when at least one citizenship is selected. With nothing selected, the
             ' stored citizenships stay as they were.
