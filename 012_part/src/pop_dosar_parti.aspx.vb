@@ -122,6 +122,7 @@ Partial Public Class pop_dosar_parti
                     End If
                 End If
                 e.Row.Cells(CourtsGridView1.Columns.Count - 2).Controls.Add(New HtmlGenericControl("br"))
+            Next
 
                 ' IsStatistical must be among the grid's DataKeyNames, and its text must parse as
                 ' True or False.
@@ -141,7 +142,6 @@ Partial Public Class pop_dosar_parti
                         imgstatistics.Alt = "Statistica neinchisa"
                     End If
                 End If
-            Next
         End If
 
     End Sub
