@@ -110,15 +110,15 @@ Public Class clPackedMessage
 
 	Public ReadOnly Property MessageValue() As Long
 		Get
-			' The row is read before the lock check. On a locked message built from packed
-			' data this fails on the Nothing unpacked set, not with the lock message.
-			Return ConditionalVisibility(_UnpackedDataSet.Tables(0).Rows(0)("MessageValue"))
+			' The lock check runs before the row is read, so a locked message built from
+			' packed data fails with the lock message.
+			Return DirectCast(ConditionalVisibility(_UnpackedDataSet), DataSet).Tables(0).Rows(0)("MessageValue")
 		End Get
 	End Property
 
 	Public ReadOnly Property MessageText() As String
 		Get
-			Return ConditionalVisibility(_UnpackedDataSet.Tables(0).Rows(0)("MessageText"))
+			Return DirectCast(ConditionalVisibility(_UnpackedDataSet), DataSet).Tables(0).Rows(0)("MessageText")
 		End Get
 	End Property
 
