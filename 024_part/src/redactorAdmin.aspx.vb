@@ -190,6 +190,7 @@ Public Class AdminRedactor
             ' The row index comes from the CommandArgument set in RowCreated. A non-integer
             ' argument, or an index outside the current page's rows, throws, and the handler
             ' returns with the form untouched.
+            If e.CommandName = "Page" Then Return
             gvRow = CourtsGridView1.Rows(Integer.Parse(e.CommandArgument.ToString()))
         Catch exc As Exception
             Return
@@ -271,6 +272,8 @@ Public Class AdminRedactor
     '''                        Show all - Enabled
     ''' </remarks>
     Protected Sub CourtsGridView1_PageIndexChanging(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewPageEventArgs)
+        If ViewState("FilterString") IsNot Nothing Then FilterString = CStr(ViewState("FilterString"))
+        If ViewState("NameFilter") IsNot Nothing Then NameFilter = CStr(ViewState("NameFilter"))
         GridDatabind()
     End Sub
 
@@ -380,7 +383,8 @@ Public Class AdminRedactor
         s &= "inner join v_Departament on v_L_Redactors.DepartmentID = v_Departament.id_departament "
 
         ' FilterString is a field that starts empty on every request. Only btnCauta_Click fills it
-        ' before binding; the other callers list every drafter.
+        ' before binding, and paging restores the filter of the last bind; the other callers list
+        ' every drafter.
         If Not FilterString.Equals(String.Empty) Then s &= "WHERE " & FilterString
         Dim ds As New DataSet
         Dim stringSourcesArray As String()
@@ -457,7 +461,7 @@ Public Class AdminRedactor
             ' The ID gets a trailing period only in the HTML, Word and Excel report; the XML keeps
             ' the plain number.
             HtmlReportPresentation &= "<td>" & CInt(dr("ID")).ToString() & ".</td>"
-            HtmlReportPresentation &= "<td>" & CStr(dr("Name")) & "</td>"
+            HtmlReportPresentation &= "<td>" & Server.HtmlEncode(CStr(dr("Name"))) & "</td>"
             HtmlReportPresentation &= "<td>" & currentTipStadiuProc.Replace("<br />", " / ") & "</td>"
             HtmlReportPresentation &= "<td>" & currentTipDocument.Replace("<br />", " / ") & "</td>"
             HtmlReportPresentation &= "<td>" & CStr(dr("Departament")) & "</td>"
@@ -475,6 +479,8 @@ Public Class AdminRedactor
         ' with the page and grow with every row.
         Me.ViewState("HtmlReportPresentation") = HtmlReportPresentation
         Me.ViewState("XmlReportPresentation") = dsReportPresentation
+        Me.ViewState("FilterString") = FilterString
+        Me.ViewState("NameFilter") = NameFilter
 
         ' The grid is bound to the query rows, not to myDataTable. RowCommand reads DepartmentID
         ' and TheCounter from the grid rows, and those columns are not in the report table.
@@ -1079,8 +1085,11 @@ Public Class AdminRedactor
         End If
 
         ' The link rows are removed first, so no rows in these three link views point to the
-        ' drafter when the stored procedure deletes it. If that call then fails, the links are
-        ' already gone.
+        ' drafter when the stored procedure deletes it. If that call then fails, the links read
+        ' here are inserted again.
+        Dim dsMatters As DataSet = GetRedactorsMatters(RedactorID)
+        Dim dsDocumentTypes As DataSet = GetRedactorsDocumentTypes(RedactorID)
+        Dim dsStadiuProc As DataSet = GetRedactorsStadiuProcesual(RedactorID)
         DeleteDocumentTypes(RedactorID)
         DeleteMatters(RedactorID)
         DeleteStadiuProcesual(RedactorID)
@@ -1102,7 +1111,12 @@ Public Class AdminRedactor
             SqlHelper.ExecuteNonQuery(ConnectionString, CommandType.StoredProcedure, "L_Redactors_AdaugaModificaSterge", param)
             existsErrors = Convert.ToInt32(param(0).Value())
         Catch ex As Exception
-            existsErrors = Convert.ToInt32(param(0).Value)
+            If TypeOf ex Is SqlClient.SqlException Then
+                existsErrors = CType(ex, SqlClient.SqlException).Number
+            Else
+                existsErrors = Convert.ToInt32(param(0).Value)
+            End If
+            RestoreLinks(RedactorID, dsMatters, dsDocumentTypes, dsStadiuProc)
             ' 547 is SQL Server's constraint-conflict error number. It gets the same message as
             ' the document count check, because rows that still reference the drafter block the
             ' delete.
@@ -1113,6 +1127,7 @@ Public Class AdminRedactor
             End If
             Exit Sub
         End Try
+        If existsErrors = -1 OrElse existsErrors > 0 Then RestoreLinks(RedactorID, dsMatters, dsDocumentTypes, dsStadiuProc)
         If existsErrors = -1 Then
             ' Input parameters are not correct
             Me.WcMessagePlaceholder1.ErrorMessage = Resources.GlobalResources.Input_parameters_are_not_correct
@@ -1125,6 +1140,31 @@ Public Class AdminRedactor
         End If
         ClearForm()
         GridDatabind()
+    End Sub
+
+    ''' <summary>
+    ''' Inserts again the link rows read before a delete that did not complete.
+    ''' </summary>
+    Private Sub RestoreLinks(ByVal redactorID As Integer, ByVal dsMatters As DataSet, ByVal dsDocumentTypes As DataSet, ByVal dsStadiuProc As DataSet)
+        For Each dr As DataRow In dsMatters.Tables(0).Rows
+            InsertLink("SaveRedactorsJuridicalMatter", "@id_tipcategoriecaz", redactorID, CInt(dr("id_tipcategoriecaz")))
+        Next
+        For Each dr As DataRow In dsDocumentTypes.Tables(0).Rows
+            InsertLink("SaveRedactorXSolutionDocument", "@TipDocumentID", redactorID, CInt(dr("TipDocumentID")))
+        Next
+        For Each dr As DataRow In dsStadiuProc.Tables(0).Rows
+            InsertLink("SaveRedactorXStadiuProcesual", "@TipStadiuProcesualID", redactorID, CInt(dr("TipStadiuProcesualID")))
+        Next
+    End Sub
+
+    Private Sub InsertLink(ByVal procName As String, ByVal linkParam As String, ByVal redactorID As Integer, ByVal linkID As Integer)
+        Dim param2() As SqlClient.SqlParameter = New SqlClient.SqlParameter(2) { _
+            New SqlClient.SqlParameter("@RedactorID", SqlDbType.Int), _
+            New SqlClient.SqlParameter(linkParam, SqlDbType.Int), _
+            New SqlClient.SqlParameter("@iErrorCode", SqlDbType.Int, 4, ParameterDirection.Output, False, 0, 0, String.Empty, DataRowVersion.Default, 0)}
+        param2(0).Value = redactorID
+        param2(1).Value = linkID
+        SqlHelper.ExecuteNonQuery(ConnectionString, CommandType.StoredProcedure, procName, param2)
     End Sub
 
     ''' <summary>
@@ -1268,6 +1308,7 @@ Public Class AdminRedactor
             ' their old ones.
             _DepartmentID = Integer.Parse(WcComboDepartment.combo.SelectedValue)
             _activ = chkActiv.Checked
+            If Not Integer.TryParse(Strings.Trim(txtCounter.Text), _TheCounter) Then _TheCounter = 1
 
         Catch exc As Exception
             Return ":parse error:"
@@ -1311,6 +1352,12 @@ Public Class AdminRedactor
         Next
 
         WcComboDepartment.combo.SelectedValue = 0
+        txtCounter.Text = String.Empty
+
+        Dim k As Integer
+        For k = 0 To lstTipDocument.Items.Count - 1
+            lstTipDocument.Items(k).Selected = False
+        Next
 
         chkActiv.Checked = True
     End Sub
