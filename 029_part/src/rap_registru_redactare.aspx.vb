@@ -163,7 +163,7 @@ Partial Public Class rap_registru_redactare
             DataSet1.Namespace = "EcrisRegistry"
 
 
-            lblNumberOfPages.Text = CStr(total_count \ PAGE_SIZE + 1)
+            lblNumberOfPages.Text = CStr((total_count - 1) \ PAGE_SIZE + 1)
             LIST_COUNTER = CInt((current_page - 1) * PAGE_SIZE)
 
             Repeater1.DataSource = DataSet1
@@ -672,7 +672,7 @@ Partial Public Class rap_registru_redactare
 
             If iRetCode = -1 Then
                 WcMessagePlaceholder1.ErrorMessage = "Numar: " & iNumber & _
-                    "<br />Redactor: " & Server.HtmlDecode(current_row.Cells(8).Text) & _
+                    "<br />Redactor: " & current_row.Cells(8).Text & _
                     "<br />An: " & iYear.ToString & "<br />e folosit deja."
                 Return
             ElseIf iRetCode > 0 Then
