@@ -631,7 +631,7 @@ Public Class dosar_comunicarep_creare
             ' Value 2 when the party is in the institution's own locality and county, or when both
             ' sides contain "bucure". Otherwise value 1.
             If (Session("localitate_institutie").ToString.ToLower = data("localitate").ToString.ToLower And Session("judet_institutie").ToString.ToLower = data("judet").ToString.ToLower) Or _
-            ((Session("judet_institutie").ToString.ToLower.IndexOf("bucure") >= 0 Or Session("localitate_institutie").ToString.ToLower.IndexOf("bucure") > 0) And _
+            ((Session("judet_institutie").ToString.ToLower.IndexOf("bucure") >= 0 Or Session("localitate_institutie").ToString.ToLower.IndexOf("bucure") >= 0) And _
             (data("localitate").ToString.ToLower.IndexOf("bucure") >= 0 Or data("judet").ToString.ToLower.IndexOf("bucure") >= 0)) Then
 
                 DirectCast(e.Item.FindControl("selLocatiePrezentare"), DropDownList).SelectedValue = 2
