@@ -234,7 +234,7 @@ Public Class AdminSetariAvansateAplicatie
 
 
                 rs.ProcedureName = "Master_Config_Modifica"
-                rs.AddVarChar("nume_parametru", InlocSQL(nume_parametru), 100)
+                rs.AddVarChar("nume_parametru", nume_parametru, 100)
 
 
                 Select Case CStr(tip)
@@ -300,7 +300,7 @@ Public Class AdminSetariAvansateAplicatie
                 rs = New CStoredProcSQL(Page)
 
                 rs.ProcedureName = "Master_Config_Sterge"
-                rs.AddVarChar("nume_parametru", InlocSQL(nume_parametru), 100)
+                rs.AddVarChar("nume_parametru", nume_parametru, 100)
                 rs.Run()
 
                 If rs.Param("RetVal") <> 0 Then
