@@ -121,7 +121,7 @@ Public Class rap_registru_informativ
             dsReport.EnforceConstraints = True
             dsReport.Namespace = "EcrisRegistry"
 
-            lblNumberOfPages.Text = CStr(total_count \ PAGE_SIZE + 1)
+            lblNumberOfPages.Text = CStr((total_count - 1) \ PAGE_SIZE + 1)
 
             LIST_COUNTER = (current_page - 1) * PAGE_SIZE
 
@@ -209,6 +209,7 @@ Public Class rap_registru_informativ
             Dim totalPahgeCount As Integer = 0
 
             tempDs = ReportsUtilities.GetRegistryDataSet(ConnectionString, RapPar_STORED_PROCEDURE, filterString, current_page, PAGE_SIZE, total_count, totalPahgeCount)
+            dsReport = tempDs
 
             tempDs.EnforceConstraints = True
             tempDs.Namespace = "EcrisRegistry"
