@@ -67,7 +67,7 @@ Partial Public Class DosarSedinta
                    "WHERE id_sedinta = " & idSedinta & " AND id_dosar = " & id_dosar)
         If sql.EOF Then
             Me.WcMessagePlaceholder1.ErrorMessage = "Pentru acest dosar şi pentru această şedinţă de judecată nu există o înregistrare în tabela SED_X_DOS."
-            Response.End()
+            Exit Sub
         Else
             If sql.Da("id_procuror") IsNot System.DBNull.Value Then
                 id_procuror = sql.Da("id_procuror")

@@ -259,6 +259,8 @@ Public Class HearingsTests
             Assert.Contains("Alocarea procurorului efectuată cu succes.", b.Html)
             Assert.Equal(prosecutor, Db.Scalar("SELECT id_procuror FROM Sedinta_Dosar WHERE id_sedinta = " & s).ToString())
             Assert.Contains("<option selected=""selected"" value=""" & prosecutor & """>", b.Get("dosar_sedinta.aspx?id_dosar=" & d & "&id_sedinta=" & s))
+            ' A hearing the dossier is not judged in is said so.
+            Assert.Contains("Pentru acest dosar şi pentru această şedinţă de judecată nu există o înregistrare", b.Get("dosar_sedinta.aspx?id_dosar=" & d & "&id_sedinta=0"))
         Finally
             Db.Exec("DELETE FROM Sedinta_Dosar_Document WHERE id_dosar = " & d & " DELETE FROM Prezenta WHERE id_dosar = " & d & " DELETE FROM Participant WHERE id_dosar = " & d &
                     " DELETE FROM Parte WHERE id_dosar = " & d & " DELETE FROM Sedinta_Dosar_Componenta WHERE id_dosar = " & d)
