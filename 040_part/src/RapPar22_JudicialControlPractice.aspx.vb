@@ -106,7 +106,7 @@ Public Class RapPar22_JudicialControlPractice
         dataSource.EnforceConstraints = True
         dataSource.Namespace = "EcrisRegistry"
 
-        Me.lblNumberOfPages.Text = (Me.total_count \ Me.PAGE_SIZE) + 1
+        Me.lblNumberOfPages.Text = Math.Max(1, CInt((Me.total_count + Me.PAGE_SIZE - 1) \ Me.PAGE_SIZE))
         Me.LIST_COUNTER = CInt((Me.current_page - 1) * Me.PAGE_SIZE)
 
         Me.Repeater1.DataSource = dataSource
@@ -118,7 +118,7 @@ Public Class RapPar22_JudicialControlPractice
 
         Me.FillComboboxWithPages(CInt((Me.total_count \ Me.PAGE_SIZE) + 1), CInt(Me.total_count Mod Me.PAGE_SIZE))
 
-        Me.hiddenReportStamp.Value = Left(Math.Abs(Date.Now.GetHashCode()).ToString(), 5)
+        Me.hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
     End Sub
 
 #Region "Repeater - Itemize data"
@@ -233,6 +233,9 @@ Public Class RapPar22_JudicialControlPractice
 
         Dim fileName As String = String.Empty
 
+        If Not System.Text.RegularExpressions.Regex.IsMatch(Me.hiddenReportStamp.Value, "\A[0-9]+\z") Then
+            Me.hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+        End If
         fileName = "r" + Me.hiddenReportStamp.Value + "RapPar22_JudicialControlPractice_(" + Me.comboPages.SelectedItem.Text.Trim() + ").doc"
         ReportsUtilities.PutStringToFile(html_body, Me.ReportsFolder + "\" + fileName)
 
