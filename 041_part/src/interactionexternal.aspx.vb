@@ -69,6 +69,7 @@ Public Class InteractionExternal
     Private Sub GridDatabind()
         Dim _dateOfPublish, _dateOfProof As Date
         Dim _objectNumarPublicare, _objectNumarDovada As Object
+        Dim _nr As Integer
         Dim _ds As DataSet
         Dim sp_params As SqlParameter()
         Dim selectParams As New ArrayList
@@ -90,13 +91,17 @@ Public Class InteractionExternal
 
         _objectNumarPublicare = Me.tbxNrPublicare.Text
         ' Empty text means no filter; otherwise the text is sent as an Int parameter, so text that
-        ' is not an integer fails when the command runs.
+        ' is not an integer is sent as NULL and matches no row.
         If Not String.IsNullOrEmpty(_objectNumarPublicare) Then
             ' Each optional clause starts with "and" and ends with a space because the where
             ' clause already holds the case condition.
             strSql &= "and NumarPublicare=@numar_publicare "
             sp = New SqlParameter("@numar_publicare", SqlDbType.Int)
-            sp.Value = _objectNumarPublicare
+            If Integer.TryParse(CStr(_objectNumarPublicare), _nr) Then
+                sp.Value = _nr
+            Else
+                sp.Value = DBNull.Value
+            End If
             selectParams.Add(sp)
         End If
 
@@ -113,7 +118,11 @@ Public Class InteractionExternal
         If Not String.IsNullOrEmpty(_objectNumarDovada) Then
             strSql += "and NumarDovada=@numar_dovada "
             sp = New SqlParameter("@numar_dovada", SqlDbType.Int)
-            sp.Value = _objectNumarDovada
+            If Integer.TryParse(CStr(_objectNumarDovada), _nr) Then
+                sp.Value = _nr
+            Else
+                sp.Value = DBNull.Value
+            End If
             selectParams.Add(sp)
         End If
 
