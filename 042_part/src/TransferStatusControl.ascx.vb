@@ -95,13 +95,13 @@ Partial Class _controls_Executions_TransferStatusControl
         If (Not DateSent = Nothing Or DateConfirmationReceived.HasValue) Then
 
             Dim msgSent As String = ""
-            If DateSent <> Nothing Then msgSent = Resources.GlobalResources.Date_Initiated & DateSent.ToString("dd/MM/yyyy hh:mm")
+            If DateSent <> Nothing Then msgSent = Resources.GlobalResources.Date_Initiated & DateSent.ToString("dd/MM/yyyy HH:mm")
 
             If DateConfirmationReceived.HasValue Then
                 ' The line break is added only when a sent date came first, so a confirmation date
                 ' alone does not start with a blank line.
                 msgSent &= IIf(msgSent.Length > 0, "<br/>", "")
-                msgSent &= Resources.GlobalResources.Date_Confirmation & DateConfirmationReceived.Value.ToString("dd/MM/yyyy hh:mm")
+                msgSent &= Resources.GlobalResources.Date_Confirmation & DateConfirmationReceived.Value.ToString("dd/MM/yyyy HH:mm")
             End If
 
 
