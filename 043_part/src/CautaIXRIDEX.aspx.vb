@@ -65,10 +65,10 @@ Partial Class CautaIXRIDEX
     End Sub
 
     Protected Function EncodeMyVal(ByVal val As String) As String
-        ' Quotes and ampersands become JavaScript hex escapes before HTML encoding, so a value
-        ' such as O'Neil arrives as O\x27Neil and cannot close the quoted SelectPJ argument or
-        ' turn into an HTML entity.
-        Return HttpUtility.HtmlEncode(val.Replace("'", "\x27").Replace("""", "\x22").Replace("&", "\x26"))
+        ' Backslashes, quotes and ampersands become JavaScript hex escapes; HTML encoding is left to
+        ' the attribute renderer, so a value such as O'Neil arrives as O\x27Neil and cannot close
+        ' the quoted SelectPJ argument or turn into an HTML entity.
+        Return val.Replace("\", "\x5C").Replace("'", "\x27").Replace("""", "\x22").Replace("&", "\x26")
     End Function
 
     Protected Sub gvResult_RowDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewRowEventArgs)
