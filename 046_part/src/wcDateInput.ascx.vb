@@ -169,9 +169,12 @@ Partial Class _controls_wcDateInput
 
     Public Property ValueStr() As String Implements IwcDateInput.ValueStr
         Get
-            ' Uses the current culture's short date pattern, while the setter accepts only
-            ' dd/MM/yyyy or dd.MM.yyyy.
-            Return Me.dDate.ToShortDateString
+            ' Uses dd/MM/yyyy with the invariant culture, which the setter accepts. An unset
+            ' date gives an empty string.
+            If (Me.dDate = Nothing) Then
+                Return String.Empty
+            End If
+            Return Me.dDate.ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture)
         End Get
         Set(ByVal value As String)
             Me.sDate = value
