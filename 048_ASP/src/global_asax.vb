@@ -78,7 +78,7 @@ Public Class global_asax
         Dim conn As ADODB.Connection
         conn = CType(Session("conexiune"), ADODB.Connection)
         ' State 0 means closed; only an open connection is closed.
-        If conn.State <> 0 Then
+        If conn IsNot Nothing AndAlso conn.State <> 0 Then
             conn.Close()
         End If
         conn = Nothing
