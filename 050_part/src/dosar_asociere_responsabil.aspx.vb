@@ -229,7 +229,7 @@ Partial Public Class dosar_asociere_responsabil
             ' A numeric entry matches the short file number. Anything else is matched against
             ' numar_national with quotes doubled. No wildcards are added, so the match is exact
             ' unless the user types them.
-            If IsNumeric(numar_unic) Then
+            If Not CStr(numar_unic) Like "*[!0-9]*" Then
                 Filtru = Filtru & " AND numar = " & numar_unic
             Else
                 Filtru = Filtru & " AND numar_national LIKE '" & Replace(numar_unic, "'", "''") & "'"
@@ -270,12 +270,12 @@ Partial Public Class dosar_asociere_responsabil
         If Len(data_dosar_start_ziua) > 0 OrElse Len(data_dosar_start_luna) > 0 OrElse Len(data_dosar_start_anul) > 0 Then
             If VerifyDate(data_dosar_start_ziua, data_dosar_start_luna, data_dosar_start_anul) Then
                 data_start = New DateTime(data_dosar_start_anul, data_dosar_start_luna, data_dosar_start_ziua)
+                ' Style 103 reads the string as dd/mm/yyyy, which matches the Day/Month/Year order
+                ' built here.
+                Filtru = Filtru & " AND data >= Convert(datetime, '" & data_start.Day & "/" & data_start.Month & "/" & data_start.Year & "', 103)"
             Else
                 mpMessage.ErrorMessage = "Data dosarului este incorectă."
             End If
-            ' Style 103 reads the string as dd/mm/yyyy, which matches the Day/Month/Year order
-            ' built here.
-            Filtru = Filtru & " AND data >= Convert(datetime, '" & data_start.Day & "/" & data_start.Month & "/" & data_start.Year & "', 103)"
         End If
 
         If Len(data_dosar_end_ziua) > 0 OrElse Len(data_dosar_end_luna) > 0 OrElse Len(data_dosar_end_anul) > 0 Then
@@ -284,11 +284,11 @@ Partial Public Class dosar_asociere_responsabil
                 ' The end date is made exclusive by moving it one day on: an end of day 15 gives
                 ' "data < day 16", so files from any time on day 15 are included.
                 data_end = data_end.AddDays(1)
+
+                Filtru = Filtru & " AND data < Convert(datetime, '" & data_end.Day & "/" & data_end.Month & "/" & data_end.Year & "', 103)"
             Else
                 mpMessage.ErrorMessage = "Data dosarului este incorectă."
             End If
-
-            Filtru = Filtru & " AND data < Convert(datetime, '" & data_end.Day & "/" & data_end.Month & "/" & data_end.Year & "', 103)"
         End If
 
         sql = sql & Filtru
