@@ -54,9 +54,8 @@ Partial Public Class rap_institutie
         Dim nume_fisier_template As String = String.Empty
 
         Dim nume_pagina As String = "rap_institutie"
-        ' Last five characters of the current time's hash, padded to at least five digits; e.g.
-        ' hash 1234567 gives "34567" and hash 42 gives "00042".
-        Dim nr_fisier_raport As String = Right(Now.GetHashCode.ToString("00000"), 5)
+        ' A random number from a new GUID, so each generated report gets its own file name.
+        Dim nr_fisier_raport As String = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
 
         Dim destinationFolder As String = appPath & "\Templates\Reports"
         ' Must match destinationFolder so the link points at the file written below.
