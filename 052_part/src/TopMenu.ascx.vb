@@ -21,6 +21,7 @@ Partial Class _controls_TopMenu
     Private _currentPage As String
     Private _subMenu() As String
     Private _subMenuStr As String
+    Private _permissionCheckFailed As Boolean = False
 
     Private _siteMapProviderName As String = "MainSiteMap"
     Private smProvider As SiteMapProvider
@@ -191,10 +192,11 @@ Partial Class _controls_TopMenu
                 End If
             Next
 
-            ' The cache is written only when the user or department changed. PrepareMenu fills
-            ' _subMenuStr under the same condition. If no page was allowed, Nothing is stored, so
-            ' later requests skip the cache and check rights again.
-            If Not IsSameUser() Or Not IsSameDepartment() Then
+            ' The cache is written only when the user or department changed and every permission
+            ' lookup completed. PrepareMenu fills _subMenuStr when the user or department changed.
+            ' If no page was allowed, Nothing is stored, so later requests skip the cache and
+            ' check rights again.
+            If (Not IsSameUser() Or Not IsSameDepartment()) And Not _permissionCheckFailed Then
                 Session(TOP_MENU) = _subMenuStr
                 Session(TM_USER_ID) = Session("id_user")
                 Session(TM_DEPARTMENT_ID) = Convert.ToInt32(Session("id_departament")).ToString
@@ -304,6 +306,8 @@ Partial Class _controls_TopMenu
                 ' If an exception is thrown, canView stays False and the page is hidden.
                 canView = Convert.ToBoolean(permission("UserIsAuthorised") And CheckViewRightsExtra(tempPage))
             Catch ex As Exception
+                _permissionCheckFailed = True
+                System.Diagnostics.Trace.TraceError(ex.ToString())
             End Try
         End If
 
