@@ -227,7 +227,7 @@ Partial Public Class _controls_Executions_DossierObjectFrameworkContainer
     End Function
 
     Public Function ObjectIsSelected()
-        Return Not String.IsNullOrEmpty(Me.ExecutionParentObject_ID)
+        Return Me.ExecutionParentObject_ID > 0
     End Function
 
 #Region "Validation"
