@@ -278,12 +278,12 @@ Partial Public Class Executions_Details
 
         ' The configured ID is copied into this field so it is sent with the page along with the
         ' way-of-execution list.
-        id_Suspendarea_executarii_pedepsei_sub_supraveghere.Value = _masterConfigController.GetParameters("id_Suspendarea_executarii_pedepsei_sub_supraveghere").Valoare_int
+        id_Suspendarea_executarii_pedepsei_sub_supraveghere.Value = _masterConfigController.GetParameters("id_Suspendarea_executarii_pedepsei_sub_supraveghere").Valoare_int.ToString()
 
         ' Supervision authority and obligations are loaded only when the way of execution is the
         ' configured supervised suspension. The > 0 check stops a configured value of 0 from
         ' matching an unselected list.
-        If id_Suspendarea_executarii_pedepsei_sub_supraveghere.Value > 0 AndAlso uxConvictionMainPunish_WayOfExecutionList.SelectedValue = id_Suspendarea_executarii_pedepsei_sub_supraveghere.Value Then
+        If Not String.IsNullOrEmpty(id_Suspendarea_executarii_pedepsei_sub_supraveghere.Value) AndAlso id_Suspendarea_executarii_pedepsei_sub_supraveghere.Value > 0 AndAlso uxConvictionMainPunish_WayOfExecutionList.SelectedValue = id_Suspendarea_executarii_pedepsei_sub_supraveghere.Value Then
             uxConvictionMainPunish_SupervisionAuthorityList.SelectedValue = exec.PunishmentMainDetails.SupervisionAuthority_ID.GetValueOrDefault()
             uxConvictionMainPunish_ObligationsList.SelectedValues = exec.PunishmentMainDetails.Obligations_IDs
         End If
