@@ -342,6 +342,8 @@ Partial Class Executions_Details
                             WriteErrorMessage(GlobalResources.Error_While_calculating_alesrts)
                         End Try
                     Else
+                        tr.Rollback()
+                        dc.Close()
                         WriteErrorMessage(Resources.GlobalResources.The_execution_is_not_saved)
 
                     End If
