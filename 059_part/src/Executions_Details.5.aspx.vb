@@ -250,8 +250,12 @@ L_failure:
             For Each index As Integer In indexesNew
                 Dim transfer As New ExecutionTransfer
                 ' Every checked value must match an id in DestinationInstitutionsList. If none
-                ' matches, this returns Nothing and the next line fails.
+                ' matches, this returns Nothing and that institution is skipped with an error.
                 Dim inst As InstitutionDossierInfo = GetInstitutionDossierInfoByID(index)
+                If inst Is Nothing Then
+                    WriteErrorMessage("Institution does not exist!")
+                    Continue For
+                End If
                 transfer.dest_dossier_national_number = inst.Dossier_National_Number
                 transfer.dest_institution_id = inst.Institution_ID
                 transfer.dest_institution_name = inst.Institution_name
