@@ -43,9 +43,11 @@ Partial Public Class Executions_Details
         If Utilities.GetValueAsLong(id_Suspendarea_executarii_pedepsei_sub_supraveghere.Value) > 0 Then
             If uxConvictionMainPunish_WayOfExecutionList.SelectedValue = id_Suspendarea_executarii_pedepsei_sub_supraveghere.Value Then
                 Supervision_Authority_Region.Style.Add("display", "block")
+                Obligations_Region.Style.Add("display", "block")
 
             Else
                 Supervision_Authority_Region.Style.Add("display", "none")
+                Obligations_Region.Style.Add("display", "none")
             End If
         End If
 
