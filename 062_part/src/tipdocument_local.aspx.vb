@@ -246,14 +246,14 @@ Partial Class AdminTipdocumentLocal
                 If fuFile.PostedFile.InputStream IsNot Nothing Then
                     Dim finfo As New IO.FileInfo(fuFile.PostedFile.FileName)
 
-                    If finfo.Extension <> ".doc" Then
+                    If finfo.Extension.ToLowerInvariant() <> ".doc" Then
                         Throw New Exception("File is not a word document")
                     End If
                     If IO.File.Exists(TemplatePath & finfo.Name) Then
                         Throw New Exception("File allready exists")
                     End If
                     fuFile.PostedFile.SaveAs(TemplatePath & finfo.Name)
-                    If finfo.Extension = ".doc" Then
+                    If finfo.Extension.ToLowerInvariant() = ".doc" Then
                         RemoveWordToolbar(TemplatePath & finfo.Name)
                     End If
                     Return "Templates\Local\" & finfo.Name
