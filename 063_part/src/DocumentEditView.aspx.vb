@@ -176,8 +176,10 @@ Partial Public Class DocumentEditView
                 RS = New CSQL_sql(Me.Page)
                 RS.Open("SELECT cale_fisier FROM v_Document INNER JOIN v_N_TipDocument ON v_Document.id_tipdocument = v_N_TipDocument.id WHERE v_Document.id_document = " & CLng(id_document))
 
-                If Not RS.EOF Then
+                If Not RS.EOF AndAlso RS.Da("cale_fisier") & "" <> "" Then
                     cale_fisier_template = RS.Da("cale_fisier")
+                Else
+                    Throw New IO.IOException("Tipul documentului nu a fost gasit.")
                 End If
 
                 File.Copy(rootpath & cale_fisier_template, filepath, True)
@@ -220,6 +222,9 @@ Partial Public Class DocumentEditView
             End Using
         Catch ex As Exception
             logger.ErrorFormat("WORD Creation & Download failed, id_document[{0}]: {1}.", id_document, ex)
+            Response.Clear()
+            Response.ClearHeaders()
+            Response.StatusCode = 500
         Finally
             Try
                 If IO.File.Exists(filepath) Then
