@@ -352,6 +352,8 @@ Public Class DosarStatisticalExecutions
 
         If uxAttributesTreeView.Nodes.Count = 0 Then
             uxFeedBackForAttributesCountLabel.Text = "Obiectul nu are atribute specificate"
+        Else
+            uxFeedBackForAttributesCountLabel.Text = String.Empty
         End If
     End Sub
 
@@ -620,6 +622,7 @@ Public Class DosarStatisticalExecutions
             Try
                 transaction.Commit()
             Catch 'commit nu a reusit
+                Throw
             End Try
             conn.Close()
         Catch ex As Exception
@@ -629,6 +632,7 @@ Public Class DosarStatisticalExecutions
                 conn.Close()
             Catch _ex As Exception
             End Try
+            Throw
         End Try
     End Sub
 
