@@ -48,7 +48,7 @@ Public Class rap_opis_alfabetic
     Private current_page As Integer = 0
     Private PAGE_SIZE = 1000
 
-    Protected litere() As String = {"A", "Ă", "Â", "B", "C", "D", "E", "F", "G", "H", "I", "Î", "J", "K", "H", "I", "J", "K", "L", "M", "N", "O", "P", "Q", "R", "S", "Ş", "T", "Ţ", "U", "V", "W", "X", "Y", "Z", "Toate", ""}
+    Protected litere() As String = {"A", "Ă", "Â", "B", "C", "D", "E", "F", "G", "H", "I", "Î", "J", "K", "L", "M", "N", "O", "P", "Q", "R", "S", "Ş", "T", "Ţ", "U", "V", "W", "X", "Y", "Z", "Toate", ""}
 
     Private linkLetter(UBound(litere)) As LinkButton
     Private MAXELETTERS As Integer = UBound(litere)
@@ -119,7 +119,7 @@ Public Class rap_opis_alfabetic
         ds.EnforceConstraints = True
         ds.Namespace = "EcrisRegistry"
 
-        lblNumberOfPages.Text = CStr(total_count \ PAGE_SIZE + 1)
+        lblNumberOfPages.Text = CStr((total_count - 1) \ PAGE_SIZE + 1)
 
         LIST_COUNTER = (current_page - 1) * PAGE_SIZE
 
