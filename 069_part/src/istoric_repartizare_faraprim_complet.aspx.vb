@@ -134,14 +134,14 @@ Public Class IstoricRepartizareFaraPrimComplet
     End Sub
 
     Private Sub ClearFields()
-        ' The panel list uses the dates entered before they are reset to today below.
+        dpRepartizareDateFrom.dDate = DateTime.Now
+        dpRepartizareDateTo.dDate = DateTime.Now
+
+        ' The panel list uses the dates after they are reset to today above.
         ddlComplet.DataSource = Microsoft.ApplicationBlocks.Data.SqlHelper.ExecuteDataset(ConnectionString, CommandType.Text, "SELECT 0 As id_complet, '-- Alegeţi din listă --' As nume_complet UNION SELECT DISTINCT id_complet, nume_complet FROM DosareAlocatecompletIstoric WHERE data >= convert(datetime, @data_de_la + ' 00:00:00.000', 103) AND data <= convert(datetime, @data_pana_la + ' 23:59:59.997', 103) ORDER BY nume_complet", New SqlParameter("@data_de_la", dpRepartizareDateFrom.sDate & ""), New SqlParameter("@data_pana_la", dpRepartizareDateTo.sDate & ""))
         ddlComplet.DataTextField = "nume_complet"
         ddlComplet.DataValueField = "id_complet"
         ddlComplet.DataBind()
-
-        dpRepartizareDateFrom.dDate = DateTime.Now
-        dpRepartizareDateTo.dDate = DateTime.Now
     End Sub
 
     Private Sub CompletBind()
