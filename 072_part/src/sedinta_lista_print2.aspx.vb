@@ -123,7 +123,7 @@ Partial Class sedinta_lista_print2
         Repeater1.DataSource = ds
         Repeater1.DataBind()
 
-        hiddenReportStamp.Value = Left(Math.Abs(DateTime.Now.GetHashCode).ToString(), 5)
+        hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
 
     End Sub
 
