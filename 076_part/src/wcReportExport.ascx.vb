@@ -59,8 +59,14 @@ Partial Public Class _controls_wcRaportExport
     Protected _maxRecordNumber As Integer = 3000
     Property maxRecordNumber() As Integer
         Get
-            ' CInt throws on empty or non-numeric text in the box.
-            Return CInt(txtTopLimit.Text)
+            ' Empty, non-numeric or too large text in the box falls back to the stored value.
+            Try
+                Return CInt(txtTopLimit.Text)
+            Catch ex As InvalidCastException
+                Return _maxRecordNumber
+            Catch ex As OverflowException
+                Return _maxRecordNumber
+            End Try
         End Get
         Set(ByVal value As Integer)
             _maxRecordNumber = value
