@@ -54,6 +54,9 @@ Partial Class DosarMovements
     Private Function GetFilterString() As String
         Dim myFilterList As New ReportsUtilities.clFilterList
         myFilterList.resetList()
+        If MyDepartments.Equals(String.Empty) = False Then
+            myFilterList.add(" (A.id_departament_sursa in (" & MyDepartments & ") or A.id_departament_destinatie in (" & MyDepartments & ")) ", " - ")
+        End If
 
         If WcDateFrom.isValid And WcDateTo.isValid Then
             If (WcDateFrom.isEmpty And WcDateTo.isEmpty) Then
@@ -70,18 +73,15 @@ Partial Class DosarMovements
                                   "în perioada: " & WcDateFrom.sDate & " - " & WcDateTo.sDate & " ")
             Else
                 WcMessagePlaceholder1.ErrorMessage = Resources.GlobalResources.From_date_must_be_before_To_date
-                Return String.Empty
+                Return myFilterList.ResultFilter
             End If
         Else
             WcMessagePlaceholder1.ErrorMessage = Resources.GlobalResources.Filter_dates_are_not_specified_correctly
-            Return String.Empty
+            Return myFilterList.ResultFilter
         End If
         If Len(Trim(txtNumarNational.Text)) Then
             myFilterList.add(" A.numar_national = '" & Replace(txtNumarNational.Text, "'", "''") & "' ", "Număr naţional: " _
               & txtNumarNational.Text)
-        End If
-        If MyDepartments.Equals(String.Empty) = False Then
-            myFilterList.add(" (A.id_departament_sursa in (" & MyDepartments & ") or A.id_departament_destinatie in (" & MyDepartments & ")) ", " - ")
         End If
         Return myFilterList.ResultFilter
     End Function

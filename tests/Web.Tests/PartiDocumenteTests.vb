@@ -68,6 +68,11 @@ Public Class PartiDocumenteTests
             b.Post("ctl00$ContentPlaceHolder1$btnFiltreaza", "ctl00$ContentPlaceHolder1$txtNumarNational", nr)
             Assert.Contains("<td>05/03/2024</td>", b.Html)
             Assert.DoesNotContain("<td>06/03/2024</td>", b.Html)
+            ' A period the wrong way round is refused and still lists none of the other departments.
+            b.Post("ctl00$ContentPlaceHolder1$btnFiltreaza", dates & "From$date_z", "06", dates & "From$date_l", "03", dates & "From$date_a", "2024",
+                   dates & "To$date_z", "01", dates & "To$date_l", "03", dates & "To$date_a", "2024")
+            Assert.Contains("Data de început trebuie să fie înaintea datei de sfârşit", WebUtility.HtmlDecode(b.Html))
+            Assert.DoesNotContain("<td>06/03/2024</td>", b.Html)
         Finally
             Clean(9101)
         End Try
