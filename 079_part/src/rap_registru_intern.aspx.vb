@@ -78,7 +78,7 @@ Partial Class rap_registru_intern
 
             LoadComputedColumns()
 
-            lblNumberOfPages.Text = total_count \ PAGE_SIZE + 1
+            lblNumberOfPages.Text = (total_count - 1) \ PAGE_SIZE + 1
             LIST_COUNTER = (current_page - 1) * PAGE_SIZE 'set LIST_COUNTER
 
             Repeater1.DataSource = dsReport
