@@ -117,6 +117,9 @@ Partial Public Class IstoricRepartizareFaraPrimSectii
         dpRepartizareDate.sDate = ""
         dataDosar.sDate = ""
         txbNumarNational.Text = ""
+        acte_prealabile.Checked = False
+        procedura_filtru.Checked = False
+        camera_preliminara.Checked = False
     End Sub
 
 
