@@ -55,7 +55,7 @@ Public Class AdminGrupPermisiuni
         nume_vechi = GetParamValue("nume_vechi")
         If actiune = "adauga" OrElse actiune = "modifica" Then SalveazaGrup()
         FindControl("phCampuri").SetRenderMethodDelegate(AddressOf ScrieGrup)
-        ' Any error is caught here, so the page still renders.
+        ' Any error is shown as the editor's message, so the page still renders.
         Try
             ' The grid is bound only on the first request. On postbacks it keeps its rows from
             ' view state, and only paging or sorting binds it again.
@@ -63,13 +63,14 @@ Public Class AdminGrupPermisiuni
                 GridDatabind()
             End If
         Catch ex As Exception
+            ok = Inloc(ex.Message)
         End Try
     End Sub
     Protected Sub CourtsGridView1_PageIndexChanging(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewPageEventArgs)
         Try
             Me.GridDatabind()
         Catch ex As Exception
-
+            ok = Inloc(ex.Message)
         End Try
     End Sub
 
@@ -77,7 +78,7 @@ Public Class AdminGrupPermisiuni
         Try
             Me.GridDatabind()
         Catch ex As Exception
-
+            ok = Inloc(ex.Message)
         End Try
     End Sub
     Protected Sub GridDatabind()
