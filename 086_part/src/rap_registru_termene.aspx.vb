@@ -134,7 +134,7 @@ Public Class rap_registru_termene
         myDataSet.EnforceConstraints = True
         myDataSet.Namespace = "EcrisRegistry"
 
-        lblNumberOfPages.Text = (total_count \ PAGE_SIZE + 1).ToString
+        lblNumberOfPages.Text = ((total_count - 1) \ PAGE_SIZE + 1).ToString
 
         LIST_COUNTER = (current_page - 1) * PAGE_SIZE
 
