@@ -327,7 +327,7 @@ Public Class AdminEventLog
             End If
         End If
 
-        If id_dosar <> 0 Then
+        If txbDosar.Text.Length > 0 Then
             sql.AppendFormat("AND L.id_dosar={0} ", id_dosar)
         End If
         If ddlUtilizator.SelectedValue <> String.Empty Then

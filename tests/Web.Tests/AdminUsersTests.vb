@@ -144,6 +144,9 @@ Public Class AdminUsersTests
             Assert.Equal(2, Rows(b.Html, "gvLog").Count)
             b.Post("btnFilter", today.Concat({"ddlInterfaces", "", "ddlUtilizator", CStr(Db.Scalar("SELECT id_personal FROM Personal WHERE utilizator = 'grefier'"))}).ToArray())
             Assert.Contains("Nu există informaţii despre operaţiile efectuate în perioada specificată.", b.Html)
+            ' A dossier number that no dossier has finds nothing, not every operation.
+            b.Post("btnFilter", today.Concat({"ddlUtilizator", "", "txbDosar", "99999/9/2099"}).ToArray())
+            Assert.Empty(Rows(b.Html, "gvLog"))
             b.Post("btnFilter", DateBoxes("dpDateFrom", Date.Today.AddYears(-2)))
             Assert.Contains("Nu există o data valida.", b.Html)
         Finally
