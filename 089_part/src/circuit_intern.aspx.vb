@@ -78,6 +78,7 @@ Partial Public Class AdminCircuitIntern
     Protected Sub btnAdauga_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnAdauga.Click
         Dim oSP As CStoredProcSQL
         Try
+            If Not ValidateInput() Then Exit Sub
             oSP = New CStoredProcSQL(Page)
             oSP.ProcedureName = "Locatie_Intern_Salveaza"
             ' DBNull as the id is what separates an add from the rename below, which sends the

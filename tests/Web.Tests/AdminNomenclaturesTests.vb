@@ -91,9 +91,12 @@ Public Class AdminNomenclaturesTests
             b.Post("btnSterge", "actiune", "sterge")
             Assert.Contains("Ştergerea a fost efectuată cu succes.", b.Html)
             Assert.DoesNotContain("test12", b.Html)
-            ' A renamed location needs a name, and an unknown one is said so.
+            ' A renamed or new location needs a name, and an unknown one is said so.
             b.Get("admin/circuit_intern.aspx?id_circuit=1")
             b.Post("btnModifica", "nume", "", "actiune", "modifica")
+            Assert.Contains("Numele specificat este incorect", b.Html)
+            b.Get("admin/circuit_intern.aspx")
+            b.Post("btnAdauga", "nume", "", "actiune", "adauga")
             Assert.Contains("Numele specificat este incorect", b.Html)
             Assert.Contains("Nu există această locaţie în nomenclator.", b.Get("admin/circuit_intern.aspx?id_circuit=99999"))
         Finally
