@@ -189,6 +189,9 @@ Partial Class Executions_Actions
 
             ' The row's record ID comes from the hidden field next to the clicked link.
             Dim IDHF As HiddenField = lb.Parent.FindControl("uxGridCurrentObjectValue")
+            If IDHF Is Nothing Then
+                Exit Sub
+            End If
 
             Dim CurrentID As Long = Utilities.GetValueAsLong(IDHF.Value)
 
