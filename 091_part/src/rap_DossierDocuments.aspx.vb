@@ -113,9 +113,8 @@ Public Class rap_DossierDocuments
         Me.divBasic.Visible = False
         Me.divPreview.Visible = True
 
-        ' The stamp is at most the first 5 digits of the absolute hash of the current time, e.g. a
-        ' hash of -98765432 gives "98765". Different reports can get the same stamp.
-        Me.hiddenReportStamp.Value = Left(Math.Abs(DateTime.Now.GetHashCode()).ToString(), 5) 'The random number used to identify the report
+        ' The stamp is a long string of decimal digits from a cryptographic random source.
+        Me.hiddenReportStamp.Value = NewReportStamp() 'The random number used to identify the report
     End Sub
 
     Private Function GetRegistryDataSet(ByVal FilterString As String) As DataSet
@@ -208,7 +207,7 @@ Public Class rap_DossierDocuments
             ' The stamp comes back from the posted form and goes into a file path, so only a
             ' non-empty, all-digit value is kept; anything else is replaced.
             If Not IsReportStamp(Me.hiddenReportStamp.Value) Then
-                Me.hiddenReportStamp.Value = Left(Math.Abs(DateTime.Now.GetHashCode()).ToString(), 5)
+                Me.hiddenReportStamp.Value = NewReportStamp()
             End If
 
             ' A stamp of 98765 gives "r98765DosarDocuments.doc". Later postbacks keep the stamp in
@@ -222,6 +221,21 @@ Public Class rap_DossierDocuments
             Me.hypDownloadDocument.Text = filename
         End If
     End Sub
+
+    ''' <summary>
+    ''' Returns 48 decimal digits built from 16 cryptographically random bytes.
+    ''' </summary>
+    Private Shared Function NewReportStamp() As String
+        Dim bytes(15) As Byte
+        Using rng As New System.Security.Cryptography.RNGCryptoServiceProvider()
+            rng.GetBytes(bytes)
+        End Using
+        Dim sb As New StringBuilder
+        For Each b As Byte In bytes
+            sb.Append(b.ToString("D3"))
+        Next
+        Return sb.ToString()
+    End Function
 
     ''' <summary>
     ''' True only for a non-empty string of ASCII digits. The length is not checked.
