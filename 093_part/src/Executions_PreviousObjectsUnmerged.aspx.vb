@@ -21,6 +21,7 @@ Partial Class Executions_PreviousObjectsUnmerged
     ''' hidden fields carry the ids across later postbacks.
     ''' </summary>
     Protected Overrides Sub OnLoad(ByVal e As EventArgs)
+        MyBase.OnLoad(e)
         utils = New ExecutionsUtils(DirectCast(Me, PageBase))
         If Not Page.IsPostBack Then
 
@@ -135,7 +136,7 @@ Partial Class Executions_PreviousObjectsUnmerged
         If ValidateGui() Then
             isModified = utils.SaveModifyExecutionsPreviousObjectsUnmergedData(uxCurrentPreviousID.Value, uxtxtFapte.Text, uxPreviousObjectID.Value, _
                                                    uxtxtPedeapsa1.Text, uxtxtPedeapsa2.Text, uxtxtPedeapsa3.Text,
-                                                      uxtxtPedeapsa4.Text, uxddlCurrency.SelectedValue, uxddlslctField.SelectedValue, "1")
+                                                      utils.GetMoneyValueAsDecimal(uxtxtPedeapsa4.Text, Nothing), uxddlCurrency.SelectedValue, uxddlslctField.SelectedValue, "1")
 
         End If
 
