@@ -93,7 +93,7 @@ Public Class RapPar13_REPEHP
         ds.EnforceConstraints = True
         ds.Namespace = "EcrisRegistry"
 
-        lblNumberOfPages.Text = total_count \ PAGE_SIZE + 1
+        lblNumberOfPages.Text = If(total_count > 0, (total_count - 1) \ PAGE_SIZE + 1, 1)
         LIST_COUNTER = (current_page - 1) * PAGE_SIZE
 
         Repeater1.DataSource = ds
@@ -487,7 +487,7 @@ Public Class RapPar13_REPEHP
             sbHtml.Append(Minutes)
         End If
         sbHtml.Append("</td>")
-        sbHtml.Append("<tr>")
+        sbHtml.Append("</tr>")
 
         sbHtml.Append("</table>")
 
