@@ -96,6 +96,12 @@ Public Class dosar_camerapreliminara_creare
         Else
             id_sediusecundar = CLng(GetParamValue("ddlSediuSec"))
         End If
+        For Each item As RepeaterItem In partiRepeater.Items
+            If DirectCast(item.FindControl("parteSelected"), CheckBox).Checked AndAlso Not DirectCast(item.FindControl("chkRechizitoriu"), CheckBox).Checked AndAlso Not DirectCast(item.FindControl("aparatorOficiu"), CheckBox).Checked AndAlso DirectCast(item.FindControl("txtTermenCereri"), TextBox).Text.Length <= 0 Then
+                errorLabel.Text = "Nu ati selectat nicio comunicare pentru cel putin una din parti!"
+                Return
+            End If
+        Next
         Dim adresaId, idCameraPreliminara, participantAdresaId As String
         Dim parteSelectedCheckBox As CheckBox
         For Each item As RepeaterItem In partiRepeater.Items
@@ -147,9 +153,8 @@ Public Class dosar_camerapreliminara_creare
                 Dim dtIncepereJudecata As Date = (CType(item.FindControl("dtIncepereJudecata"), _controls_wcDateInput)).Value
                 Dim temei As String = DirectCast(item.FindControl("txtTemei"), TextBox).Text
 
-                ' Returning here stops the whole loop. Parties earlier in the repeater have
-                ' already been written by their own Run call, while this party and all later ones
-                ' are neither saved nor deleted.
+                ' Returning here stops the whole loop. Every selected party is checked before
+                ' the loop starts, so no party has been written when this is reached.
                 If hasSavedData = False Then
                     errorLabel.Text = "Nu ati selectat nicio comunicare pentru cel putin una din parti!"
                     Return
