@@ -558,7 +558,7 @@ Partial Class _contents_dossiers_dosar_transfer
                     Return
                 End If
 
-                If CheckNewDossierExists() Then
+                If CheckNewDossierExists() OrElse CheckNewDossierExistsInArchiveDB() Then
                     ' This clears the flag for the same reason: the block must hold on every later
                     ' click.
                     Me.ViewState("checked") = Nothing
@@ -852,8 +852,8 @@ Partial Class _contents_dossiers_dosar_transfer
         k_value.ID = _radiButtonList & uniqueId
         k_value.RepeatDirection = RepeatDirection.Horizontal
         k_value.RepeatLayout = RepeatLayout.Flow
-        k_value.Items.Add(New ListItem("Yes", 0))
-        k_value.Items.Add(New ListItem("No", 1))
+        k_value.Items.Add(New ListItem("Yes", 1))
+        k_value.Items.Add(New ListItem("No", 0))
 
         Dim button As New Button
         button.ID = _button & uniqueId

@@ -437,6 +437,21 @@ Public Class DossierTransferTests
             "FROM Dosar_Obiect WHERE id_dosar = (SELECT id_dosar FROM Dosar WHERE numar_national = '1714/2/2024*') ORDER BY principal, id_tipobiectdosar"))
     End Sub
 
+    ' A secondary object that asks about family violence keeps the answer given with the request.
+    <Fact>
+    Public Sub FamilyViolenceAnswerOfASecondaryObjectIsKeptWithTheRequest()
+        Dim b As Browser = LogIn()
+        b.Get(Page)
+        b.PostBack(F & "ddlInstanta", "", F & "ddlInstanta", "1601")
+        b.PostBack(F & "ddlMateriaJuridica", "", F & "ddlMateriaJuridica", "2")
+        b.Post(F & "btnAddSecObj", F & "lbSecondaryObject", "4")
+        ' The user answers Yes.
+        Dim yes As Match = Regex.Match(b.Html, "name=""([^""]*secRbl\d+)"" value=""(\d)"" />\s*<label[^>]*>Yes</label>")
+        b.Post(F & "btnTransfer", F & "txtNumarNational", "1716/2/2024", F & "ddlStadiuProcesual", "1", F & "ddlObiectDosar", "5", yes.Groups(1).Value, yes.Groups(2).Value)
+        Assert.True(CBool(Db.Scalar("SELECT family_violence FROM Dosar_Transfer_Obiect WHERE id_tipobiectdosar = 4 AND id_dosar_transfer IN " &
+                                    "(SELECT id_dosar_transfer FROM Dosar_Transfer WHERE numar_national = '1716/2/2024')")))
+    End Sub
+
     ' The source court did not send the dossier to this court: the request fails with the reason;
     ' asked for again once it did, it is received.
     <Fact>
