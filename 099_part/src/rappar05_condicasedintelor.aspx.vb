@@ -114,7 +114,7 @@ Partial Class RapPar05_CondicaSedintelor
         ds.Namespace = "EcrisRegistry"
 
         ' se face un numar de pagini
-        lblNumberOfPages.Text = total_count \ PAGE_SIZE + 1
+        lblNumberOfPages.Text = (total_count - 1) \ PAGE_SIZE + 1
         LIST_COUNTER = (current_page - 1) * PAGE_SIZE
 
         Repeater1.DataSource = ds
@@ -126,7 +126,7 @@ Partial Class RapPar05_CondicaSedintelor
         FillComboboxWithPages(total_count \ PAGE_SIZE + 1, total_count Mod PAGE_SIZE)
 
         ' identificator unic document nou
-        hiddenReportStamp.Value = Left(Math.Abs(DateTime.Now.GetHashCode()).ToString(), 5)
+        hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
 
     End Sub
 
@@ -223,6 +223,9 @@ Partial Class RapPar05_CondicaSedintelor
             txt = ReportsUtilities.CompressHtmlText(txt)
             txt = GetHeader(UCase(Session("nume_institutie")), Session("nume_dep"), divTitle2.InnerText) & "<br />" & vbCrLf & txt
 
+            If Not System.Text.RegularExpressions.Regex.IsMatch(hiddenReportStamp.Value, "\A[0-9]+\z") Then
+                hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+            End If
             Dim preview As String = "r" & hiddenReportStamp.Value & "" & RapPar_STORED_PROCEDURE & "_" & "(" & comboPages.SelectedItem.Text.Trim & ")_html" & ".doc"
             Dim FileNameAbsolutePath As String = Path.Combine(ReportsFolder, preview)
 
