@@ -89,6 +89,10 @@ Partial Public Class Executions_Details_ncpp
             For Each inst_id In mylist
                 tr = New ExecutionTransfer
                 inst = GetInstitutionDossierInfoByID(inst_id)
+                If inst Is Nothing Then
+                    WriteErrorMessage("Institution does not exist!")
+                    Continue For
+                End If
                 tr.dest_dossier_national_number = inst.Dossier_National_Number
                 tr.dest_institution_id = inst.Institution_ID
                 tr.dest_institution_name = inst.Institution_name
