@@ -86,6 +86,8 @@ Partial Class Executions_Details_ncpp
 
                 Else
                     WriteErrorMessage(Resources.GlobalResources.The_execution_is_not_saved)
+                    transaction.Rollback()
+                    connection.Close()
                 End If
 
             Catch ex As Exception
