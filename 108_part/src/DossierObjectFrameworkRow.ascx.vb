@@ -398,6 +398,9 @@ Partial Class _controls_Executions_DossierObjectFrameworkRow
 
         sql.Open(query)
 
+        uxNoSearchResultsMessage.Visible = False
+        uxToManyRecordsMessage.Visible = False
+
         ' More than 500 matches are not listed; only the message row is shown.
         If (sql.GetDataSet().Tables(0).Rows.Count > 500) Then
             uxToManyRecordsMessage.Visible = True
