@@ -95,7 +95,7 @@ Partial Class RapPar17_ValuesAndOffenceObjects
         newDataSet.Namespace = "EcrisRegistry"
 
         ' anuntare pe ce pagina se afla
-        lblNumberOfPages.Text = CStr(total_count \ PAGE_SIZE + 1)
+        lblNumberOfPages.Text = CStr(Math.Max(1, CInt((total_count + PAGE_SIZE - 1) \ PAGE_SIZE)))
 
 
         ' Row numbers continue across pages: page 3 starts counting after 2000.
@@ -361,7 +361,9 @@ Partial Class RapPar17_ValuesAndOffenceObjects
         report_DescriptionOfValues = String.Empty
 
         ' DescriptionOfCrimeObjects
-        report_DescriptionOfValues = ReportsUtilities.FormatHelper(DossierDataset.Tables(0).Rows(0).Item("CrimeObjectsText"), "")
+        If DossierDataset.Tables(0).Rows.Count > 0 Then
+            report_DescriptionOfValues = ReportsUtilities.FormatHelper(DossierDataset.Tables(0).Rows(0).Item("CrimeObjectsText"), "")
+        End If
 
         Dim dataRow As DataRow
         For Each dataRow In DossierDataset.Tables(0).Rows
