@@ -91,7 +91,11 @@ Partial Class _controls_wcSolutionDropDownList
 
     Public Property SelectedValue()
         Get
-            ' A node must be selected first, because SelectedNode is Nothing until then.
+            ' SelectedNode is Nothing until a node is selected; the value set or chosen before is
+            ' returned then, or Nothing.
+            If uxSolutionsTreeView.SelectedNode Is Nothing Then
+                Return If(String.IsNullOrEmpty(uxSelectedValue.Value), Nothing, uxSelectedValue.Value)
+            End If
             Return uxSolutionsTreeView.SelectedNode.Value
         End Get
         Set(value)
@@ -104,7 +108,7 @@ Partial Class _controls_wcSolutionDropDownList
     ''' is not found.
     ''' </summary>
     Protected Sub SelectNode(value As Object)
-
+        uxSelectedValue.Value = CStr(value)
 
         For Each child As TreeNode In uxSolutionsTreeView.Nodes
             If child.Value = value Then
