@@ -483,7 +483,8 @@ Public Class DosarSedintaRezultat
         If Request.QueryString("id_document") IsNot Nothing Then
             _pd.id_document = Request.QueryString("id_document")
         End If
-        Dim id_document As Long = Long.Parse(_pd.id_document)
+        Dim id_document As Long = 0
+        Long.TryParse(_pd.id_document, id_document)
         Dim dsDocumentAndInfo As DataSet
         Dim strSql As StringBuilder
         Dim citation_guid As Guid
