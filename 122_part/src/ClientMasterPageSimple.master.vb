@@ -25,9 +25,10 @@ Partial Public Class ClientMasterPageSimple
             ' The flag is set before the script is added, so the wait image appears only in the
             ' first header built in a session; later requests skip both image and script.
             Session("optimized") = "done"
-            ' The hiding script follows the div so the image already exists when it runs.
+            ' The hiding script waits for the window load event, so the image shows while the page loads.
             strResult &= "<script>" + vbCrLf
-            strResult &= "document.all[""img_wait""].style.display = 'none';" + vbCrLf
+            strResult &= "(function () { var hideWait = function () { document.all[""img_wait""].style.display = 'none'; };" + vbCrLf
+            strResult &= "if (window.addEventListener) { window.addEventListener('load', hideWait, false); } else { window.attachEvent('onload', hideWait); } })();" + vbCrLf
             strResult &= "</script>" + vbCrLf
         End If
         strResult &= "<script type=""text/javascript"" language=""JavaScript1.1"" src=""js/data.js""></script>" + vbCrLf
@@ -38,9 +39,9 @@ Partial Public Class ClientMasterPageSimple
         strResult &= "<link rel=""StyleSheet"" href=""css/ecris.css"" type=""text/css"">" + vbCrLf
         strResult &= "<link href=""css/menu.css"" rel=""stylesheet"" type=""text/css"">" + vbCrLf
         strResult &= "<style type=""text/css"" media=""print"">" + vbCrLf
-        strResult &= ".noprint()" + vbCrLf
+        strResult &= ".noprint" + vbCrLf
         strResult &= "{" + vbCrLf
-        strResult &= "display: none()" + vbCrLf
+        strResult &= "display: none;" + vbCrLf
         strResult &= "}" + vbCrLf
         strResult &= "</style>" + vbCrLf
         Return strResult
