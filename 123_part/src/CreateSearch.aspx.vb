@@ -538,9 +538,7 @@ Partial Public Class Executions_CreateSearch
     Private Sub GridDatabind()
 
         Query = "SELECT   id_execution, Dossier_ID, SedintaDosarDocument_ID,  DocumentTypeName, DocumentNumber, SessionDate, Stage_Name, Stage_ID, RegistryBookName, ExecutionNumber,ExecutionNumberYear, DossierNumarNational, PersonFullName, CommunicationDate, AttackPeriodStartType, FinalPunishents_Years, FinalPunishents_Months, FinalPunishents_Days, FinalPunishents_MoneyAmount, FinalPunishents_MoneyCurrency, WayOfExecution_Name, IsClosed, IsIncoming, DateOfPlacement, AttackStage, RegistrationDate, IsNCPP FROM v_Executions_Penal_GridList NOLOCK " + CStr(Me.ViewState("SearchCriteria"))
-        If Not Me.IsPostBack Then
-            Query += " ORDER BY RegistrationDate DESC"
-        End If
+        Query += " ORDER BY RegistrationDate DESC, id_execution DESC"
 
         With Me.CourtsGridView1
             .DataSource = SqlHelper.ExecuteDataset(Me.ConnectionString, CommandType.Text, Query)
