@@ -106,7 +106,7 @@ Public Class dosar_istoric_mail
             ' Bolds every cell of the selected batch's row.
             If id_iter = id_mail Then
                 For Each cell As TableCell In e.Row.Cells
-                    cell.Text = "<b>" & cell.Text & "</b>"
+                    If cell.HasControls() Then cell.Font.Bold = True Else cell.Text = "<b>" & cell.Text & "</b>"
                 Next
             End If
         End If
