@@ -39,7 +39,8 @@ Partial Public Class _controls_wcAltNrDosar
                     End If
                 End If
             Catch ex As Exception
-
+                System.Diagnostics.Trace.TraceError(ex.ToString())
+                lblNrDosarError.Text = "Eroare la incarcarea dosarului"
             End Try
         End If
     End Sub
