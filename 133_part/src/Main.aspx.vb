@@ -40,15 +40,6 @@ Public Class Main
 
         control_var = Me.GetParamValueAsInt("controlvar")
 
-        If Utilities.IsInsolvency Then
-            If control_var = 1 Then
-                ' Only for insolvency with controlvar=1, these session values are form-posted to
-                ' test.aspx of the insolvency app; each is URL-encoded so an '&' or '=' inside a
-                ' value cannot split a field.
-                postVars("id_dosar=" & Server.UrlEncode(GetParamValue("id_dosar")) & "&id_user=" & Server.UrlEncode(CStr(Session("id_user"))) & "&id_sesiune=" & Server.UrlEncode(CStr(Session("id_sesiune"))) & "&id_departament=" & Server.UrlEncode(CStr(Session("id_departament"))), Session("url_app_insolventa") & "/" & "test.aspx")
-            End If
-        End If
-
         Dim crisData As ECRIS.Court.BusinessLogic.MasterConfigController = New ECRIS.Court.BusinessLogic.MasterConfigController
 
         ' These settings are read once per session and reused until the session value is empty
@@ -59,6 +50,15 @@ Public Class Main
 
         If String.IsNullOrEmpty(Session("sectie_insolventa")) Then
             Session("sectie_insolventa") = crisData.GetParameters("sectie_insolventa").Valoare_int
+        End If
+
+        If Utilities.IsInsolvency Then
+            If control_var = 1 Then
+                ' Only for insolvency with controlvar=1, these session values are form-posted to
+                ' test.aspx of the insolvency app; each is URL-encoded so an '&' or '=' inside a
+                ' value cannot split a field.
+                postVars("id_dosar=" & Server.UrlEncode(GetParamValue("id_dosar")) & "&id_user=" & Server.UrlEncode(CStr(Session("id_user"))) & "&id_sesiune=" & Server.UrlEncode(CStr(Session("id_sesiune"))) & "&id_departament=" & Server.UrlEncode(CStr(Session("id_departament"))), Session("url_app_insolventa") & "/" & "test.aspx")
+            End If
         End If
 
         Dim sparams(1) As SqlParameter
@@ -74,11 +74,11 @@ Public Class Main
             uxAlertsCountLabel.ForeColor = Drawing.Color.Red
         End If
 
-        ' The two views are cross-joined and only the year orders the rows. The text is
+        ' The two views are cross-joined and the rows are ordered by year, then national number. The text is
         ' numar_national/v.id/an, e.g. 123, 45 and an → "123/45/an".
         LatestDossierID.Text = SqlHelper.ExecuteScalar(connectionStr, CommandType.Text, "SELECT TOP 1 CAST(d.numar_national as varchar) + '/' + CAST(v.id as varchar) + '/' + CAST(d.an as varchar) as ultimul_numar_national " & _
                                         "FROM v_Dosar_Registru_Unic d,v_Institutie_Curenta v " & _
-                                        "ORDER BY an DESC", New SqlParameter())
+                                        "ORDER BY an DESC, d.numar_national DESC", New SqlParameter())
 
         ltrDocumentsToBeEdited.Text = SqlHelper.ExecuteScalar(connectionStr, CommandType.Text, "SELECT Count(*) FROM v_Document_PendingLegalEditTimes WHERE id_personal_redactare = @id_personal", New SqlParameter("@id_personal", Session("id_user")))
         ' This counts the subset of the documents above whose RemainingDays is negative, so it
