@@ -74,9 +74,9 @@ Partial Public Class SolutionsFromOtherCourts
    End Sub
 
    Private Sub SetWhereContent()
-      ' The date filter depends on the day field alone; data_dosar is read as day/month/year,
+      ' The date filter applies only when day, month and year are all filled; data_dosar is read as day/month/year,
       ' matching CONVERT style 103.
-      If Not String.IsNullOrEmpty(CStr(data_dosar_ziua)) Then
+      If Not String.IsNullOrEmpty(CStr(data_dosar_ziua)) AndAlso Not String.IsNullOrEmpty(CStr(data_dosar_luna)) AndAlso Not String.IsNullOrEmpty(CStr(data_dosar_anul)) Then
          whereContent += " and source_session_date= CONVERT(SMALLDATETIME, @data_dosar, 103) "
          whereParameters.Add(New SqlParameter("@data_dosar", CStr(data_dosar)))
       End If
@@ -86,7 +86,7 @@ Partial Public Class SolutionsFromOtherCourts
       End If
       If Not String.IsNullOrEmpty(numar_national.Text.Trim) Then
          whereContent += " and source_numar_national= @numar_national"
-         whereParameters.Add(New SqlParameter("@numar_national", numar_national.Text))
+         whereParameters.Add(New SqlParameter("@numar_national", numar_national.Text.Trim))
       End If
       ' Zero means no source court filter.
       If Not IsNull(id_inst_sursa) And Not id_inst_sursa = 0 Then
