@@ -61,8 +61,8 @@ Public Class _controls_Executions_ExpandableSectionTitle
     'Page_... Methods
     Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)
         MyBase.OnLoad(e)
-        ' The link texts are loaded only here. If IsSectionExpanded is set before OnLoad, the link
-        ' gets empty text until this block reapplies the state.
+        ' The link texts are loaded here, and also by IsSectionExpanded when it is set before
+        ' OnLoad.
         _ShowLinkText = Resources.GlobalResources.ShowLink_text
         _HideLinkText = Resources.GlobalResources.HideLink_Text
 
@@ -74,8 +74,9 @@ Public Class _controls_Executions_ExpandableSectionTitle
         If Not String.IsNullOrEmpty(_dataSectionId) Then
             Dim datasectiontobehidden As System.Web.UI.HtmlControls.HtmlControl = DirectCast(CType(Page, PageBase).GetControl(_dataSectionId), System.Web.UI.HtmlControls.HtmlControl)
             ' This replaces the section's whole class with the hidden field value, so any other
-            ' CSS classes on that section are lost. The value is "show" or "inv", and it is empty
-            ' until something sets it.
+            ' CSS classes on that section are lost. The value is "show" or "inv"; an empty value,
+            ' before anything sets it, becomes "show", as the section is drawn then.
+            If String.IsNullOrEmpty(uxExpandableRegionHidden.Value) Then uxExpandableRegionHidden.Value = "show"
             datasectiontobehidden.Attributes.Add("class", uxExpandableRegionHidden.Value)
             ' Any value except "show", including an empty field, gets the show text and the down
             ' arrow.
@@ -154,8 +155,8 @@ Public Class _controls_Executions_ExpandableSectionTitle
     <System.Configuration.DefaultSettingValue("False")> _
     Public Property IsSectionExpanded() As Boolean
         Get
-            ' Only "inv" counts as collapsed, so an empty hidden field reads as expanded while
-            ' OnLoad draws it collapsed.
+            ' Only "inv" counts as collapsed, so an empty hidden field reads as expanded, as OnLoad
+            ' draws it.
             If uxExpandableRegionHidden.Value = "inv" Then
                 Return False
             Else
@@ -174,6 +175,8 @@ Public Class _controls_Executions_ExpandableSectionTitle
             If Not datasectiontobehidden Is Nothing Then
                 datasectiontobehidden.Attributes.Add("class", uxExpandableRegionHidden.Value)
             End If
+            If String.IsNullOrEmpty(_ShowLinkText) Then _ShowLinkText = Resources.GlobalResources.ShowLink_text
+            If String.IsNullOrEmpty(_HideLinkText) Then _HideLinkText = Resources.GlobalResources.HideLink_Text
             uxExpandableLink.Text = CStr(IIf(uxExpandableRegionHidden.Value = "show", _HideLinkText, _ShowLinkText))
             uxExpandStateImage.ImageUrl = CStr(IIf(uxExpandableRegionHidden.Value = "show", ResolveUrl("~/imagesNEW/arrow_up.gif"), ResolveUrl("~/imagesNEW/arrow_down.gif")))
         End Set
