@@ -329,7 +329,7 @@ Partial Public Class DocumentEditView
         If InStr(thisDocumentModuleVersion, "version") Then
 
             Try
-                docModuleVersion = Convert.ToInt32(thisDocumentModuleVersion.Substring(InStr(thisDocumentModuleVersion, "version") + 7))
+                docModuleVersion = Convert.ToInt32(thisDocumentModuleVersion.Substring(InStr(thisDocumentModuleVersion, "version") + 6).Trim().TrimEnd(")"c))
             Catch ex As Exception
                 docModuleVersion = 1
             End Try
