@@ -59,7 +59,7 @@ Partial Public Class DosarSedinta
         Dim idSedinta As Long
         If Not Long.TryParse(Convert.ToString(id_sedinta), idSedinta) Then
             Me.WcMessagePlaceholder1.ErrorMessage = "Şedinţa de judecată indicată nu este validă."
-            Response.End()
+            Exit Sub
         End If
 
         '' luam id_procuror
