@@ -125,9 +125,9 @@ Partial Class rap_registru_warrants
 
     CType(Session("SessionParameters"), clPageSessionParameters).PRINT = True
 
-    ' The first five digits of a hash of the current time go into the file name. The hidden field
-    ' keeps the same stamp for every page of one preview.
-    Me.hiddenReportStamp.Value = Left(Math.Abs(DateTime.Now.GetHashCode).ToString, 5)
+    ' A random number goes into the file name. The hidden field keeps the same stamp for every
+    ' page of one preview.
+    Me.hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
 
   End Sub
 
@@ -238,6 +238,9 @@ Partial Class rap_registru_warrants
       Dim DocumentFileName As String = String.Empty
       ' The file name joins the preview stamp and the page range, so each page of one preview gets
       ' its own file.
+      If Not System.Text.RegularExpressions.Regex.IsMatch(Me.hiddenReportStamp.Value, "\A[0-9]+\z") Then
+          Me.hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+      End If
       DocumentFileName = "r" & Me.hiddenReportStamp.Value & "GetRedactorsDocuments_(" & Me.comboPages.SelectedItem.Text.Trim & ").doc"
       ReportsUtilities.PutStringToFile(HtmlText, Me.ReportsFolder & "\" & DocumentFileName)
       ' The size and orientation radio buttons are read at render time, so changing them and

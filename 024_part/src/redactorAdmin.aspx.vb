@@ -1397,11 +1397,9 @@ Public Class AdminRedactor
 
         HtmlReportPresentation = text & HtmlReportPresentation & "</table></body></html>"
 
-        ' The file stem is "r" plus the first five digits of the absolute hash of the current
-        ' time. For example, a hash of -1234567890 gives "12345" and files named
-        ' r12345_Redactor.doc, .xls, .xml and .htm. If the hash has fewer than five digits, they
-        ' are kept as they are.
-        filegenerator = Strings.Left(Math.Abs(Date.Now.GetHashCode()).ToString(), 5)
+        ' The file stem is "r" plus a random number, e.g. files named r12345_Redactor.doc, .xls,
+        ' .xml and .htm.
+        filegenerator = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
         FileName = String.Empty
 
 

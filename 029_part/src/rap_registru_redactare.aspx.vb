@@ -176,7 +176,7 @@ Partial Public Class rap_registru_redactare
 
             CType(Session("SessionParameters"), clPageSessionParameters).PRINT = True
 
-            hiddenReportStamp.Value = Left(Math.Abs(Date.Now.GetHashCode).ToString, 5)
+            hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
         End If
     End Sub
 
@@ -270,6 +270,9 @@ Partial Public Class rap_registru_redactare
             html_body = ReportsUtilities.FormatHtmlDocument(html_body, CStr(Session("nume_user")))
 
             Dim sDocumentFileName As String = String.Empty
+            If Not System.Text.RegularExpressions.Regex.IsMatch(hiddenReportStamp.Value, "\A[0-9]+\z") Then
+                hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+            End If
             sDocumentFileName = "r" & hiddenReportStamp.Value & "GetRedactorsDocuments_(" & comboPages.SelectedItem.Text.Trim() & ").doc"
 
             ReportsUtilities.PutStringToFile(html_body, ReportsFolder & "\" & sDocumentFileName)

@@ -132,7 +132,7 @@ Public Class rap_registru_informativ
             divPreview.Visible = True
             FillComboboxWithPages(total_count \ PAGE_SIZE + 1, total_count Mod PAGE_SIZE)
 
-            hiddenReportStamp.Value = Left(Math.Abs(DateTime.Now.GetHashCode).ToString(), 5)
+            hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
         End If
     End Sub
 
@@ -237,6 +237,9 @@ Public Class rap_registru_informativ
 
             htmlRepeaterString = ReportsUtilities.GetHeader(UCase(Session("nume_institutie")), Session("nume_dep"), divTitle2.InnerText) + "<br />" & vbNewLine & htmlRepeaterString
             Dim docName As String = String.Empty
+            If Not System.Text.RegularExpressions.Regex.IsMatch(hiddenReportStamp.Value, "\A[0-9]+\z") Then
+                hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+            End If
             docName = "r" & hiddenReportStamp.Value & "RapPar03_RegistruInformativ_(" & comboPages.SelectedItem.Text.Trim + ")_html.doc"
             ReportsUtilities.PutStringToFile(htmlRepeaterString, ReportsFolder & "\" & docName)
             hypDownloadDocument.Text = docName.Replace("_html", "")

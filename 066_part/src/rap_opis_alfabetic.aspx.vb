@@ -130,7 +130,7 @@ Public Class rap_opis_alfabetic
         divPreview.Visible = True
         FillComboboxWithPages((total_count \ PAGE_SIZE) + 1, total_count Mod PAGE_SIZE)
 
-        hiddenReportStamp.Value = Left(Math.Abs(DateTime.Now.GetHashCode).ToString, 5)
+        hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
 
     End Sub
 
@@ -206,6 +206,9 @@ Public Class rap_opis_alfabetic
 
         Dim reportFileName As String = String.Empty
 
+        If Not System.Text.RegularExpressions.Regex.IsMatch(hiddenReportStamp.Value, "\A[0-9]+\z") Then
+            hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+        End If
         reportFileName = "r" & hiddenReportStamp.Value & "RapPar02_OpisAlfabetic_(" & comboPages.SelectedItem.Text.Trim() & ").doc"
         ReportsUtilities.PutStringToFile(htmlOriginalText, ReportsFolder & "\" & reportFileName)
         ReportsUtilities.FormatWordDocument(ReportsFolder & "\" & reportFileName, rbA3.Checked, rbLandscape.Checked, 8, 0.7)

@@ -383,6 +383,9 @@ Partial Class sedinta_lista_print2
         contents = ReportsUtilities.FormatHtmlDocument(contents, Page.Session("nume_user"))
 
         fileName = String.Empty
+        If Not System.Text.RegularExpressions.Regex.IsMatch(hiddenReportStamp.Value, "\A[0-9]+\z") Then
+            hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+        End If
         fileName = "r" & hiddenReportStamp.Value & "Rap_ListaSedintaPerPageCYLALIA.doc"
         ReportsUtilities.PutStringToFile(contents, ReportsFolder & "\" & fileName)
         ReportsUtilities.FormatWordDocument(ReportsFolder & "\" & fileName, False, False, 8, 0.7)

@@ -89,7 +89,7 @@ Partial Class rap_registru_intern
 
             FillComboboxWithPages(total_count \ PAGE_SIZE + 1, total_count Mod PAGE_SIZE)
 
-            hiddenReportStamp.Value = Left(Math.Abs(DateTime.Now.GetHashCode).ToString(), 5)
+            hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
 
         Else
 
@@ -180,6 +180,9 @@ Partial Class rap_registru_intern
 
             'Save report to disk
             Dim FileName As String = String.Empty
+            If Not System.Text.RegularExpressions.Regex.IsMatch(hiddenReportStamp.Value, "\A[0-9]+\z") Then
+                hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+            End If
             FileName = "r" & hiddenReportStamp.Value & "RapPar01_RegistruGeneral_(" & comboPages.SelectedItem.Text.Trim() & ")" & "_html" & ".doc"
             ReportsUtilities.PutStringToFile(Html, ReportsFolder & "\" & FileName)
             hypDownloadDocument.Text = FileName.Replace("_html", "")
@@ -637,7 +640,7 @@ Partial Class rap_registru_intern
     End Function
 
     Private Sub ExportReportToWord(ByVal page_number As Integer, ByVal page_size As Integer, ByVal FolderName As String)
-        Dim fileName As String = Mid(Now.GetHashCode.ToString("0000000"), 2, 6)
+        Dim fileName As String = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
 
         fileName = fileName & "RegistruGeneral_"
 

@@ -146,7 +146,7 @@ Public Class rap_registru_termene
 
         FillComboboxWithPages(total_count \ PAGE_SIZE + 1, total_count Mod PAGE_SIZE)
 
-        hiddenReportStamp.Value = Left(Math.Abs(System.DateTime.Now.GetHashCode).ToString, 5)
+        hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
 
 
     End Sub
@@ -255,6 +255,9 @@ Public Class rap_registru_termene
             HTMLReport = ReportsUtilities.FormatHtmlDocument(HTMLReport, CType(Me.Session.Item("nume_user"), String))
 
             sFileName = String.Empty
+            If Not System.Text.RegularExpressions.Regex.IsMatch(hiddenReportStamp.Value, "\A[0-9]+\z") Then
+                hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+            End If
             sFileName = "r" + hiddenReportStamp.Value + "RapPar04_RegistruTermene_(" + comboPages.SelectedItem.Text.Trim + ").doc"
             ReportsUtilities.PutStringToFile(HTMLReport, ReportsFolder + "\" + sFileName)
 

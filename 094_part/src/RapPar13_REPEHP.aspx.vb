@@ -106,7 +106,7 @@ Public Class RapPar13_REPEHP
 
         FillComboboxWithPages(total_count \ PAGE_SIZE + 1, LastPageItemsCount)
 
-        hiddenReportStamp.Value = Left(Math.Abs(DateTime.Now.GetHashCode()).ToString(), 5)
+        hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
 
     End Sub
 
@@ -183,6 +183,9 @@ Public Class RapPar13_REPEHP
             sHtml = ReportsUtilities.FormatHtmlDocument(sHtml, Session("nume_user"))
 
             sDocument = String.Empty
+            If Not System.Text.RegularExpressions.Regex.IsMatch(hiddenReportStamp.Value, "\A[0-9]+\z") Then
+                hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+            End If
             sDocument = ("r" & hiddenReportStamp.Value & "RapPar13_REPEHP_(" & comboPages.SelectedItem.Text.Trim() & ").doc")
 
             ReportsUtilities.PutStringToFile(sHtml, ReportsFolder & "\" & sDocument)

@@ -68,9 +68,9 @@ Partial Class RapPar07_MandatelorDeArestarePreventiva
         ' For 2,500 rows this passes 3 and 500, giving items 1-1000, 1001-2000 and 2001-2500.
         FillComboboxWithPages(total_count \ PAGE_SIZE + 1, total_count Mod PAGE_SIZE)
 
-        ' Five digits from the current time's hash; the hidden field keeps the stamp across page
-        ' changes so every page of one filter run shares it.
-        Me.hiddenReportStamp.Value = Left(CInt(Math.Abs(System.DateTime.Now.GetHashCode())).ToString(), 5)
+        ' A random number; the hidden field keeps the stamp across page changes so every page of
+        ' one filter run shares it.
+        Me.hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
 
     End Sub
 
@@ -182,7 +182,7 @@ Partial Class RapPar07_MandatelorDeArestarePreventiva
         ' The stamp returns from the browser in a hidden field, so only digits may reach the file
         ' name; anything else is replaced by a fresh stamp.
         If Not System.Text.RegularExpressions.Regex.IsMatch(Me.hiddenReportStamp.Value, "\A[0-9]+\z") Then
-            Me.hiddenReportStamp.Value = Left(CInt(Math.Abs(System.DateTime.Now.GetHashCode())).ToString(), 5)
+            Me.hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
         End If
 
         ' The page range in the name gives each page its own document.

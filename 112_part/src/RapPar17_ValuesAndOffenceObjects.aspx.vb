@@ -112,7 +112,7 @@ Partial Class RapPar17_ValuesAndOffenceObjects
         FillComboboxWithPages(total_count \ PAGE_SIZE + 1, total_count Mod PAGE_SIZE)
 
         ' hidden control, number stamp pentru fisier temp al raportului generat
-        hiddenReportStamp.Value = Left(Math.Abs(System.DateTime.Now.GetHashCode()).ToString(), 5)
+        hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
 
     End Sub
 
@@ -241,6 +241,9 @@ Partial Class RapPar17_ValuesAndOffenceObjects
             'scriere document HTML current in fisier dintr-un folder "temp" sub template reports
             sFileName = ""
             ' The combo text puts the row range in the name, for example "(1001-2000)".
+            If Not System.Text.RegularExpressions.Regex.IsMatch(hiddenReportStamp.Value, "\A[0-9]+\z") Then
+                hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+            End If
             sFileName = "r" + hiddenReportStamp.Value + "RapPar17_ValuesAndOffenceObjects_(" & comboPages.SelectedItem.Text.Trim & ").doc"
 
             ReportsUtilities.PutStringToFile(sContent, ReportsFolder & "\" & sFileName)
