@@ -168,7 +168,7 @@ Public Class Combo_Tree
 		End If
 
 		myPage.Response.Write("<input type=hidden name=""" & nume_combo & """ value=""" & valoare_id & """>" & vbLf)
-		myPage.Response.Write("<input type=""Text"" value=""" & v_val_nume_combo & """ readonly name=""edit_area_" & nume_combo & """ style=""width:92%;"" onclick=""combo_tree_afiseaza_tree('" & nume_combo & "');""><IMG src=""imagesNEW/buton_combo.gif"" align=absmiddle onclick=""combo_tree_afiseaza_tree('" & nume_combo & "');""><br>" & vbLf)
+		myPage.Response.Write("<input type=""Text"" value=""" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(v_val_nume_combo)) & """ readonly name=""edit_area_" & nume_combo & """ style=""width:92%;"" onclick=""combo_tree_afiseaza_tree('" & nume_combo & "');""><IMG src=""imagesNEW/buton_combo.gif"" align=absmiddle onclick=""combo_tree_afiseaza_tree('" & nume_combo & "');""><br>" & vbLf)
 		myPage.Response.Write("<div name=""layer_tree_" & nume_combo & """ id=""layer_tree_" & nume_combo & """ style=""background-color:#fffcf0; border:solid 1px #7f9db9; height:" & inaltime & "px; width:auto; z-Index:1000; overflow:scroll; position:absolute; visibility:hidden;"" align=left>" & vbLf)
 		myPage.Response.Write("<nobr><IMG src=""images/cerc.gif"" border=0 align=""absmiddle"">" & vbLf)
 		Dim color, bgcolor
@@ -274,7 +274,7 @@ Public Class Combo_Tree
 		End While
 
 		myPage.Response.Write("	</div>" & vbLf)
-		myPage.Response.Write("<div name=""div_calea_completa_" & nume_combo & """ id=""div_calea_completa_" & nume_combo & """ style=""width:auto;"">" & v_calea_completa & "</div>" & vbLf)
+		myPage.Response.Write("<div name=""div_calea_completa_" & nume_combo & """ id=""div_calea_completa_" & nume_combo & """ style=""width:auto;"">" & myPage.Server.HtmlEncode(Convert.ToString(v_calea_completa)) & "</div>" & vbLf)
 
 		l_CSQL = Nothing
 		l_CSQL2 = Nothing
@@ -326,11 +326,12 @@ Public Class Combo_Tree
 		End If
 
 		myPage.Response.Write("<input type=hidden name=""" & nume_combo & """ value=""" & valoare_id & """>" & vbLf)
-		myPage.Response.Write("<input type=""Text"" value=""" & v_val_nume_combo & """ readonly name=""edit_area_" & nume_combo & """ style=""width:" & (latime - 16) & "px;"" onclick=""combo_tree_afiseaza_tree('" & nume_combo & "');""><IMG src=""imagesNEW/buton_combo.gif"" align=absmiddle onclick=""combo_tree_afiseaza_tree('" & nume_combo & "');""><br>" & vbLf)
+		myPage.Response.Write("<input type=""Text"" value=""" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(v_val_nume_combo)) & """ readonly name=""edit_area_" & nume_combo & """ style=""width:" & (latime - 16) & "px;"" onclick=""combo_tree_afiseaza_tree('" & nume_combo & "');""><IMG src=""imagesNEW/buton_combo.gif"" align=absmiddle onclick=""combo_tree_afiseaza_tree('" & nume_combo & "');""><br>" & vbLf)
 		myPage.Response.Write("<div name=""layer_tree_" & nume_combo & """ id=""layer_tree_" & nume_combo & """ style=""background-color:#fffcf0; border:solid 1px #7f9db9; height:" & inaltime & "px; width:" & (latime + 4) & "px; z-Index:1000; overflow:scroll; position:absolute; visibility:hidden;"" align=left>" & vbLf)
 		myPage.Response.Write("<nobr><IMG src=""images/cerc.gif"" border=0 align=""absmiddle"">" & vbLf)
 		Dim color, bgcolor
-		If IsNullValue(valoare_id) = True Or CStr(valoare_id) = "0" Or CStr(valoare_id) = "" Then
+		If IsNullValue(valoare_id) = True OrElse CStr(valoare_id) = "0" OrElse CStr(valoare_id) = "" Then
+			If IsNullValue(valoare_id) Then valoare_id = ""
 			bgcolor = "#e0e0f0"
 			color = "#a00000"
 			myPage.Response.Write("<script>" & vbLf)
@@ -432,7 +433,7 @@ Public Class Combo_Tree
 		End While
 
 		myPage.Response.Write("	</div>" & vbLf)
-		myPage.Response.Write("<div name=""div_calea_completa_" & nume_combo & """ id=""div_calea_completa_" & nume_combo & """ style=""width:" & (latime - 16) & "px;"">" & v_calea_completa & "</div>" & vbLf)
+		myPage.Response.Write("<div name=""div_calea_completa_" & nume_combo & """ id=""div_calea_completa_" & nume_combo & """ style=""width:" & (latime - 16) & "px;"">" & myPage.Server.HtmlEncode(Convert.ToString(v_calea_completa)) & "</div>" & vbLf)
 
 		l_CSQL = Nothing
 		l_CSQL2 = Nothing
@@ -492,12 +493,13 @@ Public Class Combo_Tree
 		End If
 
 		myPage.Response.Write("<input type=hidden name=""" & nume_combo & """ value=""" & valoare_id & """>" & vbLf)
-		myPage.Response.Write("<input type=""Text"" value=""" & v_val_nume_combo & """ readonly name=""edit_area_" & nume_combo & """ style=""width:" & (latime - 16) & "px;"" onclick=""combo_tree_afiseaza_tree('" & nume_combo & "');""><IMG src=""imagesNEW/buton_combo.gif"" align=absmiddle onclick=""combo_tree_afiseaza_tree('" & nume_combo & "');""><br>" & vbLf)
+		myPage.Response.Write("<input type=""Text"" value=""" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(v_val_nume_combo)) & """ readonly name=""edit_area_" & nume_combo & """ style=""width:" & (latime - 16) & "px;"" onclick=""combo_tree_afiseaza_tree('" & nume_combo & "');""><IMG src=""imagesNEW/buton_combo.gif"" align=absmiddle onclick=""combo_tree_afiseaza_tree('" & nume_combo & "');""><br>" & vbLf)
 		myPage.Response.Write("<div name=""layer_tree_" & nume_combo & """ id=""layer_tree_" & nume_combo & """ style=""background-color:#fffcf0; border:solid 1px #7f9db9; height:" & inaltime & "px; width:" & (latime + 4) & "px; z-Index:1000; overflow:scroll; position:absolute; visibility:hidden;"" align=left>" & vbLf)
 		myPage.Response.Write("<nobr><IMG src=""images/cerc.gif"" border=0 align=""absmiddle"">" & vbLf)
 		' nod sintetic
 		Dim color, bgcolor
-		If IsNullValue(valoare_id) = True Or CStr(valoare_id) = "0" Or CStr(valoare_id) = "" Then
+		If IsNullValue(valoare_id) = True OrElse CStr(valoare_id) = "0" OrElse CStr(valoare_id) = "" Then
+			If IsNullValue(valoare_id) Then valoare_id = ""
 			bgcolor = "#e0e0f0"
 			color = "#a00000"
 			myPage.Response.Write("<script>")
@@ -531,7 +533,7 @@ Public Class Combo_Tree
 			Next
 		End If
 
-		myPage.Response.Write(" </div><div name=""div_calea_completa_" & nume_combo & """ id=""div_calea_completa_" & nume_combo & """ style=""width:" & (latime - 16) & "px"">" & v_calea_completa & "</div>" & vbLf)
+		myPage.Response.Write(" </div><div name=""div_calea_completa_" & nume_combo & """ id=""div_calea_completa_" & nume_combo & """ style=""width:" & (latime - 16) & "px"">" & myPage.Server.HtmlEncode(Convert.ToString(v_calea_completa)) & "</div>" & vbLf)
 	End Sub
 
 	Private Function CreateNode(ByVal nume_combo As String, ByVal dsData As DataSet, ByVal drNode As DataRow, ByVal camp_id As String, ByVal camp_nume As String, ByVal camp_id_parinte As String, ByVal ordonare As String, ByVal valoare_id As Object, ByVal notify As Boolean) As Boolean

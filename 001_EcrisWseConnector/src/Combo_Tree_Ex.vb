@@ -149,7 +149,7 @@ Public Class Combo_Tree_Ex
         myPage.Response.Write("<nobr><IMG src=""images/cerc.gif"" border=0 align=""absmiddle"">")
 
         Dim culoare_font, culoare_bg
-        If IsNullValue(valoare_id) Or CStr(valoare_id) = "0" Or CStr(valoare_id) = "" Then
+        If IsNullValue(valoare_id) OrElse CStr(valoare_id) = "0" OrElse CStr(valoare_id) = "" Then
             culoare_bg = "#e0e0f0"
             culoare_font = "#a00000"
         Else
