@@ -187,7 +187,7 @@ Public Class CNrDosar
         myPage.Response.Write("<div class=TitluPagina>" & str)
 
 
-        If id_dosar <> 0 Then
+        If Val(id_dosar) <> 0 Then
             myPage.Response.Write("&nbsp;<span><a class=Link href='" & myPage.ResolveClientUrl("~\dosar_detalii.aspx") & "?id_dosar=" & id_dosar & "'>" & myPage.Inloc(NrNationalDosar) & "</a></span>")
     Else
             myPage.Response.Write("<div class=mesajEroare>Nu există nici un dosar cu acest număr în baza de date </div>")
@@ -199,7 +199,7 @@ Public Class CNrDosar
     Public Function GetLink(ByVal str As String) As String
         Dim result As String = "<div class=TitluPagina>" & str
 
-        If id_dosar <> 0 Then
+        If Val(id_dosar) <> 0 Then
             result = result & "&nbsp;<span><a class=Link href='" & myPage.ResolveClientUrl("~\dosar_detalii.aspx") & "?id_dosar=" & id_dosar & "'>" & myPage.Inloc(NrNationalDosar) & "</a></span>"
         Else
             result = result & "<div class=mesajEroare>Nu există nici un dosar cu acest număr în baza de date </div>"
@@ -213,7 +213,7 @@ Public Class CNrDosar
 
         If Not String.IsNullOrEmpty(str) Then myPage.Response.Write(str)
 
-        If id_dosar <> 0 Then
+        If Val(id_dosar) <> 0 Then
             myPage.Response.Write("<span><a class=Link href='" & myPage.ResolveClientUrl("~\dosar_detalii.aspx") & "?id_dosar=" & id_dosar & "'>" & myPage.Inloc(NrNationalDosar) & "</a></span>")
     Else
             myPage.Response.Write("<div class=mesajEroare>Nu există nici un dosar cu acest număr în baza de date </div>")
@@ -224,7 +224,7 @@ Public Class CNrDosar
     Public Function GetLinkWithoutDiv(ByVal str As String) As String
         Dim result As String = str
 
-        If id_dosar <> 0 Then
+        If Val(id_dosar) <> 0 Then
             result = result & "<span><a class=Link href='" & myPage.ResolveClientUrl("~\dosar_detalii.aspx") & "?id_dosar=" & id_dosar & "'>" & myPage.Inloc(NrNationalDosar) & "</a></span>"
         Else
             result = result & "<div class=mesajEroare>Nu există nici un dosar cu acest număr în baza de date </div>"
