@@ -982,9 +982,8 @@ Public Class Execution
     End Function
 
     ''' <summary>
-    ''' Creates every object in Me.Objects inside the caller's transaction. No return value is ever
-    ''' assigned, so the result is always 0, and a failed object shows up only as an exception from
-    ''' CreateNew. Me.Objects must not be Nothing.
+    ''' Creates every object in Me.Objects inside the caller's transaction and returns the first
+    ''' non-zero result of an object's CreateNew, or 0. Me.Objects must not be Nothing.
     ''' </summary>
     Protected Function SaveObjects(ByRef transaction As SqlClient.SqlTransaction) As Integer
         Dim spObject As CStoredProcSQL
@@ -992,7 +991,8 @@ Public Class Execution
         spObject = New CStoredProcSQL("Executions_Penal_Modify")
         Dim execObject As ExecutionObject
         For Each execObject In Me.Objects
-            execObject.CreateNew(transaction, True)
+            SaveObjects = execObject.CreateNew(transaction, True)
+            If SaveObjects <> 0 Then Exit For
         Next
     End Function
 
