@@ -110,7 +110,7 @@ Partial Class rap_registru_warrants
     total_count = dsReports.Tables(0).Rows.Count
 
     ' Integer division plus one. For example, 2500 rows give 3 pages.
-    Me.lblNumberOfPages.Text = total_count \ PAGE_SIZE + 1
+    Me.lblNumberOfPages.Text = (total_count - 1) \ PAGE_SIZE + 1
 
     '--calculare pagina curenta
     'nr_crt initial = nr_crt_curent - 1

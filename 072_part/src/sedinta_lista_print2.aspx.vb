@@ -112,7 +112,7 @@ Partial Class sedinta_lista_print2
         ds.EnforceConstraints = True
         ds.Namespace = "EcrisRegistry"
 
-        lblNumberOfPages.Text = CStr(total_count \ PAGE_SIZE + 1)
+        lblNumberOfPages.Text = CStr((total_count - 1) \ PAGE_SIZE + 1)
         LIST_COUNTER = (current_page - 1) * PAGE_SIZE
 
         If Not IsPostBack Then

@@ -68,7 +68,7 @@ Partial Public Class Rap_ExecutareIncheierilorPenalePronuntate
 
         ' Page count is integer division plus one. For example, 2500 rows with 1000 per page gives
         ' 2 + 1 = 3 pages.
-        lblNumberOfPages.Text = (total_count \ PAGE_SIZE) + 1
+        lblNumberOfPages.Text = (total_count - 1) \ PAGE_SIZE + 1
 
         ' Row numbers continue across pages. On page 3 the counter starts at 2000, so the first
         ' row shown is numbered 2001.

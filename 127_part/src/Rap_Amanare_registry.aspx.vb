@@ -132,7 +132,7 @@ Public Class Rap_Amanare_Registry
         'Set Namespace property to avoid error during Serialization:
         ds.Namespace = "EcrisRegistry"
 
-        Me.lblNumberOfPages.Text = total_count \ PAGE_SIZE + 1
+        Me.lblNumberOfPages.Text = (total_count - 1) \ PAGE_SIZE + 1
         LIST_COUNTER = (current_page - 1) * PAGE_SIZE
         Repeater1.DataSource = ds
         Repeater1.DataBind()
