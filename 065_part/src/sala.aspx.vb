@@ -151,6 +151,7 @@ Public Class AdminSala
         Dim nIndex As Integer
 
         Try
+            If e.CommandName = "Page" Then Return
             nIndex = CType(e.CommandArgument.ToString(), Integer)
             rowSelected = CourtsGridView1.Rows(Integer.Parse(e.CommandArgument.ToString()))
 

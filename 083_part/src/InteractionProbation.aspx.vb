@@ -703,11 +703,12 @@ Public Class InteractionProbation
     End Sub
 
     Protected Sub CourtsGridView1_RowCommand(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewCommandEventArgs) Handles CourtsGridView1.RowCommand
-        ' GridView also raises RowCommand for its own sort and page commands, whose argument is
-        ' not a row index. Parsing then fails and the handler returns, leaving those commands to
-        ' the Sorting and PageIndexChanging handlers.
+        ' GridView also raises RowCommand for its own sort and page commands. A page command's
+        ' argument is a page number, so it returns here; a sort expression fails to parse and the
+        ' handler returns, leaving those commands to the Sorting and PageIndexChanging handlers.
         Dim row As GridViewRow = Nothing
         Try
+            If e.CommandName = "Page" Then Return
             row = CourtsGridView1.Rows(Integer.Parse(e.CommandArgument.ToString))
         Catch ex As Exception
             Return
