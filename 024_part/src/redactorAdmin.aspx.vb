@@ -293,6 +293,8 @@ Public Class AdminRedactor
     '''                        Show all - Enabled
     ''' </remarks>
     Protected Sub CourtsGridView1_Sorting(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewSortEventArgs)
+        If ViewState("FilterString") IsNot Nothing Then FilterString = CStr(ViewState("FilterString"))
+        If ViewState("NameFilter") IsNot Nothing Then NameFilter = CStr(ViewState("NameFilter"))
         GridDatabind()
     End Sub
 
@@ -383,8 +385,8 @@ Public Class AdminRedactor
         s &= "inner join v_Departament on v_L_Redactors.DepartmentID = v_Departament.id_departament "
 
         ' FilterString is a field that starts empty on every request. Only btnCauta_Click fills it
-        ' before binding, and paging restores the filter of the last bind; the other callers list
-        ' every drafter.
+        ' before binding, and paging and sorting restore the filter of the last bind; the other
+        ' callers list every drafter.
         If Not FilterString.Equals(String.Empty) Then s &= "WHERE " & FilterString
         Dim ds As New DataSet
         Dim stringSourcesArray As String()
