@@ -163,15 +163,15 @@ Partial Class IstoricRepartizareFaraPrim
 
 #Region "Clear Data"
 
-    ''' <summary>
-    ''' The stage checkboxes are not cleared here, so their filters still apply after a reset.
-    ''' </summary>
     Private Sub ClearFields()
         ddlDepartement.SelectedValue = "0"
         dpRepartizareDateFrom.sDate = ""
         dpRepartizareDateTo.sDate = ""
         txbNumarDosar.Text = ""
         txbNumarNational.Text = ""
+        acte_prealabile.Checked = False
+        procedura_filtru.Checked = False
+        camera_preliminara.Checked = False
     End Sub
 
 #End Region

@@ -136,6 +136,9 @@ Public Class IstoricRepartizareFaraPrimComplet
     Private Sub ClearFields()
         dpRepartizareDateFrom.dDate = DateTime.Now
         dpRepartizareDateTo.dDate = DateTime.Now
+        acte_prealabile.Checked = False
+        procedura_filtru.Checked = False
+        camera_preliminara.Checked = False
 
         ' The panel list uses the dates after they are reset to today above.
         ddlComplet.DataSource = Microsoft.ApplicationBlocks.Data.SqlHelper.ExecuteDataset(ConnectionString, CommandType.Text, "SELECT 0 As id_complet, '-- Alegeţi din listă --' As nume_complet UNION SELECT DISTINCT id_complet, nume_complet FROM DosareAlocatecompletIstoric WHERE data >= convert(datetime, @data_de_la + ' 00:00:00.000', 103) AND data <= convert(datetime, @data_pana_la + ' 23:59:59.997', 103) ORDER BY nume_complet", New SqlParameter("@data_de_la", dpRepartizareDateFrom.sDate & ""), New SqlParameter("@data_pana_la", dpRepartizareDateTo.sDate & ""))
