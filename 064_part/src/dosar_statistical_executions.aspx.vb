@@ -140,6 +140,9 @@ Public Class DosarStatisticalExecutions
 
             Dim linkButton As LinkButton = CType(e.CommandSource, LinkButton)
             Dim uxJFDossierObjectsGridIDHiddenField As HiddenField = CType(linkButton.Parent.FindControl("uxJFDossierObjectsGridID"), HiddenField)
+            If uxJFDossierObjectsGridIDHiddenField Is Nothing Then
+                Exit Sub
+            End If
 
             Dim uxFeedBackForAttributesCount As HiddenField = CType(linkButton.Parent.FindControl("uxJFDossierObjectsGridSimpleName"), HiddenField)
             dossierObjectID = Utilities.GetValueAsLong(uxJFDossierObjectsGridIDHiddenField.Value)

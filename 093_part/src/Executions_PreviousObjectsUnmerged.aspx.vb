@@ -299,6 +299,9 @@ Partial Class Executions_PreviousObjectsUnmerged
             Dim lnk As LinkButton = CType(e.CommandSource, LinkButton)
 
             Dim uxGridCurrentObjectValue As HiddenField = DirectCast(lnk.Parent.FindControl("uxGridCurrentObjectValue"), HiddenField)
+            If uxGridCurrentObjectValue Is Nothing Then
+                Exit Sub
+            End If
             Dim SelectedID As Long = Utilities.GetValueAsLong(uxGridCurrentObjectValue.Value)
             ' Ids of zero or below, from an empty or unreadable hidden field, are ignored.
             If SelectedID > 0 Then

@@ -316,6 +316,9 @@ Partial Class Executions_PreviousObjects
             ' The hidden field is in the same grid row as the clicked link and holds that row's
             ' record id.
             Dim hdField As HiddenField = link.Parent.FindControl("uxGridCurrentObjectValue")
+            If hdField Is Nothing Then
+                Exit Sub
+            End If
 
             ' in order to get a selected row, uxGridCurrentObjectValue HiddenField must contain a valid value
             Dim retIdD As Int64 = Utilities.GetValueAsLong(hdField.Value)

@@ -389,6 +389,7 @@ Partial Class Executions_Details_ncpp
         ' to that row and not to another one.
         Dim hdnObjectID As HiddenField = CType(but.Parent.FindControl("uxJFDossierObjectsGridID"), HiddenField)
         Dim hdnObjectSN As HiddenField = CType(but.Parent.FindControl("uxJFDossierObjectsGridSimpleName"), HiddenField)
+        If hdnObjectID Is Nothing Then Exit Sub
 
         Dim objectID As Long
         objectID = Utilities.GetValueAsLong(hdnObjectID.Value)
