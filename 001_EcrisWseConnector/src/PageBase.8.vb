@@ -36,7 +36,7 @@ Partial Public Class PageBase
         If HasValue(sql.Da("tipobiectdosar")) Then
             Response.Write(sql.Da("tipstadiuprocesualobiectdosar") & " - " & sql.Da("tipobiectdosar"))
         Else
-            Response.Write(sql.Da("obiect"))
+            Response.Write(Server.HtmlEncode(Convert.ToString(sql.Da("obiect"))))
         End If
         Response.Write("</TD>")
     End Sub

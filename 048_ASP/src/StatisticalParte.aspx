@@ -10,7 +10,7 @@
 <div id="divInfo" runat="server" class="mesajInfo"></div>
 <ecris:CourtsGridView ID="CourtsGridView1" runat="server" AutoGenerateColumns="false" AllowPaging="true" AllowSorting="true">
 <Columns>
-<asp:TemplateField HeaderText="Calitate" SortExpression="tipparteindosar"><ItemTemplate><%# Eval("tipparteindosar") %> <%# Eval("completare_tipcalitateparte") %></ItemTemplate></asp:TemplateField>
+<asp:TemplateField HeaderText="Calitate" SortExpression="tipparteindosar"><ItemTemplate><%# Eval("tipparteindosar") %> <%# Server.HtmlEncode(Convert.ToString(Eval("completare_tipcalitateparte"))) %></ItemTemplate></asp:TemplateField>
 <asp:TemplateField HeaderText="Nume" SortExpression="nume"><ItemTemplate><a href='StatisticalParte.aspx?id_dosar=<%# Eval("id_dosar") %>&amp;id_parte=<%# Eval("id_parte") %>'><%# Eval("nume") %></a></ItemTemplate></asp:TemplateField>
 <asp:TemplateField HeaderText="Clasa" SortExpression="tipclassnume"><ItemTemplate><%# Eval("tipclassnume") %></ItemTemplate></asp:TemplateField>
 <asp:CheckBoxField DataField="IsCompleted" HeaderText="Completată" />

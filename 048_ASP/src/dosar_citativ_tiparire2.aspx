@@ -16,7 +16,7 @@
 </asp:PlaceHolder>
 <asp:PlaceHolder ID="phParti" runat="server">
 <table>
-<asp:Repeater ID="rptParte" runat="server"><ItemTemplate><tr><td><%# Eval("nume") %></td><td><%# Eval("tipparteindosar") %> <%# Eval("completare_tipcalitateparte") %></td><td><%# Eval("adresa") %></td><td><%# Eval("judet") %></td></tr></ItemTemplate></asp:Repeater>
+<asp:Repeater ID="rptParte" runat="server"><ItemTemplate><tr><td><%# Eval("nume") %></td><td><%# Eval("tipparteindosar") %> <%# Server.HtmlEncode(Convert.ToString(Eval("completare_tipcalitateparte"))) %></td><td><%# Eval("adresa") %></td><td><%# Eval("judet") %></td></tr></ItemTemplate></asp:Repeater>
 </table>
 </asp:PlaceHolder>
 </form>
