@@ -131,6 +131,16 @@ Public Class dosar_comunicarep_creare
     Protected Sub saveForm(ByVal Sender As Object, ByVal e As System.EventArgs)
         Dim writeCmd As Boolean = False
         errorLabel.Text = ""
+        ' Every selected row is checked before anything is written, so a row without a communication
+        ' or document box of its own stops the save with no row saved.
+        Dim casete() As String = {"chkComunicare", "depuneInExemplare", "chkCerereChemare", "chkInscris", "chkReprezentant", "chkExtras", "chkIndeplinireProcedura", "chkIndica", "chkNumeParat", "chkDetaliiParti", "chkCNP", "chkDomiciliu",
+            "chkReprezentantDetalii", "chkObiect", "chkValoare", "chkDetaliiImobil", "chkMotive", "chkDovezi", "chkTaxaTimbru", "comunicareParat", "comunicareReclamant", "chkCitare", "chkReport"}
+        For Each item As RepeaterItem In partiRepeater.Items
+            If DirectCast(item.FindControl("parteSelected"), CheckBox).Checked AndAlso Not casete.Any(Function(c) DirectCast(item.FindControl(c), CheckBox).Checked) Then
+                errorLabel.Text = "Nu ati selectat nicio comunicare pentru cel putin una din parti!"
+                Exit Sub
+            End If
+        Next
 
         If GetParamValue("ddlSediuSec") = String.Empty Then
             id_sediusecundar = 0
@@ -256,8 +266,8 @@ Public Class dosar_comunicarep_creare
                 Dim val_PrimariePrezentare As String = DirectCast(item.FindControl("selPrezentarePrimarie"), DropDownList).SelectedValue
                 Dim val_LocatiePrezentare As String = DirectCast(item.FindControl("selLocatiePrezentare"), DropDownList).SelectedValue
                 Dim val_LocatieDetalii As String = DirectCast(item.FindControl("selLocatieDetalii"), TextBox).Text
-                ' Rows earlier in the loop have already run their command, so they stay saved when
-                ' a later row fails this check.
+                ' Every selected row was checked before the loop, so no row has been written when
+                ' this is reached.
                 If Not writeCmd Then
                     errorLabel.Text = "Nu ati selectat nicio comunicare pentru cel putin una din parti!"
                     Exit Sub
