@@ -168,11 +168,12 @@ Public Class Combo_Tree
 		End If
 
 		myPage.Response.Write("<input type=hidden name=""" & nume_combo & """ value=""" & valoare_id & """>" & vbLf)
-		myPage.Response.Write("<input type=""Text"" value=""" & v_val_nume_combo & """ readonly name=""edit_area_" & nume_combo & """ style=""width:92%;"" onclick=""combo_tree_afiseaza_tree('" & nume_combo & "');""><IMG src=""imagesNEW/buton_combo.gif"" align=absmiddle onclick=""combo_tree_afiseaza_tree('" & nume_combo & "');""><br>" & vbLf)
+		myPage.Response.Write("<input type=""Text"" value=""" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(v_val_nume_combo)) & """ readonly name=""edit_area_" & nume_combo & """ style=""width:92%;"" onclick=""combo_tree_afiseaza_tree('" & nume_combo & "');""><IMG src=""imagesNEW/buton_combo.gif"" align=absmiddle onclick=""combo_tree_afiseaza_tree('" & nume_combo & "');""><br>" & vbLf)
 		myPage.Response.Write("<div name=""layer_tree_" & nume_combo & """ id=""layer_tree_" & nume_combo & """ style=""background-color:#fffcf0; border:solid 1px #7f9db9; height:" & inaltime & "px; width:auto; z-Index:1000; overflow:scroll; position:absolute; visibility:hidden;"" align=left>" & vbLf)
 		myPage.Response.Write("<nobr><IMG src=""images/cerc.gif"" border=0 align=""absmiddle"">" & vbLf)
 		Dim color, bgcolor
-		If IsNullValue(valoare_id) = True Or CStr(valoare_id) = "0" Or CStr(valoare_id) = "" Then
+		If IsNullValue(valoare_id) = True OrElse CStr(valoare_id) = "0" OrElse CStr(valoare_id) = "" Then
+			If IsNullValue(valoare_id) Then valoare_id = ""
 			bgcolor = "#e0e0f0"
 			color = "#a00000"
 			myPage.Response.Write("<script>" & vbLf)
@@ -197,7 +198,7 @@ Public Class Combo_Tree
 		If Trim(camp_indice) <> "" Then
 			v_sql = v_sql & ", IsNull(" & camp_indice & ",'') AS " & camp_indice
 		End If
-		v_sql = v_sql & " FROM " & nume_tabela & " WITH (NOLOCK) WHERE IsNull(id_parinte,0) NOT IN (SELECT id FROM " & nume_tabela & " WITH (NOLOCK)"
+		v_sql = v_sql & " FROM " & nume_tabela & " WITH (NOLOCK) WHERE IsNull(" & camp_id_parinte & ",0) NOT IN (SELECT " & camp_id & " FROM " & nume_tabela & " WITH (NOLOCK)"
 		If (Not IsNullValue(filtru)) And Len(Trim(filtru)) > 0 Then
 			v_sql = v_sql & " WHERE " & filtru
 		End If
@@ -273,7 +274,7 @@ Public Class Combo_Tree
 		End While
 
 		myPage.Response.Write("	</div>" & vbLf)
-		myPage.Response.Write("<div name=""div_calea_completa_" & nume_combo & """ id=""div_calea_completa_" & nume_combo & """ style=""width:auto;"">" & v_calea_completa & "</div>" & vbLf)
+		myPage.Response.Write("<div name=""div_calea_completa_" & nume_combo & """ id=""div_calea_completa_" & nume_combo & """ style=""width:auto;"">" & myPage.Server.HtmlEncode(Convert.ToString(v_calea_completa)) & "</div>" & vbLf)
 
 		l_CSQL = Nothing
 		l_CSQL2 = Nothing
@@ -325,11 +326,12 @@ Public Class Combo_Tree
 		End If
 
 		myPage.Response.Write("<input type=hidden name=""" & nume_combo & """ value=""" & valoare_id & """>" & vbLf)
-		myPage.Response.Write("<input type=""Text"" value=""" & v_val_nume_combo & """ readonly name=""edit_area_" & nume_combo & """ style=""width:" & (latime - 16) & "px;"" onclick=""combo_tree_afiseaza_tree('" & nume_combo & "');""><IMG src=""imagesNEW/buton_combo.gif"" align=absmiddle onclick=""combo_tree_afiseaza_tree('" & nume_combo & "');""><br>" & vbLf)
+		myPage.Response.Write("<input type=""Text"" value=""" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(v_val_nume_combo)) & """ readonly name=""edit_area_" & nume_combo & """ style=""width:" & (latime - 16) & "px;"" onclick=""combo_tree_afiseaza_tree('" & nume_combo & "');""><IMG src=""imagesNEW/buton_combo.gif"" align=absmiddle onclick=""combo_tree_afiseaza_tree('" & nume_combo & "');""><br>" & vbLf)
 		myPage.Response.Write("<div name=""layer_tree_" & nume_combo & """ id=""layer_tree_" & nume_combo & """ style=""background-color:#fffcf0; border:solid 1px #7f9db9; height:" & inaltime & "px; width:" & (latime + 4) & "px; z-Index:1000; overflow:scroll; position:absolute; visibility:hidden;"" align=left>" & vbLf)
 		myPage.Response.Write("<nobr><IMG src=""images/cerc.gif"" border=0 align=""absmiddle"">" & vbLf)
 		Dim color, bgcolor
-		If IsNullValue(valoare_id) = True Or CStr(valoare_id) = "0" Or CStr(valoare_id) = "" Then
+		If IsNullValue(valoare_id) = True OrElse CStr(valoare_id) = "0" OrElse CStr(valoare_id) = "" Then
+			If IsNullValue(valoare_id) Then valoare_id = ""
 			bgcolor = "#e0e0f0"
 			color = "#a00000"
 			myPage.Response.Write("<script>" & vbLf)
@@ -355,7 +357,7 @@ Public Class Combo_Tree
 		If Trim(camp_indice) <> "" Then
 			v_sql = v_sql & ", IsNull(" & camp_indice & ",'') AS " & camp_indice
 		End If
-		v_sql = v_sql & " FROM " & nume_tabela & " WITH (NOLOCK) WHERE IsNull(id_parinte,0) NOT IN (SELECT id FROM " & nume_tabela & " WITH (NOLOCK)"
+		v_sql = v_sql & " FROM " & nume_tabela & " WITH (NOLOCK) WHERE IsNull(" & camp_id_parinte & ",0) NOT IN (SELECT " & camp_id & " FROM " & nume_tabela & " WITH (NOLOCK)"
 		If (Not IsNullValue(filtru)) And Len(Trim(filtru)) > 0 Then
 			v_sql = v_sql & " WHERE " & filtru
 		End If
@@ -431,7 +433,7 @@ Public Class Combo_Tree
 		End While
 
 		myPage.Response.Write("	</div>" & vbLf)
-		myPage.Response.Write("<div name=""div_calea_completa_" & nume_combo & """ id=""div_calea_completa_" & nume_combo & """ style=""width:" & (latime - 16) & "px;"">" & v_calea_completa & "</div>" & vbLf)
+		myPage.Response.Write("<div name=""div_calea_completa_" & nume_combo & """ id=""div_calea_completa_" & nume_combo & """ style=""width:" & (latime - 16) & "px;"">" & myPage.Server.HtmlEncode(Convert.ToString(v_calea_completa)) & "</div>" & vbLf)
 
 		l_CSQL = Nothing
 		l_CSQL2 = Nothing
@@ -482,18 +484,22 @@ Public Class Combo_Tree
 
 			If dv_data.Count <> 0 Then
 				v_val_nume_combo = dv_data.Item(0).Row.Item(camp_nume)
+				If Trim(camp_calea_completa) <> "" Then
+					v_calea_completa = dv_data.Item(0).Row.Item(camp_calea_completa)
+				End If
 			End If
 		Else
 			v_val_nume_combo = "-- Alegeţi din listă --"
 		End If
 
 		myPage.Response.Write("<input type=hidden name=""" & nume_combo & """ value=""" & valoare_id & """>" & vbLf)
-		myPage.Response.Write("<input type=""Text"" value=""" & v_val_nume_combo & """ readonly name=""edit_area_" & nume_combo & """ style=""width:" & (latime - 16) & "px;"" onclick=""combo_tree_afiseaza_tree('" & nume_combo & "');""><IMG src=""imagesNEW/buton_combo.gif"" align=absmiddle onclick=""combo_tree_afiseaza_tree('" & nume_combo & "');""><br>" & vbLf)
+		myPage.Response.Write("<input type=""Text"" value=""" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(v_val_nume_combo)) & """ readonly name=""edit_area_" & nume_combo & """ style=""width:" & (latime - 16) & "px;"" onclick=""combo_tree_afiseaza_tree('" & nume_combo & "');""><IMG src=""imagesNEW/buton_combo.gif"" align=absmiddle onclick=""combo_tree_afiseaza_tree('" & nume_combo & "');""><br>" & vbLf)
 		myPage.Response.Write("<div name=""layer_tree_" & nume_combo & """ id=""layer_tree_" & nume_combo & """ style=""background-color:#fffcf0; border:solid 1px #7f9db9; height:" & inaltime & "px; width:" & (latime + 4) & "px; z-Index:1000; overflow:scroll; position:absolute; visibility:hidden;"" align=left>" & vbLf)
 		myPage.Response.Write("<nobr><IMG src=""images/cerc.gif"" border=0 align=""absmiddle"">" & vbLf)
 		' nod sintetic
 		Dim color, bgcolor
-		If IsNullValue(valoare_id) = True Or CStr(valoare_id) = "0" Or CStr(valoare_id) = "" Then
+		If IsNullValue(valoare_id) = True OrElse CStr(valoare_id) = "0" OrElse CStr(valoare_id) = "" Then
+			If IsNullValue(valoare_id) Then valoare_id = ""
 			bgcolor = "#e0e0f0"
 			color = "#a00000"
 			myPage.Response.Write("<script>")
@@ -527,7 +533,7 @@ Public Class Combo_Tree
 			Next
 		End If
 
-		myPage.Response.Write(" </div><div name=""div_calea_completa_" & nume_combo & """ id=""div_calea_completa_" & nume_combo & """ style=""width:" & (latime - 16) & "px"">" & v_calea_completa & "</div>" & vbLf)
+		myPage.Response.Write(" </div><div name=""div_calea_completa_" & nume_combo & """ id=""div_calea_completa_" & nume_combo & """ style=""width:" & (latime - 16) & "px"">" & myPage.Server.HtmlEncode(Convert.ToString(v_calea_completa)) & "</div>" & vbLf)
 	End Sub
 
 	Private Function CreateNode(ByVal nume_combo As String, ByVal dsData As DataSet, ByVal drNode As DataRow, ByVal camp_id As String, ByVal camp_nume As String, ByVal camp_id_parinte As String, ByVal ordonare As String, ByVal valoare_id As Object, ByVal notify As Boolean) As Boolean

@@ -474,6 +474,7 @@ Public Class Execution
         Me.DetailsFromHigherCourt.ReadValues(ds)
         SetObjectsData(ds)
 
+        Return True
     End Function
 
     ''' <summary>
@@ -951,8 +952,8 @@ Public Class Execution
 
                             If SaveObjects(oTransaction) = 0 Then
                                 Try
-                                    rez = True
                                     oTransaction.Commit()
+                                    rez = True
 
                                 Catch exTransaction As Exception
 
@@ -981,9 +982,8 @@ Public Class Execution
     End Function
 
     ''' <summary>
-    ''' Creates every object in Me.Objects inside the caller's transaction. No return value is ever
-    ''' assigned, so the result is always 0, and a failed object shows up only as an exception from
-    ''' CreateNew. Me.Objects must not be Nothing.
+    ''' Creates every object in Me.Objects inside the caller's transaction and returns the first
+    ''' non-zero result of an object's CreateNew, or 0. Me.Objects must not be Nothing.
     ''' </summary>
     Protected Function SaveObjects(ByRef transaction As SqlClient.SqlTransaction) As Integer
         Dim spObject As CStoredProcSQL
@@ -991,7 +991,8 @@ Public Class Execution
         spObject = New CStoredProcSQL("Executions_Penal_Modify")
         Dim execObject As ExecutionObject
         For Each execObject In Me.Objects
-            execObject.CreateNew(transaction, True)
+            SaveObjects = execObject.CreateNew(transaction, True)
+            If SaveObjects <> 0 Then Exit For
         Next
     End Function
 
@@ -1654,6 +1655,7 @@ Public Class Execution
             execObject.SetAttributes(ds.Tables("ExecutionObjectsDetailsData"))
             Me.Objects.Add(execObject)
         Next
+        Return True
     End Function
     ''' <summary>
     ''' Returns the name of the way of execution from the lookup, or an empty string when none is
@@ -1713,7 +1715,7 @@ Public Class Execution
     End Function
 
     Private Sub CheckOutputDelimiter(ByRef value As String)
-        If Not String.IsNullOrEmpty(value) AndAlso value.Substring(0, value.Length - 1) <> "|" Then
+        If Not String.IsNullOrEmpty(value) AndAlso value.Substring(value.Length - 1) <> "|" Then
             value = value & "|"
         End If
     End Sub

@@ -163,7 +163,7 @@ Partial Public Class rap_registru_redactare
             DataSet1.Namespace = "EcrisRegistry"
 
 
-            lblNumberOfPages.Text = CStr(total_count \ PAGE_SIZE + 1)
+            lblNumberOfPages.Text = CStr((total_count - 1) \ PAGE_SIZE + 1)
             LIST_COUNTER = CInt((current_page - 1) * PAGE_SIZE)
 
             Repeater1.DataSource = DataSet1
@@ -176,7 +176,7 @@ Partial Public Class rap_registru_redactare
 
             CType(Session("SessionParameters"), clPageSessionParameters).PRINT = True
 
-            hiddenReportStamp.Value = Left(Math.Abs(Date.Now.GetHashCode).ToString, 5)
+            hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
         End If
     End Sub
 
@@ -270,6 +270,9 @@ Partial Public Class rap_registru_redactare
             html_body = ReportsUtilities.FormatHtmlDocument(html_body, CStr(Session("nume_user")))
 
             Dim sDocumentFileName As String = String.Empty
+            If Not System.Text.RegularExpressions.Regex.IsMatch(hiddenReportStamp.Value, "\A[0-9]+\z") Then
+                hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+            End If
             sDocumentFileName = "r" & hiddenReportStamp.Value & "GetRedactorsDocuments_(" & comboPages.SelectedItem.Text.Trim() & ").doc"
 
             ReportsUtilities.PutStringToFile(html_body, ReportsFolder & "\" & sDocumentFileName)
@@ -672,7 +675,7 @@ Partial Public Class rap_registru_redactare
 
             If iRetCode = -1 Then
                 WcMessagePlaceholder1.ErrorMessage = "Numar: " & iNumber & _
-                    "<br />Redactor: " & Server.HtmlDecode(current_row.Cells(8).Text) & _
+                    "<br />Redactor: " & current_row.Cells(8).Text & _
                     "<br />An: " & iYear.ToString & "<br />e folosit deja."
                 Return
             ElseIf iRetCode > 0 Then

@@ -140,6 +140,9 @@ Public Class DosarStatisticalExecutions
 
             Dim linkButton As LinkButton = CType(e.CommandSource, LinkButton)
             Dim uxJFDossierObjectsGridIDHiddenField As HiddenField = CType(linkButton.Parent.FindControl("uxJFDossierObjectsGridID"), HiddenField)
+            If uxJFDossierObjectsGridIDHiddenField Is Nothing Then
+                Exit Sub
+            End If
 
             Dim uxFeedBackForAttributesCount As HiddenField = CType(linkButton.Parent.FindControl("uxJFDossierObjectsGridSimpleName"), HiddenField)
             dossierObjectID = Utilities.GetValueAsLong(uxJFDossierObjectsGridIDHiddenField.Value)
@@ -352,6 +355,8 @@ Public Class DosarStatisticalExecutions
 
         If uxAttributesTreeView.Nodes.Count = 0 Then
             uxFeedBackForAttributesCountLabel.Text = "Obiectul nu are atribute specificate"
+        Else
+            uxFeedBackForAttributesCountLabel.Text = String.Empty
         End If
     End Sub
 
@@ -620,6 +625,7 @@ Public Class DosarStatisticalExecutions
             Try
                 transaction.Commit()
             Catch 'commit nu a reusit
+                Throw
             End Try
             conn.Close()
         Catch ex As Exception
@@ -629,6 +635,7 @@ Public Class DosarStatisticalExecutions
                 conn.Close()
             Catch _ex As Exception
             End Try
+            Throw
         End Try
     End Sub
 

@@ -48,7 +48,7 @@ Public Class rap_opis_alfabetic
     Private current_page As Integer = 0
     Private PAGE_SIZE = 1000
 
-    Protected litere() As String = {"A", "Ă", "Â", "B", "C", "D", "E", "F", "G", "H", "I", "Î", "J", "K", "H", "I", "J", "K", "L", "M", "N", "O", "P", "Q", "R", "S", "Ş", "T", "Ţ", "U", "V", "W", "X", "Y", "Z", "Toate", ""}
+    Protected litere() As String = {"A", "Ă", "Â", "B", "C", "D", "E", "F", "G", "H", "I", "Î", "J", "K", "L", "M", "N", "O", "P", "Q", "R", "S", "Ş", "T", "Ţ", "U", "V", "W", "X", "Y", "Z", "Toate", ""}
 
     Private linkLetter(UBound(litere)) As LinkButton
     Private MAXELETTERS As Integer = UBound(litere)
@@ -119,7 +119,7 @@ Public Class rap_opis_alfabetic
         ds.EnforceConstraints = True
         ds.Namespace = "EcrisRegistry"
 
-        lblNumberOfPages.Text = CStr(total_count \ PAGE_SIZE + 1)
+        lblNumberOfPages.Text = CStr((total_count - 1) \ PAGE_SIZE + 1)
 
         LIST_COUNTER = (current_page - 1) * PAGE_SIZE
 
@@ -130,7 +130,7 @@ Public Class rap_opis_alfabetic
         divPreview.Visible = True
         FillComboboxWithPages((total_count \ PAGE_SIZE) + 1, total_count Mod PAGE_SIZE)
 
-        hiddenReportStamp.Value = Left(Math.Abs(DateTime.Now.GetHashCode).ToString, 5)
+        hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
 
     End Sub
 
@@ -206,6 +206,9 @@ Public Class rap_opis_alfabetic
 
         Dim reportFileName As String = String.Empty
 
+        If Not System.Text.RegularExpressions.Regex.IsMatch(hiddenReportStamp.Value, "\A[0-9]+\z") Then
+            hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+        End If
         reportFileName = "r" & hiddenReportStamp.Value & "RapPar02_OpisAlfabetic_(" & comboPages.SelectedItem.Text.Trim() & ").doc"
         ReportsUtilities.PutStringToFile(htmlOriginalText, ReportsFolder & "\" & reportFileName)
         ReportsUtilities.FormatWordDocument(ReportsFolder & "\" & reportFileName, rbA3.Checked, rbLandscape.Checked, 8, 0.7)

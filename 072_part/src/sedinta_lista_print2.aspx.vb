@@ -112,7 +112,7 @@ Partial Class sedinta_lista_print2
         ds.EnforceConstraints = True
         ds.Namespace = "EcrisRegistry"
 
-        lblNumberOfPages.Text = CStr(total_count \ PAGE_SIZE + 1)
+        lblNumberOfPages.Text = CStr((total_count - 1) \ PAGE_SIZE + 1)
         LIST_COUNTER = (current_page - 1) * PAGE_SIZE
 
         If Not IsPostBack Then
@@ -123,7 +123,7 @@ Partial Class sedinta_lista_print2
         Repeater1.DataSource = ds
         Repeater1.DataBind()
 
-        hiddenReportStamp.Value = Left(Math.Abs(DateTime.Now.GetHashCode).ToString(), 5)
+        hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
 
     End Sub
 
@@ -383,6 +383,9 @@ Partial Class sedinta_lista_print2
         contents = ReportsUtilities.FormatHtmlDocument(contents, Page.Session("nume_user"))
 
         fileName = String.Empty
+        If Not System.Text.RegularExpressions.Regex.IsMatch(hiddenReportStamp.Value, "\A[0-9]+\z") Then
+            hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+        End If
         fileName = "r" & hiddenReportStamp.Value & "Rap_ListaSedintaPerPageCYLALIA.doc"
         ReportsUtilities.PutStringToFile(contents, ReportsFolder & "\" & fileName)
         ReportsUtilities.FormatWordDocument(ReportsFolder & "\" & fileName, False, False, 8, 0.7)

@@ -21,6 +21,7 @@ Partial Class Executions_PreviousObjectsUnmerged
     ''' hidden fields carry the ids across later postbacks.
     ''' </summary>
     Protected Overrides Sub OnLoad(ByVal e As EventArgs)
+        MyBase.OnLoad(e)
         utils = New ExecutionsUtils(DirectCast(Me, PageBase))
         If Not Page.IsPostBack Then
 
@@ -135,7 +136,7 @@ Partial Class Executions_PreviousObjectsUnmerged
         If ValidateGui() Then
             isModified = utils.SaveModifyExecutionsPreviousObjectsUnmergedData(uxCurrentPreviousID.Value, uxtxtFapte.Text, uxPreviousObjectID.Value, _
                                                    uxtxtPedeapsa1.Text, uxtxtPedeapsa2.Text, uxtxtPedeapsa3.Text,
-                                                      uxtxtPedeapsa4.Text, uxddlCurrency.SelectedValue, uxddlslctField.SelectedValue, "1")
+                                                      utils.GetMoneyValueAsDecimal(uxtxtPedeapsa4.Text, Nothing), uxddlCurrency.SelectedValue, uxddlslctField.SelectedValue, "1")
 
         End If
 
@@ -298,6 +299,9 @@ Partial Class Executions_PreviousObjectsUnmerged
             Dim lnk As LinkButton = CType(e.CommandSource, LinkButton)
 
             Dim uxGridCurrentObjectValue As HiddenField = DirectCast(lnk.Parent.FindControl("uxGridCurrentObjectValue"), HiddenField)
+            If uxGridCurrentObjectValue Is Nothing Then
+                Exit Sub
+            End If
             Dim SelectedID As Long = Utilities.GetValueAsLong(uxGridCurrentObjectValue.Value)
             ' Ids of zero or below, from an empty or unreadable hidden field, are ignored.
             If SelectedID > 0 Then

@@ -93,7 +93,7 @@ Public Class RapPar13_REPEHP
         ds.EnforceConstraints = True
         ds.Namespace = "EcrisRegistry"
 
-        lblNumberOfPages.Text = total_count \ PAGE_SIZE + 1
+        lblNumberOfPages.Text = If(total_count > 0, (total_count - 1) \ PAGE_SIZE + 1, 1)
         LIST_COUNTER = (current_page - 1) * PAGE_SIZE
 
         Repeater1.DataSource = ds
@@ -106,7 +106,7 @@ Public Class RapPar13_REPEHP
 
         FillComboboxWithPages(total_count \ PAGE_SIZE + 1, LastPageItemsCount)
 
-        hiddenReportStamp.Value = Left(Math.Abs(DateTime.Now.GetHashCode()).ToString(), 5)
+        hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
 
     End Sub
 
@@ -183,6 +183,9 @@ Public Class RapPar13_REPEHP
             sHtml = ReportsUtilities.FormatHtmlDocument(sHtml, Session("nume_user"))
 
             sDocument = String.Empty
+            If Not System.Text.RegularExpressions.Regex.IsMatch(hiddenReportStamp.Value, "\A[0-9]+\z") Then
+                hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+            End If
             sDocument = ("r" & hiddenReportStamp.Value & "RapPar13_REPEHP_(" & comboPages.SelectedItem.Text.Trim() & ").doc")
 
             ReportsUtilities.PutStringToFile(sHtml, ReportsFolder & "\" & sDocument)
@@ -487,7 +490,7 @@ Public Class RapPar13_REPEHP
             sbHtml.Append(Minutes)
         End If
         sbHtml.Append("</td>")
-        sbHtml.Append("<tr>")
+        sbHtml.Append("</tr>")
 
         sbHtml.Append("</table>")
 

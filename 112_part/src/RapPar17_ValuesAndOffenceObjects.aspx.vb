@@ -95,7 +95,7 @@ Partial Class RapPar17_ValuesAndOffenceObjects
         newDataSet.Namespace = "EcrisRegistry"
 
         ' anuntare pe ce pagina se afla
-        lblNumberOfPages.Text = CStr(total_count \ PAGE_SIZE + 1)
+        lblNumberOfPages.Text = CStr(Math.Max(1, CInt((total_count + PAGE_SIZE - 1) \ PAGE_SIZE)))
 
 
         ' Row numbers continue across pages: page 3 starts counting after 2000.
@@ -112,7 +112,7 @@ Partial Class RapPar17_ValuesAndOffenceObjects
         FillComboboxWithPages(total_count \ PAGE_SIZE + 1, total_count Mod PAGE_SIZE)
 
         ' hidden control, number stamp pentru fisier temp al raportului generat
-        hiddenReportStamp.Value = Left(Math.Abs(System.DateTime.Now.GetHashCode()).ToString(), 5)
+        hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
 
     End Sub
 
@@ -241,6 +241,9 @@ Partial Class RapPar17_ValuesAndOffenceObjects
             'scriere document HTML current in fisier dintr-un folder "temp" sub template reports
             sFileName = ""
             ' The combo text puts the row range in the name, for example "(1001-2000)".
+            If Not System.Text.RegularExpressions.Regex.IsMatch(hiddenReportStamp.Value, "\A[0-9]+\z") Then
+                hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+            End If
             sFileName = "r" + hiddenReportStamp.Value + "RapPar17_ValuesAndOffenceObjects_(" & comboPages.SelectedItem.Text.Trim & ").doc"
 
             ReportsUtilities.PutStringToFile(sContent, ReportsFolder & "\" & sFileName)
@@ -361,7 +364,9 @@ Partial Class RapPar17_ValuesAndOffenceObjects
         report_DescriptionOfValues = String.Empty
 
         ' DescriptionOfCrimeObjects
-        report_DescriptionOfValues = ReportsUtilities.FormatHelper(DossierDataset.Tables(0).Rows(0).Item("CrimeObjectsText"), "")
+        If DossierDataset.Tables(0).Rows.Count > 0 Then
+            report_DescriptionOfValues = ReportsUtilities.FormatHelper(DossierDataset.Tables(0).Rows(0).Item("CrimeObjectsText"), "")
+        End If
 
         Dim dataRow As DataRow
         For Each dataRow In DossierDataset.Tables(0).Rows
