@@ -216,13 +216,13 @@ Partial Class Executions_Details
 
             ' An id of zero or below skips loading and leaves the solution controls showing their
             ' previous values.
-            Dim id_objexectExecutionBugFix As Long = Utilities.GetValueAsLong(txtObjectID.Value)
+            Dim objectID As Long = Utilities.GetValueAsLong(txtObjectID.Value)
 
-            If id_objexectExecutionBugFix > 0 Then
-                Me.uxJFObjectFrameworkDetails.SetDataSourceFromDB(id_objexectExecutionBugFix)
+            If objectID > 0 Then
+                Me.uxJFObjectFrameworkDetails.SetDataSourceFromDB(objectID)
 
                 Dim sdr As New CSQL_sql(Me)
-                sdr.AddBigIntAsID("objectID", id_objexectExecutionBugFix)
+                sdr.AddBigIntAsID("objectID", objectID)
                 ' The object id is passed as a parameter. One flat row of the view holds the
                 ' solution text, type, prison period and both fines with their currencies.
                 sdr.Open("SELECT SolutionText, N_TypeOfSolution_ID, IsImprisonmentEnabled, ImprisonmentDays, ImprisonmentMonths, ImprisonmentYears, IsFineEnabled, Fine, FineCurrency_ID, IsAdministrativeFineEnabled, AdministrativeFine, AdministrativeFineCurrency_ID, ChangeComments FROM v_Executions_Penal_Objects_FlatData WHERE id=@objectID")
