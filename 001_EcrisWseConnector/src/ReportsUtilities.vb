@@ -468,4 +468,35 @@ Public Class ReportsUtilities
             Next
         End If
     End Sub
+
+    ''' <summary>
+    ''' A report's file stamp: 48 decimal digits built from 16 cryptographically random bytes.
+    ''' </summary>
+    Public Shared Function NewReportStamp() As String
+        Dim bytes(15) As Byte
+        Using rng As New System.Security.Cryptography.RNGCryptoServiceProvider()
+            rng.GetBytes(bytes)
+        End Using
+        Dim sb As New StringBuilder
+        For Each b As Byte In bytes
+            sb.Append(b.ToString("D3"))
+        Next
+        Return sb.ToString()
+    End Function
+
+    ''' <summary>
+    ''' True only for a non-empty string of ASCII digits, as a stamp posted back must be before it
+    ''' names a file. The length is not checked.
+    ''' </summary>
+    Public Shared Function IsReportStamp(ByVal stamp As String) As Boolean
+        If String.IsNullOrEmpty(stamp) Then
+            Return False
+        End If
+        For Each ch As Char In stamp
+            If ch < "0"c OrElse ch > "9"c Then
+                Return False
+            End If
+        Next
+        Return True
+    End Function
 End Class

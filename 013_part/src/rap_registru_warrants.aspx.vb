@@ -127,7 +127,7 @@ Partial Class rap_registru_warrants
 
     ' A random number goes into the file name. The hidden field keeps the same stamp for every
     ' page of one preview.
-    Me.hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+    Me.hiddenReportStamp.Value = ReportsUtilities.NewReportStamp()
 
   End Sub
 
@@ -238,8 +238,8 @@ Partial Class rap_registru_warrants
       Dim DocumentFileName As String = String.Empty
       ' The file name joins the preview stamp and the page range, so each page of one preview gets
       ' its own file.
-      If Not System.Text.RegularExpressions.Regex.IsMatch(Me.hiddenReportStamp.Value, "\A[0-9]+\z") Then
-          Me.hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+      If Not ReportsUtilities.IsReportStamp(Me.hiddenReportStamp.Value) Then
+          Me.hiddenReportStamp.Value = ReportsUtilities.NewReportStamp()
       End If
       DocumentFileName = "r" & Me.hiddenReportStamp.Value & "GetRedactorsDocuments_(" & Me.comboPages.SelectedItem.Text.Trim & ").doc"
       ReportsUtilities.PutStringToFile(HtmlText, Me.ReportsFolder & "\" & DocumentFileName)

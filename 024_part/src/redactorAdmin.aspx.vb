@@ -1401,7 +1401,7 @@ Public Class AdminRedactor
 
         ' The file stem is "r" plus a random number, e.g. files named r12345_Redactor.doc, .xls,
         ' .xml and .htm.
-        filegenerator = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+        filegenerator = ReportsUtilities.NewReportStamp()
         FileName = String.Empty
 
 

@@ -176,7 +176,7 @@ Partial Public Class rap_registru_redactare
 
             CType(Session("SessionParameters"), clPageSessionParameters).PRINT = True
 
-            hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+            hiddenReportStamp.Value = ReportsUtilities.NewReportStamp()
         End If
     End Sub
 
@@ -270,8 +270,8 @@ Partial Public Class rap_registru_redactare
             html_body = ReportsUtilities.FormatHtmlDocument(html_body, CStr(Session("nume_user")))
 
             Dim sDocumentFileName As String = String.Empty
-            If Not System.Text.RegularExpressions.Regex.IsMatch(hiddenReportStamp.Value, "\A[0-9]+\z") Then
-                hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+            If Not ReportsUtilities.IsReportStamp(hiddenReportStamp.Value) Then
+                hiddenReportStamp.Value = ReportsUtilities.NewReportStamp()
             End If
             sDocumentFileName = "r" & hiddenReportStamp.Value & "GetRedactorsDocuments_(" & comboPages.SelectedItem.Text.Trim() & ").doc"
 

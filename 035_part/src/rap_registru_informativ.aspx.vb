@@ -132,7 +132,7 @@ Public Class rap_registru_informativ
             divPreview.Visible = True
             FillComboboxWithPages(total_count \ PAGE_SIZE + 1, total_count Mod PAGE_SIZE)
 
-            hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+            hiddenReportStamp.Value = ReportsUtilities.NewReportStamp()
         End If
     End Sub
 
@@ -237,8 +237,8 @@ Public Class rap_registru_informativ
 
             htmlRepeaterString = ReportsUtilities.GetHeader(UCase(Session("nume_institutie")), Session("nume_dep"), divTitle2.InnerText) + "<br />" & vbNewLine & htmlRepeaterString
             Dim docName As String = String.Empty
-            If Not System.Text.RegularExpressions.Regex.IsMatch(hiddenReportStamp.Value, "\A[0-9]+\z") Then
-                hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+            If Not ReportsUtilities.IsReportStamp(hiddenReportStamp.Value) Then
+                hiddenReportStamp.Value = ReportsUtilities.NewReportStamp()
             End If
             docName = "r" & hiddenReportStamp.Value & "RapPar03_RegistruInformativ_(" & comboPages.SelectedItem.Text.Trim + ")_html.doc"
             ReportsUtilities.PutStringToFile(htmlRepeaterString, ReportsFolder & "\" & docName)

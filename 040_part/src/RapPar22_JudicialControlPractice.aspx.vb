@@ -118,7 +118,7 @@ Public Class RapPar22_JudicialControlPractice
 
         Me.FillComboboxWithPages(CInt((Me.total_count \ Me.PAGE_SIZE) + 1), CInt(Me.total_count Mod Me.PAGE_SIZE))
 
-        Me.hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+        Me.hiddenReportStamp.Value = ReportsUtilities.NewReportStamp()
     End Sub
 
 #Region "Repeater - Itemize data"
@@ -233,8 +233,8 @@ Public Class RapPar22_JudicialControlPractice
 
         Dim fileName As String = String.Empty
 
-        If Not System.Text.RegularExpressions.Regex.IsMatch(Me.hiddenReportStamp.Value, "\A[0-9]+\z") Then
-            Me.hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+        If Not ReportsUtilities.IsReportStamp(Me.hiddenReportStamp.Value) Then
+            Me.hiddenReportStamp.Value = ReportsUtilities.NewReportStamp()
         End If
         fileName = "r" + Me.hiddenReportStamp.Value + "RapPar22_JudicialControlPractice_(" + Me.comboPages.SelectedItem.Text.Trim() + ").doc"
         ReportsUtilities.PutStringToFile(html_body, Me.ReportsFolder + "\" + fileName)

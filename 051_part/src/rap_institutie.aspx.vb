@@ -54,8 +54,8 @@ Partial Public Class rap_institutie
         Dim nume_fisier_template As String = String.Empty
 
         Dim nume_pagina As String = "rap_institutie"
-        ' A random number from a new GUID, so each generated report gets its own file name.
-        Dim nr_fisier_raport As String = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+        ' A random number, so each generated report gets its own file name.
+        Dim nr_fisier_raport As String = ReportsUtilities.NewReportStamp()
 
         Dim destinationFolder As String = appPath & "\Templates\Reports"
         ' Must match destinationFolder so the link points at the file written below.

@@ -130,7 +130,7 @@ Public Class rap_opis_alfabetic
         divPreview.Visible = True
         FillComboboxWithPages((total_count \ PAGE_SIZE) + 1, total_count Mod PAGE_SIZE)
 
-        hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+        hiddenReportStamp.Value = ReportsUtilities.NewReportStamp()
 
     End Sub
 
@@ -206,8 +206,8 @@ Public Class rap_opis_alfabetic
 
         Dim reportFileName As String = String.Empty
 
-        If Not System.Text.RegularExpressions.Regex.IsMatch(hiddenReportStamp.Value, "\A[0-9]+\z") Then
-            hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+        If Not ReportsUtilities.IsReportStamp(hiddenReportStamp.Value) Then
+            hiddenReportStamp.Value = ReportsUtilities.NewReportStamp()
         End If
         reportFileName = "r" & hiddenReportStamp.Value & "RapPar02_OpisAlfabetic_(" & comboPages.SelectedItem.Text.Trim() & ").doc"
         ReportsUtilities.PutStringToFile(htmlOriginalText, ReportsFolder & "\" & reportFileName)

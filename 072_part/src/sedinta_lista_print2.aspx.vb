@@ -123,7 +123,7 @@ Partial Class sedinta_lista_print2
         Repeater1.DataSource = ds
         Repeater1.DataBind()
 
-        hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+        hiddenReportStamp.Value = ReportsUtilities.NewReportStamp()
 
     End Sub
 
@@ -383,8 +383,8 @@ Partial Class sedinta_lista_print2
         contents = ReportsUtilities.FormatHtmlDocument(contents, Page.Session("nume_user"))
 
         fileName = String.Empty
-        If Not System.Text.RegularExpressions.Regex.IsMatch(hiddenReportStamp.Value, "\A[0-9]+\z") Then
-            hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+        If Not ReportsUtilities.IsReportStamp(hiddenReportStamp.Value) Then
+            hiddenReportStamp.Value = ReportsUtilities.NewReportStamp()
         End If
         fileName = "r" & hiddenReportStamp.Value & "Rap_ListaSedintaPerPageCYLALIA.doc"
         ReportsUtilities.PutStringToFile(contents, ReportsFolder & "\" & fileName)

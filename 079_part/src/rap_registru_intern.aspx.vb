@@ -89,7 +89,7 @@ Partial Class rap_registru_intern
 
             FillComboboxWithPages(total_count \ PAGE_SIZE + 1, total_count Mod PAGE_SIZE)
 
-            hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+            hiddenReportStamp.Value = ReportsUtilities.NewReportStamp()
 
         Else
 
@@ -180,8 +180,8 @@ Partial Class rap_registru_intern
 
             'Save report to disk
             Dim FileName As String = String.Empty
-            If Not System.Text.RegularExpressions.Regex.IsMatch(hiddenReportStamp.Value, "\A[0-9]+\z") Then
-                hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+            If Not ReportsUtilities.IsReportStamp(hiddenReportStamp.Value) Then
+                hiddenReportStamp.Value = ReportsUtilities.NewReportStamp()
             End If
             FileName = "r" & hiddenReportStamp.Value & "RapPar01_RegistruGeneral_(" & comboPages.SelectedItem.Text.Trim() & ")" & "_html" & ".doc"
             ReportsUtilities.PutStringToFile(Html, ReportsFolder & "\" & FileName)
@@ -640,7 +640,7 @@ Partial Class rap_registru_intern
     End Function
 
     Private Sub ExportReportToWord(ByVal page_number As Integer, ByVal page_size As Integer, ByVal FolderName As String)
-        Dim fileName As String = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+        Dim fileName As String = ReportsUtilities.NewReportStamp()
 
         fileName = fileName & "RegistruGeneral_"
 

@@ -146,7 +146,7 @@ Public Class rap_registru_termene
 
         FillComboboxWithPages(total_count \ PAGE_SIZE + 1, total_count Mod PAGE_SIZE)
 
-        hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+        hiddenReportStamp.Value = ReportsUtilities.NewReportStamp()
 
 
     End Sub
@@ -255,8 +255,8 @@ Public Class rap_registru_termene
             HTMLReport = ReportsUtilities.FormatHtmlDocument(HTMLReport, CType(Me.Session.Item("nume_user"), String))
 
             sFileName = String.Empty
-            If Not System.Text.RegularExpressions.Regex.IsMatch(hiddenReportStamp.Value, "\A[0-9]+\z") Then
-                hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+            If Not ReportsUtilities.IsReportStamp(hiddenReportStamp.Value) Then
+                hiddenReportStamp.Value = ReportsUtilities.NewReportStamp()
             End If
             sFileName = "r" + hiddenReportStamp.Value + "RapPar04_RegistruTermene_(" + comboPages.SelectedItem.Text.Trim + ").doc"
             ReportsUtilities.PutStringToFile(HTMLReport, ReportsFolder + "\" + sFileName)

@@ -114,7 +114,7 @@ Public Class rap_DossierDocuments
         Me.divPreview.Visible = True
 
         ' The stamp is a long string of decimal digits from a cryptographic random source.
-        Me.hiddenReportStamp.Value = NewReportStamp() 'The random number used to identify the report
+        Me.hiddenReportStamp.Value = ReportsUtilities.NewReportStamp() 'The random number used to identify the report
     End Sub
 
     Private Function GetRegistryDataSet(ByVal FilterString As String) As DataSet
@@ -206,8 +206,8 @@ Public Class rap_DossierDocuments
 
             ' The stamp comes back from the posted form and goes into a file path, so only a
             ' non-empty, all-digit value is kept; anything else is replaced.
-            If Not IsReportStamp(Me.hiddenReportStamp.Value) Then
-                Me.hiddenReportStamp.Value = NewReportStamp()
+            If Not ReportsUtilities.IsReportStamp(Me.hiddenReportStamp.Value) Then
+                Me.hiddenReportStamp.Value = ReportsUtilities.NewReportStamp()
             End If
 
             ' A stamp of 98765 gives "r98765DosarDocuments.doc". Later postbacks keep the stamp in
@@ -221,36 +221,6 @@ Public Class rap_DossierDocuments
             Me.hypDownloadDocument.Text = filename
         End If
     End Sub
-
-    ''' <summary>
-    ''' Returns 48 decimal digits built from 16 cryptographically random bytes.
-    ''' </summary>
-    Private Shared Function NewReportStamp() As String
-        Dim bytes(15) As Byte
-        Using rng As New System.Security.Cryptography.RNGCryptoServiceProvider()
-            rng.GetBytes(bytes)
-        End Using
-        Dim sb As New StringBuilder
-        For Each b As Byte In bytes
-            sb.Append(b.ToString("D3"))
-        Next
-        Return sb.ToString()
-    End Function
-
-    ''' <summary>
-    ''' True only for a non-empty string of ASCII digits. The length is not checked.
-    ''' </summary>
-    Private Shared Function IsReportStamp(ByVal stamp As String) As Boolean
-        If String.IsNullOrEmpty(stamp) Then
-            Return False
-        End If
-        For Each ch As Char In stamp
-            If ch < "0"c OrElse ch > "9"c Then
-                Return False
-            End If
-        Next
-        Return True
-    End Function
 
     Private Function GetFilterString() As String
         Dim filters As New clFilterList()

@@ -85,7 +85,7 @@ Partial Public Class Rap_ExecutareIncheierilorPenalePronuntate
         FillComboboxWithPages((total_count \ PAGE_SIZE) + 1, total_count Mod PAGE_SIZE)
 
         ' Reset hidden report stamp --> to bypass caching of IE
-        hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+        hiddenReportStamp.Value = ReportsUtilities.NewReportStamp()
     End Sub
 
     Protected Sub btnInapoi_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnInapoi.Click
@@ -182,8 +182,8 @@ Partial Public Class Rap_ExecutareIncheierilorPenalePronuntate
             Dim fname As String = String.Empty
             ' The stamp changes on each filter run and the page range changes on each paging.
             ' Either way a new file name is produced, so the browser does not serve an older copy.
-            If Not System.Text.RegularExpressions.Regex.IsMatch(hiddenReportStamp.Value, "\A[0-9]+\z") Then
-                hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+            If Not ReportsUtilities.IsReportStamp(hiddenReportStamp.Value) Then
+                hiddenReportStamp.Value = ReportsUtilities.NewReportStamp()
             End If
             fname = "r" & _
                       hiddenReportStamp.Value & _

@@ -106,7 +106,7 @@ Public Class RapPar13_REPEHP
 
         FillComboboxWithPages(total_count \ PAGE_SIZE + 1, LastPageItemsCount)
 
-        hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+        hiddenReportStamp.Value = ReportsUtilities.NewReportStamp()
 
     End Sub
 
@@ -183,8 +183,8 @@ Public Class RapPar13_REPEHP
             sHtml = ReportsUtilities.FormatHtmlDocument(sHtml, Session("nume_user"))
 
             sDocument = String.Empty
-            If Not System.Text.RegularExpressions.Regex.IsMatch(hiddenReportStamp.Value, "\A[0-9]+\z") Then
-                hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+            If Not ReportsUtilities.IsReportStamp(hiddenReportStamp.Value) Then
+                hiddenReportStamp.Value = ReportsUtilities.NewReportStamp()
             End If
             sDocument = ("r" & hiddenReportStamp.Value & "RapPar13_REPEHP_(" & comboPages.SelectedItem.Text.Trim() & ").doc")
 

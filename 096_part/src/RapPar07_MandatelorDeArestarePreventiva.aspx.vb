@@ -70,7 +70,7 @@ Partial Class RapPar07_MandatelorDeArestarePreventiva
 
         ' A random number; the hidden field keeps the stamp across page changes so every page of
         ' one filter run shares it.
-        Me.hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+        Me.hiddenReportStamp.Value = ReportsUtilities.NewReportStamp()
 
     End Sub
 
@@ -181,8 +181,8 @@ Partial Class RapPar07_MandatelorDeArestarePreventiva
 
         ' The stamp returns from the browser in a hidden field, so only digits may reach the file
         ' name; anything else is replaced by a fresh stamp.
-        If Not System.Text.RegularExpressions.Regex.IsMatch(Me.hiddenReportStamp.Value, "\A[0-9]+\z") Then
-            Me.hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+        If Not ReportsUtilities.IsReportStamp(Me.hiddenReportStamp.Value) Then
+            Me.hiddenReportStamp.Value = ReportsUtilities.NewReportStamp()
         End If
 
         ' The page range in the name gives each page its own document.

@@ -126,7 +126,7 @@ Partial Class RapPar05_CondicaSedintelor
         FillComboboxWithPages(total_count \ PAGE_SIZE + 1, total_count Mod PAGE_SIZE)
 
         ' identificator unic document nou
-        hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+        hiddenReportStamp.Value = ReportsUtilities.NewReportStamp()
 
     End Sub
 
@@ -223,8 +223,8 @@ Partial Class RapPar05_CondicaSedintelor
             txt = ReportsUtilities.CompressHtmlText(txt)
             txt = GetHeader(UCase(Session("nume_institutie")), Session("nume_dep"), divTitle2.InnerText) & "<br />" & vbCrLf & txt
 
-            If Not System.Text.RegularExpressions.Regex.IsMatch(hiddenReportStamp.Value, "\A[0-9]+\z") Then
-                hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+            If Not ReportsUtilities.IsReportStamp(hiddenReportStamp.Value) Then
+                hiddenReportStamp.Value = ReportsUtilities.NewReportStamp()
             End If
             Dim preview As String = "r" & hiddenReportStamp.Value & "" & RapPar_STORED_PROCEDURE & "_" & "(" & comboPages.SelectedItem.Text.Trim & ")_html" & ".doc"
             Dim FileNameAbsolutePath As String = Path.Combine(ReportsFolder, preview)

@@ -112,7 +112,7 @@ Partial Class RapPar17_ValuesAndOffenceObjects
         FillComboboxWithPages(total_count \ PAGE_SIZE + 1, total_count Mod PAGE_SIZE)
 
         ' hidden control, number stamp pentru fisier temp al raportului generat
-        hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+        hiddenReportStamp.Value = ReportsUtilities.NewReportStamp()
 
     End Sub
 
@@ -241,8 +241,8 @@ Partial Class RapPar17_ValuesAndOffenceObjects
             'scriere document HTML current in fisier dintr-un folder "temp" sub template reports
             sFileName = ""
             ' The combo text puts the row range in the name, for example "(1001-2000)".
-            If Not System.Text.RegularExpressions.Regex.IsMatch(hiddenReportStamp.Value, "\A[0-9]+\z") Then
-                hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+            If Not ReportsUtilities.IsReportStamp(hiddenReportStamp.Value) Then
+                hiddenReportStamp.Value = ReportsUtilities.NewReportStamp()
             End If
             sFileName = "r" + hiddenReportStamp.Value + "RapPar17_ValuesAndOffenceObjects_(" & comboPages.SelectedItem.Text.Trim & ").doc"
 

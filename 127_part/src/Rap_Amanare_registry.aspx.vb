@@ -142,7 +142,7 @@ Public Class Rap_Amanare_Registry
         Me.divPreview.Visible = True
 
         FillComboboxWithPages(total_count \ PAGE_SIZE + 1, total_count Mod PAGE_SIZE)
-        hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+        hiddenReportStamp.Value = ReportsUtilities.NewReportStamp()
     End Sub
 
     Protected Sub btnInapoi_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnInapoi.Click
@@ -220,8 +220,8 @@ Public Class Rap_Amanare_Registry
         sHtmlData = ReportsUtilities.FormatHtmlDocument(sHtmlData, Me.Session.Item("nume_user"))
 
         Dim sName As String = String.Empty
-        If Not System.Text.RegularExpressions.Regex.IsMatch(Me.hiddenReportStamp.Value, "\A[0-9]+\z") Then
-            Me.hiddenReportStamp.Value = BitConverter.ToUInt64(Guid.NewGuid().ToByteArray(), 0).ToString()
+        If Not ReportsUtilities.IsReportStamp(Me.hiddenReportStamp.Value) Then
+            Me.hiddenReportStamp.Value = ReportsUtilities.NewReportStamp()
         End If
         sName = "r" & Me.hiddenReportStamp.Value & "AMANARE_(" & Me.comboPages.SelectedItem.Text.Trim & ").doc"
         ReportsUtilities.PutStringToFile(sHtmlData, ReportsFolder & "\" & sName)
