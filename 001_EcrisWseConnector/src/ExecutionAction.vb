@@ -743,10 +743,11 @@ Public Class ExecutionAction
         Dim intActionID As Long = CType(BodyData.UnpackedDataSet.Tables(0).Rows(1)(0), Long)
         Dim action As New ExecutionAction
         action.Load(intActionID)
-        Dim updated As Boolean = action.UpdateOutgoingTransferStatus(GetNotificationStatusFromTransferMechanism(status))
+        Dim newStatus As NotificationStatus = GetNotificationStatusFromTransferMechanism(status)
+        Dim updated As Boolean = action.UpdateOutgoingTransferStatus(newStatus)
         ' Only a Transfered status marks the action as sent. Any other status records the date
         ' with the sent flag cleared.
-        Dim hasBeenSent As Boolean = IIf(GetNotificationStatusFromTransferMechanism(status) = NotificationStatus.Transfered, True, False)
+        Dim hasBeenSent As Boolean = IIf(newStatus = NotificationStatus.Transfered, True, False)
         Return If(action.UpdateSendState(hasBeenSent, Date.Now) AndAlso updated, 0, 1)
     End Function
     ''' <summary>
