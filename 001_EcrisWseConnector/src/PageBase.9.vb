@@ -53,11 +53,7 @@ Partial Public Class PageBase
 
         Else
 
-            If IsNull(sql.Da("obiectdosar")) Then
-                Response.Write("<td width=""20%"" align=center>" & HtmlEncode(Left(sql.Da("obiect"), 200)))
-            Else
-                Response.Write("<td width=""20%"" align=center>" & HtmlEncode(Left(sql.Da("obiect"), 200)) & " - " & Inloc(sql.Da("obiectdosar")))
-            End If
+            Response.Write("<td width=""20%"" align=center>" & HtmlEncode(Left(sql.Da("obiect"), 200)) & " - " & Inloc(sql.Da("obiectdosar")))
 
         End If
 
