@@ -129,10 +129,10 @@ Public Class dosar_comunicarep_creare
     ''' unselected row. Each row's procedure runs inside the loop.
     ''' </summary>
     Protected Sub saveForm(ByVal Sender As Object, ByVal e As System.EventArgs)
-        Dim writeCmd As Boolean = False
         errorLabel.Text = ""
         ' Every selected row is checked before anything is written, so a row without a communication
-        ' or document box of its own stops the save with no row saved.
+        ' or document box of its own stops the save with no row saved. The sanction box alone does
+        ' not count.
         Dim casete() As String = {"chkComunicare", "depuneInExemplare", "chkCerereChemare", "chkInscris", "chkReprezentant", "chkExtras", "chkIndeplinireProcedura", "chkIndica", "chkNumeParat", "chkDetaliiParti", "chkCNP", "chkDomiciliu",
             "chkReprezentantDetalii", "chkObiect", "chkValoare", "chkDetaliiImobil", "chkMotive", "chkDovezi", "chkTaxaTimbru", "comunicareParat", "comunicareReclamant", "chkCitare", "chkReport"}
         For Each item As RepeaterItem In partiRepeater.Items
@@ -174,52 +174,29 @@ Public Class dosar_comunicarep_creare
             citare_reprezentant = DirectCast(item.FindControl("citare_reprezentant"), HiddenField).Value
             idComunicarePrealabila = DirectCast(item.FindControl("idComunicarePrealabila"), HiddenField).Value
             If checkBoxElm.Checked Then
-                ' The flag is reset for each row, so every selected row needs at least one
-                ' communication or document box of its own. The sanction box alone does not count.
-                writeCmd = False
-
                 Dim citareParti As Boolean = DirectCast(item.FindControl("chkComunicare"), CheckBox).Checked
-                writeCmd = writeCmd Or citareParti
                 Dim depuneInExemplare As Boolean = DirectCast(item.FindControl("depuneInExemplare"), CheckBox).Checked
-                writeCmd = writeCmd Or depuneInExemplare
                 Dim exemplare As String = DirectCast(item.FindControl("nrExemplare"), TextBox).Text
                 Dim termenComunicare = DirectCast(item.FindControl("txtZileComunicare"), TextBox).Text
                 Dim termenReclamant = DirectCast(item.FindControl("txtZileReclamant"), TextBox).Text
                 Dim termenParat = DirectCast(item.FindControl("txtZileParat"), TextBox).Text
                 Dim chkCerereChemare As Boolean = DirectCast(item.FindControl("chkCerereChemare"), CheckBox).Checked
-                writeCmd = writeCmd Or chkCerereChemare
                 Dim chkInscris As Boolean = DirectCast(item.FindControl("chkInscris"), CheckBox).Checked
-                writeCmd = writeCmd Or chkInscris
                 Dim chkReprezentant As Boolean = DirectCast(item.FindControl("chkReprezentant"), CheckBox).Checked
-                writeCmd = writeCmd Or chkReprezentant
                 Dim chkExtras As Boolean = DirectCast(item.FindControl("chkExtras"), CheckBox).Checked
-                writeCmd = writeCmd Or chkExtras
                 Dim chkIndeplinireProcedura As Boolean = DirectCast(item.FindControl("chkIndeplinireProcedura"), CheckBox).Checked
-                writeCmd = writeCmd Or chkIndeplinireProcedura
                 Dim chkIndica As Boolean = DirectCast(item.FindControl("chkIndica"), CheckBox).Checked
-                writeCmd = writeCmd Or chkIndica
                 Dim chkNumeParat As Boolean = DirectCast(item.FindControl("chkNumeParat"), CheckBox).Checked
-                writeCmd = writeCmd Or chkNumeParat
                 Dim chkDetaliiParti As Boolean = DirectCast(item.FindControl("chkDetaliiParti"), CheckBox).Checked
-                writeCmd = writeCmd Or chkDetaliiParti
                 Dim chkCNP As Boolean = DirectCast(item.FindControl("chkCNP"), CheckBox).Checked
-                writeCmd = writeCmd Or chkCNP
                 Dim chkDomiciliu As Boolean = DirectCast(item.FindControl("chkDomiciliu"), CheckBox).Checked
-                writeCmd = writeCmd Or chkDomiciliu
                 Dim chkReprezentantDetalii As Boolean = DirectCast(item.FindControl("chkReprezentantDetalii"), CheckBox).Checked
-                writeCmd = writeCmd Or chkReprezentantDetalii
                 Dim chkObiect As Boolean = DirectCast(item.FindControl("chkObiect"), CheckBox).Checked
-                writeCmd = writeCmd Or chkObiect
                 Dim chkValoare As Boolean = DirectCast(item.FindControl("chkValoare"), CheckBox).Checked
-                writeCmd = writeCmd Or chkValoare
                 Dim chkDetaliiImobil As Boolean = DirectCast(item.FindControl("chkDetaliiImobil"), CheckBox).Checked
-                writeCmd = writeCmd Or chkDetaliiImobil
                 Dim chkMotive As Boolean = DirectCast(item.FindControl("chkMotive"), CheckBox).Checked
-                writeCmd = writeCmd Or chkMotive
                 Dim chkDovezi As Boolean = DirectCast(item.FindControl("chkDovezi"), CheckBox).Checked
-                writeCmd = writeCmd Or chkDovezi
                 Dim chkTaxa As Boolean = DirectCast(item.FindControl("chkTaxaTimbru"), CheckBox).Checked
-                writeCmd = writeCmd Or chkTaxa
                 Dim chkSanctiune As Boolean = DirectCast(item.FindControl("chkSanctiune"), CheckBox).Checked
                 Dim taxa As String = DirectCast(item.FindControl("txtCuantumTaxa"), TextBox).Text
                 Dim dataEmitereComunicare As Date = parseDateFromTextBox(DirectCast(item.FindControl("dataEmitere"), TextBox))
@@ -231,23 +208,19 @@ Public Class dosar_comunicarep_creare
                 Dim dataEmitereComunicareParat As Date = parseDateFromTextBox(DirectCast(item.FindControl("dataEmitereParat"), TextBox))
                 Dim dataEmitereComunicareReclamant As Date = parseDateFromTextBox(DirectCast(item.FindControl("dataEmitereReclamant"), TextBox))
                 Dim comunicareParat As Boolean = DirectCast(item.FindControl("comunicareParat"), CheckBox).Checked
-                writeCmd = writeCmd Or comunicareParat
                 Dim dataComunicareParat As Date = DirectCast(item.FindControl("dataComParat"), _controls_wcDateInput).Value
                 Dim dataRestituireParat As Date = DirectCast(item.FindControl("dataRestParat"), _controls_wcDateInput).Value
                 Dim dataTermenParat As Date = DirectCast(item.FindControl("dataTermenParat"), _controls_wcDateInput).Value
                 Dim nedepusParat As Date = DirectCast(item.FindControl("dataNeDepunereParat"), _controls_wcDateInput).Value
                 Dim depusParat As Date = DirectCast(item.FindControl("dataDepunereParat"), _controls_wcDateInput).Value
                 Dim comunicareReclamant As Boolean = DirectCast(item.FindControl("comunicareReclamant"), CheckBox).Checked
-                writeCmd = writeCmd Or comunicareReclamant
                 Dim dataComunicareReclamant As Date = DirectCast(item.FindControl("dataComRec"), _controls_wcDateInput).Value
                 Dim dataRestituireReclamant As Date = DirectCast(item.FindControl("dataRestRec"), _controls_wcDateInput).Value
                 Dim dataTermenReclamant As Date = DirectCast(item.FindControl("dataTermenRec"), _controls_wcDateInput).Value
                 Dim nedepusReclamant As Date = DirectCast(item.FindControl("dataNeDepunereRec"), _controls_wcDateInput).Value
                 Dim depusReclamant As Date = DirectCast(item.FindControl("dataDepunereRec"), _controls_wcDateInput).Value
                 Dim chkCitare As Boolean = DirectCast(item.FindControl("chkCitare"), CheckBox).Checked
-                writeCmd = writeCmd Or chkCitare
                 Dim chkReport As Boolean = DirectCast(item.FindControl("chkReport"), CheckBox).Checked
-                writeCmd = writeCmd Or chkReport
                 Dim mentiuneCitare As String = DirectCast(item.FindControl("mentiuni"), TextBox).Text
                 Dim listActeTrimitere As ListBox = DirectCast(item.FindControl("selActeTrimitere"), ListBox)
                 Dim val_ActeTrimitere As String = ""
@@ -266,13 +239,6 @@ Public Class dosar_comunicarep_creare
                 Dim val_PrimariePrezentare As String = DirectCast(item.FindControl("selPrezentarePrimarie"), DropDownList).SelectedValue
                 Dim val_LocatiePrezentare As String = DirectCast(item.FindControl("selLocatiePrezentare"), DropDownList).SelectedValue
                 Dim val_LocatieDetalii As String = DirectCast(item.FindControl("selLocatieDetalii"), TextBox).Text
-                ' Every selected row was checked before the loop, so no row has been written when
-                ' this is reached.
-                If Not writeCmd Then
-                    errorLabel.Text = "Nu ati selectat nicio comunicare pentru cel putin una din parti!"
-                    Exit Sub
-                End If
-
                 cmd = New CStoredProc(Page)
                 cmd.ProcName = "ComunicarePrealabila_Adauga"
                 cmd.AddParam("RetVal", adInteger, adParamReturnValue)

@@ -153,13 +153,6 @@ Public Class dosar_camerapreliminara_creare
                 Dim dtIncepereJudecata As Date = (CType(item.FindControl("dtIncepereJudecata"), _controls_wcDateInput)).Value
                 Dim temei As String = DirectCast(item.FindControl("txtTemei"), TextBox).Text
 
-                ' Returning here stops the whole loop. Every selected party is checked before
-                ' the loop starts, so no party has been written when this is reached.
-                If hasSavedData = False Then
-                    errorLabel.Text = "Nu ati selectat nicio comunicare pentru cel putin una din parti!"
-                    Return
-                End If
-
                 cmd = New CStoredProc(Page)
                 cmd.ProcName = "CameraPreliminara_Adauga"
                 cmd.AddParam("RetVal", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamReturnValue)
