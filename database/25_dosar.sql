@@ -790,13 +790,14 @@ BEGIN
     RETURN 0
 END
 GO
--- RETURN 0; 1 when the relation does not exist.
+-- RETURN 0; 1 when the relation does not exist or is not one of the dossier @id_dosar.
 CREATE PROCEDURE Relatie_Sterge
-    @id_relatie bigint
+    @id_relatie bigint,
+    @id_dosar bigint
 AS
 BEGIN
     SET NOCOUNT ON
-    DELETE FROM Relatie WHERE id_relatie = @id_relatie
+    DELETE FROM Relatie WHERE id_relatie = @id_relatie AND ((tip_sursa = 0 AND id_sursa = @id_dosar) OR (tip_destinatie = 0 AND id_destinatie = @id_dosar))
     IF @@ROWCOUNT = 0 RETURN 1
     RETURN 0
 END

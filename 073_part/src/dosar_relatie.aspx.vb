@@ -157,8 +157,12 @@ Partial Class DosarRelatie
         Parameters(0) = New SqlParameter("@id_relatie", _id_relatie)
         Parameters(1) = New SqlParameter("@RETURN_VALUE", SqlDbType.Int)
         Parameters(1).Direction = ParameterDirection.ReturnValue
+        Parameters(2) = New SqlParameter("@id_dosar", _id_dosar)
 
         Try
+            If GetNumarNational() Is Nothing Then
+                Throw New Exception("Nu aveţi dreptul sa accesaţi această lucrare deoarece nu face parte din secţia dvs.")
+            End If
             SqlHelper.ExecuteNonQuery(ConnectionString, CommandType.StoredProcedure, "Relatie_Sterge", Parameters)
 
             ' 0 if save succeed, 1 otherwise
