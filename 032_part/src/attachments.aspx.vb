@@ -29,11 +29,11 @@ Partial Public Class Attachments
 
         'Put user code to initialize the page here
         ' nếu không tồn tại url truy xuất đến trang thì tạo 
-        If Session("url") Is Nothing Then
+        If Session("url") Is Nothing AndAlso Request.UrlReferrer IsNot Nothing Then
             Session("url") = Request.UrlReferrer.OriginalString
         End If
 
-        If Me.Page.IsPostBack = False Then
+        If Me.Page.IsPostBack = False AndAlso Request.UrlReferrer IsNot Nothing Then
             hlReturnToDocument.NavigateUrl = Request.UrlReferrer.OriginalString
         End If
 

@@ -91,8 +91,11 @@ Public Class PartiDocumenteTests
         Dim doc As Long = NewDocument(d)
         Try
             Dim b As Browser = LogIn("admin")
+            ' Opened from a bookmark, with no page before it.
+            b.Url = Nothing
             b.Get("attachments.aspx?did=" & doc & "&id_dosar=" & d)
             Dim p As String = "ctl00$ContentPlaceHolder1$"
+            Assert.Contains("name=""" & p & "btnUpload""", b.Html)
             b.Upload(p & "btnUpload", p & "uxFileUpload", "nota.exe", {1, 2, 3}, p & "txtDescription", "program")
             Assert.Contains("Tipuri de fişiere permise: pdf, doc, docx, rtf, txt, jpg, tif", b.Html)
             Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Attachment WHERE DocumentId = " & doc)))
