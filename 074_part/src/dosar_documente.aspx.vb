@@ -1060,7 +1060,7 @@ Partial Public Class _contents_dossiers_dosar_documente
                             Me.SetDocumentFlux()
 
                             If (Me.ddlInstitution.SelectedIndex > 0) Or (Not (Me.txtSau.Text = String.Empty)) Then
-                                Me.ModificaFlux()
+                                Me._documentFluxExternController.Update(Me._documentFluxExtern)
                             End If
 
                             If Me._documentController.IsClosingDocument(Me._document.Id_document) = True Then

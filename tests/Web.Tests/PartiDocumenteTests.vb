@@ -284,7 +284,10 @@ Public Class PartiDocumenteTests
             Dim sediu As Integer = CInt(Db.Scalar("SELECT MAX(id_sediusecundar) FROM N_SediuSecundar"))
             Dim before As Integer = CInt(Db.Scalar("SELECT COUNT(*) FROM WebTransactionLog WHERE LogType = 'Output' AND TargetIP = '127.0.0.4'"))
             Dim b As Browser = LogIn("admin")
+            ' Its recipient is added, then the document is opened from the recipient's link.
             b.Get("dosar_documente.aspx?id_dosar=" & d & "&id_document=" & doc)
+            b.Post(P & "btnAddIesire", P & "ddlInstitution", "4")
+            b.Get("dosar_documente.aspx" & WebUtility.HtmlDecode(Regex.Match(b.Html, "href=""(\?id_document_flux_extern=\d+&amp;id_document=" & doc & "&amp;id_dosar=\d+)""").Groups(1).Value))
             b.Post(P & "btnEditDocument", P & "chkInchis", "on", P & "ddlSediu", CStr(sediu))
             Assert.Contains("Documentul a fost modificat.", b.Html)
             Assert.Equal(before + 1, CInt(Db.Scalar("SELECT COUNT(*) FROM WebTransactionLog WHERE LogType = 'Output' AND TargetIP = '127.0.0.4'")))
