@@ -897,7 +897,7 @@ Partial Class DosarCreare
         Response.Write("<td>")
         numar_DC.Scrie()
         Response.Write("</td>")
-        Response.Write("<td><input type=""text"" name=""numar_decizie_DC"" value='" & numar_decizie_DC & "'  maxlength=""15""></td>")
+        Response.Write("<td><input type=""text"" name=""numar_decizie_DC"" value='" & Inloc(numar_decizie_DC) & "'  maxlength=""15""></td>")
         Response.Write("</tr>" & vbLf)
 
         Response.Write("<tr>")
@@ -913,7 +913,7 @@ Partial Class DosarCreare
         Response.Write("<td>")
         numar_ordonata_DC.Scrie()
         Response.Write("</td>")
-        Response.Write("<td><input type=""text"" name=""numar_ordonata_val_DC"" value='" & numar_ordonata_val_DC & "'  maxlength=""15""></td>")
+        Response.Write("<td><input type=""text"" name=""numar_ordonata_val_DC"" value='" & Inloc(numar_ordonata_val_DC) & "'  maxlength=""15""></td>")
         Response.Write("</tr>" & vbLf)
 
         Response.Write("<tr>")
