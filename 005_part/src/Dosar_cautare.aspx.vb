@@ -650,7 +650,7 @@ Partial Class DosarCautare
 
         If Not chkAssociated.Checked Then
             If id_departament_filter <> "0" Then
-                Filtru = Filtru & " AND (DA.DA_numar_national IS NULL OR 2 <> DA.parent_id_departament) "
+                Filtru = Filtru & " AND (DA.DA_numar_national IS NULL OR " & SqlNumber(id_departament_filter) & " <> DA.parent_id_departament) "
             Else
                 Filtru = Filtru & " AND (DA.DA_numar_national IS NULL OR id_departament <> DA.parent_id_departament) "
             End If

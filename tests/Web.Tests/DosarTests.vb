@@ -186,6 +186,12 @@ Public Class DosarTests
             Assert.Equal(doi & "," & unu, gasite())
             b.Post("btnSearch", "obiect", "", "id_tipobiectsec", "5")
             Assert.Equal(doi.ToString(), gasite())
+            ' A dossier associated to one of the filtered department's is listed only when asked for.
+            Dim trei As Long = Dosar("T9 asociat")
+            Db.Exec("INSERT INTO Dosar_Associated (numar_national, ParentNumarNational, Identical) SELECT numar_national, '" & numar & "', 1 FROM Dosar WHERE id_dosar = " & trei)
+            Assert.Contains("Nu există inregistrări", b.Post("btnSearch", "id_tipobiectsec", "0", "obiect", "T9 asociat"))
+            b.Post("btnSearch", "chkAssociated", "on")
+            Assert.Equal(trei.ToString(), gasite())
             ' Another department's dossiers only when the department filter is taken off.
             Db.Exec("UPDATE Dosar SET id_departament = 2 WHERE id_dosar = " & unu)
             b.Post("btnSearch", "id_tipobiectsec", "0", "obiect", "T9 cautare")
