@@ -318,6 +318,8 @@ Public Class DataEncryptionUtilities
         ReDim DecryptByteArray(ByteArrayInput.Length)
         'Read the decrypted byte array from the crypto stream (by way of the memory stream).
         DecryptArrayCount = crptstream.Read(DecryptByteArray, 0, DecryptByteArray.Length)
+        'Keep only the bytes read.
+        ReDim Preserve DecryptByteArray(DecryptArrayCount - 1)
         Return DecryptByteArray
     End Function
 
@@ -580,8 +582,12 @@ Public Class DataEncryptionUtilities
         DirectCast(System.Security.Cryptography.DES.Create(), _
         System.Security.Cryptography.DESCryptoServiceProvider)
 
-
-        Return System.Text.Encoding.ASCII.GetString(desProvider.Key)
+        'Each byte keeps its random low 7 bits, as ASCII holds no byte above 127.
+        Dim key() As Byte = desProvider.Key
+        For i As Integer = 0 To key.Length - 1
+            key(i) = key(i) And CByte(&H7F)
+        Next
+        Return System.Text.Encoding.ASCII.GetString(key)
 
     End Function
 

@@ -67,6 +67,9 @@ Public Class TransferTests
         Dim image As DataSet = DataEncryptionUtilities.EncryptDataSet(Body(), Key)
         Assert.True(DataEncryptionUtilities.IsImage(image))
         Assert.Equal("Popescu Ştefan 'a''b'", DataEncryptionUtilities.DecryptDataSet(image, Key).Tables("Dosar").Rows(0)("nume"))
+        ' The decrypted bytes are the plain ones, no more.
+        Dim plain As Byte() = {1, 2, 3, 4, 5, 6, 7, 8, 9}
+        Assert.Equal(plain, DataEncryptionUtilities.DecryptByteArray(DataEncryptionUtilities.EncryptByteArray(plain, Key), Key))
     End Sub
 
     <Fact>
