@@ -114,6 +114,14 @@ namespace Core.Tests
             gs.SortExpression = "nume; DROP TABLE t";
             var ex = Assert.Throws<TargetInvocationException>(() => Private(typeof(DataFetcher), "BuildDataFetchSql", null, Keys(8, "cod"), gs));
             Assert.IsType<ArgumentException>(ex.InnerException);
+
+            // A date key is written as a quoted literal that SQL Server reads whatever its language.
+            var dates = new DataTable();
+            dates.Columns.Add("zi", typeof(DateTime));
+            dates.Rows.Add(new DateTime(2024, 3, 5, 10, 20, 30));
+            gs = new DataFetcher.GridState("cs", "SELECT zi FROM t WHERE 1=1", new[] { "zi" });
+            sql = (string)Private(typeof(DataFetcher), "BuildDataFetchSql", null, dates, gs);
+            Assert.Equal("SELECT zi FROM t  WHERE zi IN ('2024-03-05T10:20:30.000')", sql);
         }
 
         [Fact]

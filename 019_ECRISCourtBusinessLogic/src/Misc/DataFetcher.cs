@@ -297,8 +297,8 @@ namespace ECRIS.Court.BusinessLogic.Misc
 
         private static string GetDataTypeFormat(System.Type dataType)
         {
-            // Only string and char keys are quoted; every other type is written unquoted.
-            if (dataType == typeof(string) || dataType == typeof(char))
+            // String, char, date and unique-identifier keys are quoted; numbers are written unquoted.
+            if (dataType == typeof(string) || dataType == typeof(char) || dataType == typeof(DateTime) || dataType == typeof(Guid))
                 return "'{0}'";
             else 
                 return "{0}";
@@ -329,6 +329,8 @@ namespace ECRIS.Court.BusinessLogic.Misc
                 return ((string)value).Replace("'", "''");
             if (value is char && (char)value == '\'')
                 return "''";
+            if (value is DateTime)
+                return ((DateTime)value).ToString("yyyy-MM-ddTHH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture);
             return value;
         }
 
