@@ -11,9 +11,7 @@ namespace ECRIS.Court.DAL
     {
         #region private variables
         /// <summary>
-        /// Shared by several Get_N_ methods. Get_N_Institutie, Get_N_Localitate and
-        /// Get_N_TipDocument overwrite it, so later calls such as Get_N_Tara on the same instance
-        /// select those extra columns from their own view.
+        /// Shared by the Get_N_ methods whose views have no extra fields; it stays empty.
         /// </summary>
         private string[] _fields;
 
@@ -148,18 +146,17 @@ namespace ECRIS.Court.DAL
 
         public DataSet Get_N_Institutie(int? id, bool? active, params string[] order)
         {
-            // Overwrites the shared field list for this instance.
-            _fields = new string[] {
+            string[] fields = new string[] {
                 "ECRIS_dbserver", "ECRIS_appserver", "ECRIS_replserver",            
                 "id_judet", "id_localitate", "id_tipinstitutie",
                 "id_tipentitatejudiciara", "id_tipierarhiejudiciara", "adresa", "cod_postal" };
-            return this.GetBaseNomenclature(id, active, "v_N_Institutie_Informatii_Complete", _fields, order);
+            return this.GetBaseNomenclature(id, active, "v_N_Institutie_Informatii_Complete", fields, order);
         }
 
         public DataSet Get_N_Localitate(int? id, bool? active, params string[] order)
         {
-            _fields = new string[] { "id_judet", "filtru1", "filtru2", "filtru3", "filtru4" };
-            return this.GetBaseNomenclature(id, active, "v_N_Localitate", _fields, order);
+            string[] fields = new string[] { "id_judet", "filtru1", "filtru2", "filtru3", "filtru4" };
+            return this.GetBaseNomenclature(id, active, "v_N_Localitate", fields, order);
         }
 
         public DataSet Get_N_TipParteInDosar(int? id, bool? active, bool? participant, bool? se_citeaza, params string[] order)
@@ -167,7 +164,7 @@ namespace ECRIS.Court.DAL
             try
             {
                 StringBuilder sql = new StringBuilder();
-                SqlParameter[] parms = new SqlParameter[3];
+                SqlParameter[] parms = new SqlParameter[4];
                 sql.Append("SELECT id, ");
                 sql.Append("nume, ");
                 sql.Append("participant, ");
@@ -189,6 +186,11 @@ namespace ECRIS.Court.DAL
                 {
                     sql.Append("AND se_citeaza = @se_citeaza ");
                     parms[2] = new SqlParameter("@se_citeaza", se_citeaza);
+                }
+                if (active != null)
+                {
+                    sql.Append("AND activ = @activ ");
+                    parms[3] = new SqlParameter("@activ", active.Value);
                 }
                 if (order.Length > 0)
                 {
@@ -217,13 +219,12 @@ namespace ECRIS.Court.DAL
 
         public DataSet Get_N_TipDocument(int? id, bool? active, params string[] order)
         {
-            // Overwrites the shared field list for this instance. tip_incheiere is written by
-            // Insert and Update but is not in this list.
-            _fields = new string[] { "cale_fisier", "se_editeaza", "necesita_confirmare",
+            // tip_incheiere is written by Insert and Update but is not in this list.
+            string[] fields = new string[] { "cale_fisier", "se_editeaza", "necesita_confirmare",
                 "id_tipcategoriecaz", "tip_petitie", "tip_in_dosar", "tip_cerere", 
                 "tip_genereaza_dosar", "id_institutie", "filtru_rezervat", "filtru4", "incoming", "outgoing" };
            
-            return this.GetBaseNomenclature(id, active, "v_N_TipDocument", _fields, order);
+            return this.GetBaseNomenclature(id, active, "v_N_TipDocument", fields, order);
         }
 
         public int Insert_N_TipDocument(string nume, string caleFisier, bool? se_editeaza, bool? necesita_confirmare,

@@ -25,6 +25,7 @@ namespace ECRIS.Court.DAL
             sb.Append("numar_dosare_nou_intrate, ");
             sb.Append("incarcare_dosare_nou_intrate, ");
             sb.Append("Private ");
+            sb.Append("FROM v_Sedinta ");
 
             sb.Append("WHERE id_sedinta = @id_sedinta ");
             arParms[0]=new SqlParameter ("@id_sedinta",id_sedinta);
