@@ -106,7 +106,7 @@ Public Class RapPar22_JudicialControlPractice
         dataSource.EnforceConstraints = True
         dataSource.Namespace = "EcrisRegistry"
 
-        Me.lblNumberOfPages.Text = Math.Max(1, CInt((Me.total_count + Me.PAGE_SIZE - 1) \ Me.PAGE_SIZE))
+        Me.lblNumberOfPages.Text = (Me.total_count - 1) \ Me.PAGE_SIZE + 1
         Me.LIST_COUNTER = CInt((Me.current_page - 1) * Me.PAGE_SIZE)
 
         Me.Repeater1.DataSource = dataSource

@@ -93,7 +93,7 @@ Public Class RapPar13_REPEHP
         ds.EnforceConstraints = True
         ds.Namespace = "EcrisRegistry"
 
-        lblNumberOfPages.Text = If(total_count > 0, (total_count - 1) \ PAGE_SIZE + 1, 1)
+        lblNumberOfPages.Text = (total_count - 1) \ PAGE_SIZE + 1
         LIST_COUNTER = (current_page - 1) * PAGE_SIZE
 
         Repeater1.DataSource = ds

@@ -54,7 +54,7 @@ Partial Class RapPar07_MandatelorDeArestarePreventiva
         ds.EnforceConstraints = True
         ds.Namespace = "EcrisRegistry"
         ' Rounded up: 2,500 rows give 3 pages, 2,000 rows give 2, and no rows still show 1.
-        lblNumberOfPages.Text = If(total_count > 0, (total_count - 1) \ PAGE_SIZE + 1, 1) 'nr de pag
+        lblNumberOfPages.Text = (total_count - 1) \ PAGE_SIZE + 1 'nr de pag
 
         ' Row numbers continue across pages: page 3 starts counting after 2,000, at 2001.
         LIST_COUNTER = (current_page - 1) * PAGE_SIZE

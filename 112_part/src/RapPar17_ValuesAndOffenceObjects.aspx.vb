@@ -95,7 +95,7 @@ Partial Class RapPar17_ValuesAndOffenceObjects
         newDataSet.Namespace = "EcrisRegistry"
 
         ' anuntare pe ce pagina se afla
-        lblNumberOfPages.Text = CStr(Math.Max(1, CInt((total_count + PAGE_SIZE - 1) \ PAGE_SIZE)))
+        lblNumberOfPages.Text = CStr((total_count - 1) \ PAGE_SIZE + 1)
 
 
         ' Row numbers continue across pages: page 3 starts counting after 2000.
