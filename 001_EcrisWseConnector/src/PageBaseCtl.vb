@@ -51,11 +51,7 @@ Partial Public Class PageBase
                 Case "LIKE"
                     sSql = operator1 & " " & camp & " " & cond & " '%" & Replace(val, "'", "''") & "%'"
                 Case "="
-                    If IsNumeric(val) Then
-                        sSql = operator1 & " " & camp & " " & cond & " '" & Replace(val, "'", "''") & "'"
-                    Else
-                        sSql = operator1 & " " & camp & " " & cond & " '" & Replace(val, "'", "''") & "'"
-                    End If
+                    sSql = operator1 & " " & camp & " " & cond & " '" & Replace(val, "'", "''") & "'"
 
             End Select
         End If
