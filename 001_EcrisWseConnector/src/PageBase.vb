@@ -337,10 +337,7 @@ Partial Public Class PageBase
 
     Public Function IsPenalCaseInAppealInCassation(ByVal dosar_id As Long) As Boolean
         sql_dosar = New CSQL(Page)
-        Dim idDosarValue As Long
-        ' The dosar_id argument is sent in the query as given.
-        idDosarValue = dosar_id
-        sql_dosar.OpenX("SELECT id_tipcategoriecaz, id_tipstadiuprocesual FROM v_dosar where id_dosar=" & idDosarValue)
+        sql_dosar.OpenX("SELECT id_tipcategoriecaz, id_tipstadiuprocesual FROM v_dosar where id_dosar=" & dosar_id)
         ' Side effect: overwrites the shared sql_dosar and id_tipcategoriecaz fields of the page.
         Me.id_tipcategoriecaz = sql_dosar.Da("id_tipcategoriecaz")
         Dim tipStadiuProcesual As Integer = CInt(sql_dosar.Da("id_tipstadiuprocesual"))
@@ -354,9 +351,7 @@ Partial Public Class PageBase
 
     Public Function IsCivilCaseInAppeal(ByVal dosar_id As Long) As Boolean
         sql_dosar = New CSQL(Page)
-        Dim idDosarValue As Long
-        idDosarValue = dosar_id
-        sql_dosar.OpenX("SELECT id_tipcategoriecaz, id_tipstadiuprocesual FROM v_dosar where id_dosar=" & idDosarValue)
+        sql_dosar.OpenX("SELECT id_tipcategoriecaz, id_tipstadiuprocesual FROM v_dosar where id_dosar=" & dosar_id)
         Me.id_tipcategoriecaz = sql_dosar.Da("id_tipcategoriecaz")
         Dim tipStadiuProcesual As Integer = CInt(sql_dosar.Da("id_tipstadiuprocesual"))
 
