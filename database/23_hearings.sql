@@ -211,7 +211,7 @@ INNER JOIN Personal p ON p.id_personal = c.id_personal
 LEFT OUTER JOIN L_Functie f ON f.id_functie = p.id_functie
 GO
 -- A summons list (citativ) of a dossier for a hearing, dated, with the blank rows to leave, and
--- whether it prints the panel (cu_complet) and the matter (IncludeMatter not NULL); its summons
+-- whether it prints the panel (cu_complet) and the matter (IncludeMatter); its summons
 -- (citatie), one per party or participant summoned at an address.
 CREATE TABLE Citativ (
     id_citativ bigint IDENTITY(1,1) PRIMARY KEY,

@@ -8,7 +8,7 @@ GO
 ALTER TABLE Citatie ADD informatii nvarchar(1000) NULL
 GO
 -- A summons list of the dossier for its hearing @id_sedinta, dated today, printing the panel
--- (@cu_complet) and the matter (@IncludeMatter, kept NULL when not printed); its id in @id_citativ.
+-- (@cu_complet) and the matter (@IncludeMatter); its id in @id_citativ.
 CREATE PROCEDURE Citativ_Adauga
     @id_dosar bigint,
     @id_sedinta bigint,
@@ -19,7 +19,7 @@ AS
 BEGIN
     SET NOCOUNT ON
     INSERT INTO Citativ (id_dosar, id_sedinta, data, cu_complet, IncludeMatter)
-    VALUES (@id_dosar, @id_sedinta, CONVERT(datetime, CONVERT(varchar(10), GETDATE(), 120), 120), @cu_complet, CASE WHEN @IncludeMatter = 1 THEN 1 END)
+    VALUES (@id_dosar, @id_sedinta, CONVERT(datetime, CONVERT(varchar(10), GETDATE(), 120), 120), @cu_complet, @IncludeMatter)
     SET @id_citativ = SCOPE_IDENTITY()
     RETURN 0
 END

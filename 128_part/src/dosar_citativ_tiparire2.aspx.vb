@@ -273,7 +273,7 @@ Partial Public Class dosar_citativ_tiparire2
         If dsField.Tables(0).Rows.Count > 0 Then
             _cu_complet = dsField.Tables(0).Rows(0).Item("cu_complet").ToString()
             _nr_randuri_goale = dsField.Tables(0).Rows(0).Item("nr_randuri_goale").ToString()
-            _includeMatter = CBool(IIf(dsField.Tables(0).Rows(0).IsNull("IncludeMatter"), False, True))
+            _includeMatter = CBool(IIf(dsField.Tables(0).Rows(0).IsNull("IncludeMatter"), False, dsField.Tables(0).Rows(0).Item("IncludeMatter")))
         End If
     End Sub
 
@@ -285,7 +285,7 @@ Partial Public Class dosar_citativ_tiparire2
         sb.Append("INNER JOIN v_Dosar d ON tcc.id = d.id_tipcategoriecaz ")
         sb.AppendFormat("WHERE id_dosar = {0} ", _id_dosar)
 
-        If (_includeMatter) Then _matter = SqlHelper.ExecuteScalar(ConnectionString, CommandType.Text, sb.ToString()).ToString()
+        If (_includeMatter) Then _matter = Convert.ToString(SqlHelper.ExecuteScalar(ConnectionString, CommandType.Text, sb.ToString()))
     End Sub
 
     Private Sub DateDespreDosar()

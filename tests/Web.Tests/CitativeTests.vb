@@ -116,6 +116,8 @@ Public Class CitativeTests
             b.Get(WebUtility.HtmlDecode(Regex.Match(b.Html, "href=""(dosar_citativ_tiparire2.aspx[^""]*)""").Groups(1).Value))
             Assert.Contains("<td>Popescu Ion</td><td>Reclamant </td><td>Iaşi, Str. Nouă, nr. 12</td>", WebUtility.HtmlDecode(b.Html))
             Assert.Contains("<td>Georgescu Mihai</td><td>Avocat </td><td>Cluj, Str. Teilor, nr. 3</td>", WebUtility.HtmlDecode(b.Html))
+            ' Made without its matter, the list prints none.
+            Assert.DoesNotContain("Civil<br />", b.Html)
         Finally
             Curata()
         End Try
