@@ -470,9 +470,9 @@ Partial Public Class PageBase
         End If
         Return 0
     End Function
-    Public Function GetParamValueAsDecimal(ByVal name As String) As Integer
+    Public Function GetParamValueAsDecimal(ByVal name As String) As Decimal
         Dim value As Object = GetParamValue(name)
-        Dim idValue As Integer
+        Dim idValue As Decimal
         If Utilities.HasValue(value) AndAlso Decimal.TryParse(value, idValue) Then
             Return idValue
         End If
