@@ -25,7 +25,7 @@ Partial Public Class Attachments
     Protected Sub Page_Load(ByVal sender As Object, _
                             ByVal e As System.EventArgs) Handles Me.Load
 
-        _documentId = Request("did").ToString()
+        Long.TryParse(Request("did"), _documentId)
 
         'Put user code to initialize the page here
         ' nếu không tồn tại url truy xuất đến trang thì tạo 

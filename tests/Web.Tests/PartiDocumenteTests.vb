@@ -116,6 +116,11 @@ Public Class PartiDocumenteTests
             Assert.Contains(">dovada.pdf</a>", b.Html)
             b.Post(p & "CourtsGridView1$ctl02$btnDelete")
             Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM Attachment WHERE DocumentId = " & doc)))
+            ' Opened without a document, the page sends the user back where he came from.
+            b = LogIn("admin")
+            b.Get("dosar_info_generale.aspx?id_dosar=" & d)
+            b.Get("attachments.aspx?did=x")
+            Assert.Contains("dosar_info_generale.aspx?id_dosar=" & d, b.Url)
         Finally
             Clean(9102)
         End Try
