@@ -211,9 +211,11 @@ Partial Public Class Rap_ExecutareIncheierilorPenalePronuntate
 
     ''' <summary>
     ''' Besides returning the date, this sets Field_DataIncheierii and Field_Solutia as a side
-    ''' effect. When no row matches, both fields keep the values they already had.
+    ''' effect. When no row matches, both fields are left empty.
     ''' </summary>
     Protected Function GetDataIncheierii(ByVal id_document As Int64, ByVal id_dosar As Int64) As String
+        Field_DataIncheierii = String.Empty
+        Field_Solutia = String.Empty
         Dim my_query As New Text.StringBuilder
         my_query.Append("SELECT id_sedinta ")
         my_query.Append("FROM v_Sedinta_Dosar_Document_Informatii_Complete ")

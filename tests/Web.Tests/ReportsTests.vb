@@ -341,6 +341,8 @@ Public Class ReportsTests
                 "INSERT INTO Adresa (id_parte, adresa) VALUES (" & p1 & ", N'Str. Mare 1')")
         Dim s As Long = CLng(Db.Scalar("INSERT INTO Sedinta (data, id_complet, id_departament, ora) VALUES ('20980310', 1, 1, '19:19') SELECT SCOPE_IDENTITY()"))
         Dim c1 As Long = Document(d, 2, "20", "20980311", "'|" & p1 & "|'"), c2 As Long = Document(d, 2, "21", "20980312", "'|" & p2 & "|'")
+        ' A third conclusion, of no hearing yet.
+        Document(d, 2, "22", "20980313")
         Db.Exec("INSERT INTO Sedinta_Dosar (id_sedinta, id_dosar, data_pronuntare, minutes) VALUES (" & s & ", " & d & ", '20980311', 'respinge recursul T19') " &
                 "INSERT INTO Sedinta_Dosar_Document (id_sedinta, id_dosar, id_document) VALUES (" & s & ", " & d & ", " & c1 & "), (" & s & ", " & d & ", " & c2 & ")")
         Dim e As Long = CLng(Db.Scalar("DECLARE @e bigint, @sdd bigint SELECT @sdd = id_sedinta_dosar_document FROM Sedinta_Dosar_Document WHERE id_document = " & c1 & " " &
@@ -355,6 +357,7 @@ Public Class ReportsTests
         Assert.Contains("2. 19701/2/2098 21 11.03.2098 respinge recursul T19 Radu Mihai", rows)
         Assert.DoesNotContain("Stan VasileRadu Mihai", rows)
         Assert.DoesNotContain("Radu Mihai Str. Mare 1", rows)
+        Assert.EndsWith("3. 19701/2/2098 22 ", rows)
         Assert.Contains("Radu Mihai", WordFile(b))
     End Sub
 
