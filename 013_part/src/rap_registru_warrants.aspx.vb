@@ -93,6 +93,8 @@ Partial Class rap_registru_warrants
 
     CourtsGridView1.DataSource = getWarrantsDocuments(GetFilterString)
     CourtsGridView1.DataBind()
+    ' The rows are bound anew, none of them in edit mode.
+    Me.Session.Item("previousRowNumber") = -1
   End Sub
   Protected Sub btnPreview_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnPreview.Click
     Dim filterstring As String = GetFilterString()
@@ -623,7 +625,7 @@ Partial Class rap_registru_warrants
     sSql.Append(vbTab & "v_L_Redactors.Name as RedactorName, numar_full, v_Document.id_tipdocument, id_tipstadiuprocesual, id_personal_redactare, ")
     sSql.Append(vbTab & "v_Sedinta.id_complet, cast(NULL as datetime) as EndDate ")
     sSql.Append("FROM v_Document WITH (NOLOCK) ")
-    sSql.Append("JOIN v_L_Redactors WITH (NOLOCK) on v_document.RedactorID = v_L_Redactors.ID ")
+    sSql.Append("LEFT JOIN v_L_Redactors WITH (NOLOCK) on v_document.RedactorID = v_L_Redactors.ID ")
     sSql.Append("JOIN v_Dosar WITH (NOLOCK) on v_Dosar.id_dosar = v_Document.id_dosar ")
     sSql.Append("JOIN v_N_TipDocument WITH (NOLOCK) on v_Document.id_tipdocument = v_N_TipDocument.id ")
     sSql.Append("JOIN [dbo].fn_BL_GetWarrantDocumentTypes(NULL, 1) WT ON WT.id = v_Document.id_tipdocument ")

@@ -242,6 +242,21 @@ Public Class RegistersTests
             Assert.Contains("Registrul de evidenţă a mandatelor", word)
             Assert.Contains("1001.</span></td>", word)
             Assert.DoesNotContain(">1000.</span>", word)
+            ' A warrant without a redactor is listed, and gets no number.
+            Db.Exec("INSERT INTO Document (id_dosar, id_tipdocument, data) VALUES (" & d & ", 6, '20250215')")
+            b.Post(FieldName(b.Html, "btnInapoi"))
+            b.Post(FieldName(b.Html, "btnFiltreaza"))
+            Assert.Contains("<td>Mandat de executare a pedepsei</td><td>15.02.2025</td>", b.Html)
+            Threading.Thread.Sleep(1100)
+            b.PostBack(grid, "EditButtonField$2")
+            Assert.Contains("Niciun redactor nu este asociat documentului selectat.", b.Html)
+            ' Filtered to fewer rows, the first row is edited.
+            Dim start As String = FieldName(b.Html, "WcDataStart$date_z").Replace("$date_z", "")
+            b.Post(FieldName(b.Html, "btnFiltreaza"), start & "$date_z", "2", start & "$date_l", "3", start & "$date_a", "2025")
+            Threading.Thread.Sleep(1100)
+            b.PostBack(grid, "EditButtonField$0")
+            Assert.Contains("<td>Mandat de executare a pedepsei</td><td>02.03.2025</td>", b.Html)
+            Assert.DoesNotContain("15.02.2025", b.Html)
         Finally
             Db.Exec("DELETE FROM L_Redactors WHERE id = " & r)
             Clean(1821, 1821)
