@@ -1634,7 +1634,9 @@ CREATE PROCEDURE Executions_Penal_Actions_Modify
     @action_date smalldatetime, @action_enddate smalldatetime,
     @imprisonment_years smallint, @imprisonment_months smallint, @imprisonment_days smallint,
     @penalfine_value money, @penalfine_currency bigint, @warrant_number varchar(50), @previous_solution varchar(255),
-    @deduction_period varchar(255), @observations varchar(255), @SolutionInstitution_ID int
+    @deduction_period varchar(255), @observations varchar(255), @SolutionInstitution_ID int,
+    @Source_Institution_ID int = NULL, @Source_SolutionsNumber varchar(20) = NULL, @Source_SolutionsDate smalldatetime = NULL,
+    @Source_DossierNumber varchar(25) = NULL, @Source_ExecutionNumber bigint = NULL
 AS
 BEGIN
     SET NOCOUNT ON
@@ -1644,7 +1646,10 @@ BEGIN
         Imprisonment_Days = @imprisonment_days, PenalFine_Value = @penalfine_value, PenalFine_Currency = @penalfine_currency,
         WarrantNumber = @warrant_number, PreviousSolution = @previous_solution, DeductionPeriod = @deduction_period, Observations = @observations,
         SolutionInstitution_ID = @SolutionInstitution_ID, Dest_Institution_ID = @dest_Institution_ID, Dest_SolutionsNumber = @dest_SolutionsNumber,
-        Dest_SolutionsDate = @dest_SolutionsDate, Dest_ExecutionNumber = @dest_ExecutionNumber, Dest_DossierNumber = @dest_DossierNumber
+        Dest_SolutionsDate = @dest_SolutionsDate, Dest_ExecutionNumber = @dest_ExecutionNumber, Dest_DossierNumber = @dest_DossierNumber,
+        Source_Institution_ID = ISNULL(@Source_Institution_ID, Source_Institution_ID), Source_SolutionsNumber = ISNULL(@Source_SolutionsNumber, Source_SolutionsNumber),
+        Source_SolutionsDate = ISNULL(@Source_SolutionsDate, Source_SolutionsDate), Source_DossierNumber = ISNULL(@Source_DossierNumber, Source_DossierNumber),
+        Source_ExecutionNumber = ISNULL(@Source_ExecutionNumber, Source_ExecutionNumber)
     WHERE id = @action_id AND ExecutionID = @execution_id
     IF @@ROWCOUNT = 0 RETURN 1
     RETURN 0

@@ -683,6 +683,14 @@ Public Class ExecutionAction
             sp.AddRetVal()
             sp.AddBigIntAsID("action_id", id)
             GetCommonSqlParams(sp)
+            ' An incoming action's source side is the one its page edits.
+            If s_IsIncoming Then
+                sp.AddIntAsID("Source_Institution_ID", Source_Institution_ID)
+                sp.AddVarCharNotEmpty("Source_SolutionsNumber", Source_SolutionsNumber, 20)
+                sp.AddSmallDateTime("Source_SolutionsDate", Source_SolutionsDate)
+                sp.AddVarCharNotEmpty("Source_DossierNumber", Source_DossierNumber, 25)
+                sp.AddBigIntAsID("Source_ExecutionNumber", Source_ExecutionNumber)
+            End If
             Return sp.Run()
         End If
 

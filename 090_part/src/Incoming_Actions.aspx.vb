@@ -213,15 +213,24 @@ Partial Class Executions_Actions
 #Region "Entyties methods"
 
     ''' <summary>
-    ''' The form values always go into the Dest_ fields, whatever the page mode.
+    ''' The institution fields go into the side of the action that the form shows: the Source_
+    ''' fields of an incoming action, the Dest_ fields otherwise.
     ''' </summary>
     Private Sub GetValuesFromGUI(ByVal action As ExecutionAction)
         action.N_ActionTypeID = uxActionTypeDDL.SelectedValue
-        action.Dest_Institution_ID = uxInstitutionDDL.SelectedValue
-        action.Dest_SolutionsNumber = uxNumarTXT.Text
-        action.Dest_SolutionsDate = uxSolutionDateTXT.ValueN
-        action.Dest_DossierNumber = uxDosarIDTXT.Text
-        action.Dest_ExecutionNumber = uxExecutionNoTXT.Text
+        If action.s_IsIncoming Then
+            action.Source_Institution_ID = uxInstitutionDDL.SelectedValue
+            action.Source_SolutionsNumber = uxNumarTXT.Text
+            action.Source_SolutionsDate = uxSolutionDateTXT.ValueN
+            action.Source_DossierNumber = uxDosarIDTXT.Text
+            action.Source_ExecutionNumber = uxExecutionNoTXT.Text
+        Else
+            action.Dest_Institution_ID = uxInstitutionDDL.SelectedValue
+            action.Dest_SolutionsNumber = uxNumarTXT.Text
+            action.Dest_SolutionsDate = uxSolutionDateTXT.ValueN
+            action.Dest_DossierNumber = uxDosarIDTXT.Text
+            action.Dest_ExecutionNumber = uxExecutionNoTXT.Text
+        End If
 
         action.SuspensionPeriod.GetValuesFromControls(uxTermenAniTXT, uxTermenLuniTXT, uxTermenZileTXT)
 
@@ -431,6 +440,8 @@ Partial Class Executions_Actions
 
         If Me.ValidateGui Then
             Dim objAction As ExecutionAction = New ExecutionAction()
+            ' The stored action says which side the form shows and keeps the other side.
+            objAction.Load(_ActionID)
             GetValuesFromGUI(objAction)
             objAction.Execution_ID = _ExecutionID
             objAction.id = _ActionID

@@ -569,6 +569,9 @@ Public Class ExecutionActionsTests
         Assert.Contains("77/1601/2024", b.Html)
         b.PostBack(Regex.Match(b.Html, "__doPostBack\(&#39;([^&]*uxGridLink)&#39;").Groups(1).Value, "")
         Assert.Contains("value=""amanare""", b.Html)
+        ' Modified, its sender's side shown takes the change, this court's side stays.
+        b.Post(P & "uxModifyBTN", "actiune", "modifica", P & "uxNumarTXT", "10", P & "uxObservationsTXT", "amanare 2")
+        Assert.Equal("1652/2/2024|10|amanare 2", String.Join("|", Db.Table("SELECT Dest_DossierNumber, Source_SolutionsNumber, Observations FROM Executions_Penal_Actions WHERE id = " & postponed).Rows(0).ItemArray))
         b.Post(P & "uxAcceptBtn", "actiune", "modifica")
         Assert.Equal("False|1|" & year, String.Join("|", Db.Table("SELECT s_PendingAccept, Amanare_registry_number, Amanare_Year FROM Executions_Penal_Actions WHERE id = " & postponed).Rows(0).ItemArray))
         Dim rejected As Long = CLng(Db.Scalar(String.Format(incoming, 2, "intrerupere")))
