@@ -37,7 +37,7 @@ Partial Class RaportDosareUitate
 
         ' The passed-recommended-date condition and the session department are always applied. The
         ' other filters only narrow the result.
-        sql = "select d.automat, " & _
+        sql = "select distinct d.automat, " & _
                     "cmp.nume NumeComplet, " & _
                     "da.RecommendedDate, " & _
                     "p.functie + ' ' + p.nume + ' ' + p.prenume PresedinteDosar, " & _

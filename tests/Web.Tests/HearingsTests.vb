@@ -196,11 +196,13 @@ Public Class HearingsTests
             Db.Exec("UPDATE Dosar SET data_recomandata = DATEADD(d, " & a(1) & ", GETDATE()) WHERE id_dosar = " & a(0) &
                     " INSERT INTO DosareAlocateComplet (DosarId, CompletId, JudgeId, RecommendedDate) VALUES (" & a(0) & ", 1, " & judge & ", DATEADD(d, " & a(1) & ", CONVERT(datetime, CONVERT(varchar(10), GETDATE(), 120), 120)))")
         Next
+        ' The heard dossier is heard a second time.
+        Db.Exec("INSERT INTO Sedinta_Dosar (id_sedinta, id_dosar) SELECT id_sedinta, " & d3 & " FROM Sedinta_Dosar WHERE id_dosar = " & NewHearing(1133, 25)(0))
         Try
             Dim b As Browser = LogIn("admin")
             b.Get("RaportDosareUitate.aspx")
             Assert.Contains(">1130/2/", b.Html)
-            Assert.Contains(">1132/2/", b.Html)
+            Assert.Single(Regex.Matches(b.Html, ">1132/2/"))
             Assert.DoesNotContain(">1131/2/", b.Html)
             ' No hearing yet: the heard dossier goes.
             b.Post("btnSearch", "chkLipsaTermen", "on")
@@ -220,7 +222,7 @@ Public Class HearingsTests
             Assert.DoesNotContain("name=""btnSearch""", b.Html)
         Finally
             Db.Exec("DELETE FROM DosareAlocateComplet WHERE DosarId IN (" & d1 & ", " & d2 & ", " & d3 & ") DELETE FROM Personal WHERE utilizator = 'j1130'")
-            DropDossiers(1130, 1132)
+            DropDossiers(1130, 1133)
         End Try
     End Sub
 
