@@ -361,6 +361,7 @@ Public Class DataEncryptionUtilities
         'Read contents of file into the input stream.
         Dim arrInput(fsInput.Length - 1) As Byte
         fsInput.Read(arrInput, 0, arrInput.Length)
+        fsInput.Close()
 
         'Write encrypted byte array to cryptography stream.
         cryptostream.Write(arrInput, 0, arrInput.Length)
@@ -393,10 +394,10 @@ Public Class DataEncryptionUtilities
         Dim cryptostream As New System.Security.Cryptography.CryptoStream(fsread, _
         desdencrypt, System.Security.Cryptography.CryptoStreamMode.Read)
 
-        Dim sw As StreamWriter = New StreamWriter(sOutputFilename)
-        sw.Write(New StreamReader(cryptostream).ReadToEnd)
-        sw.Flush()
-        sw.Close()
+        Dim fsDecrypted As New FileStream(sOutputFilename, FileMode.Create, FileAccess.Write)
+        cryptostream.CopyTo(fsDecrypted)
+        fsDecrypted.Close()
+        cryptostream.Close()
     End Sub
 
     ''' <summary>

@@ -81,6 +81,11 @@ Public Class TransferTests
             Assert.NotEqual(File.ReadAllBytes(plain), File.ReadAllBytes(secret))
             DataEncryptionUtilities.DecryptFile(secret, back, Key)
             Assert.Equal(File.ReadAllText(plain), File.ReadAllText(back))
+            ' A binary file comes back byte for byte.
+            File.WriteAllBytes(plain, {0, 200, 255, 13, 10, 1})
+            DataEncryptionUtilities.EncryptFile(plain, secret, Key)
+            DataEncryptionUtilities.DecryptFile(secret, back, Key)
+            Assert.Equal(File.ReadAllBytes(plain), File.ReadAllBytes(back))
         Finally
             File.Delete(plain) : File.Delete(secret) : File.Delete(back)
         End Try
