@@ -412,7 +412,9 @@ Partial Class DosarCreare
 
         For Each dataRow As DataRow In resultset.Tables(0).Rows
             'We do not compare old secondary object further, so the order is not a problem as mention ecris-248
-            uiSecondaryObjectsList.Items.FindByValue(CStr(dataRow("id"))).Selected = True
+            ' An object the list does not hold (another matter, or filtered out) is not selected.
+            Dim item As ListItem = uiSecondaryObjectsList.Items.FindByValue(CStr(dataRow("id")))
+            If item IsNot Nothing Then item.Selected = True
         Next
     End Sub
 
@@ -1080,7 +1082,7 @@ Partial Class DosarCreare
                         Response.Write("<div class=""mesajEroare"">Numărul de dosar specificat de dumneavoastră este incorect format (2).<br>Formatul este: &lt;nr.&gt;/&lt;identificator instituţie&gt;/&lt;an&gt;.</div>")
                     Else
                         If Len(data_document_anul) = 4 Then
-                            If TmpArr(2) <> data_dosar_anul Then
+                            If TmpArr(2) <> data_document_anul Then
                                 c_numar_unic_caz.eronat = True
                                 noerror = 1
                                 Response.Write("<div class=""mesajEroare"">Anul din componenţa numărului naţional de dosar diferă de cel din data dosarului de la sursă.</div>")

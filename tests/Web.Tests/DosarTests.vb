@@ -262,12 +262,13 @@ Public Class DosarTests
             Assert.Equal("7709/4/" & an & ":0", Randuri("SELECT numar_national, CreatedDossiersNumber FROM Dosar WHERE id_dosar = " & id))
             Assert.Equal("7709/4/" & an & ":4:civilă:1:2:12:" & an & "-02-10", Randuri("SELECT numar, id_institutie, sectia, id_tipstadiuprocesual, id_tip_decizie, numar_decizie, " &
                          "CONVERT(varchar(10), data, 120) FROM Dosar_Inclus WHERE id_dosar = " & id))
-            ' A source court out of reach: the dossier is registered without the count.
+            ' A source court out of reach: the dossier is registered without the count. It is registered
+            ' today, under the year of its source document.
             Db.Exec("UPDATE Institutie SET ECRIS_appserver = NULL WHERE id = 4")
             b = FormularCivil()
             b.Post("btnSalveaza", "actiune", "adauga", "id_stadiuprocesual", "2", "id_tipobiect_cnt", "1", "id_tipdocument", "3", "completare_obiect", "T9 apel 2",
                    "tip_sursa", "0", "id_institutie_src", "4", "nr_dosar_src", "7710/4/" & an, "genereaza_numar_unic", "2", "numar_unic_caz", "7710/4/" & an,
-                   "data_dosar_anul", an, "data_initiala_dosar_anul", an, "uiSecondaryObjectsList", Nothing)
+                   "data_document_ziua", "10", "data_document_luna", "2", "data_document_anul", an, "data_initiala_dosar_anul", an, "uiSecondaryObjectsList", Nothing)
             Assert.Contains("saved=1", b.Url)
             Assert.Equal("7710/4/" & an & ":", Randuri("SELECT numar_national, CreatedDossiersNumber FROM Dosar WHERE obiectdosar = N'T9 apel 2'"))
             ' The source court's number must have the court's year.
@@ -286,6 +287,8 @@ Public Class DosarTests
         Try
             Dim id As Long = Dosar("T9 model", tipobiect:=3)
             Db.Exec("EXEC Dosar_Obiect_Adauga @id_dosar = " & id & ", @id_tipobiectdosar = 5")
+            ' One of another matter, which the civil list does not hold.
+            Db.Exec("EXEC Dosar_Obiect_Adauga @id_dosar = " & id & ", @id_tipobiectdosar = 6")
             Dim numar As String = CStr(Db.Scalar("SELECT numar_national FROM Dosar WHERE id_dosar = " & id))
             Dim b As Browser = LogIn("admin")
             ' From the list of the department's dossiers, as from a link with its id.
