@@ -467,6 +467,13 @@ Public Class ExecutionAction
         sp.AddBigIntAsID("dest_ExecutionNumber", _Dest_ExecutionNumber)
 
     End Sub
+    Protected Sub GetCommonSqlParamsSourceInfo(ByRef sp As CStoredProcSQL)
+        sp.AddVarCharNotEmpty("Source_DossierNumber", Source_DossierNumber, 25)
+        sp.AddIntAsID("Source_Institution_ID", Source_Institution_ID)
+        sp.AddSmallDateTime("Source_SolutionsDate", Source_SolutionsDate)
+        sp.AddVarCharNotEmpty("Source_SolutionsNumber", Source_SolutionsNumber, 20)
+        sp.AddBigIntAsID("Source_ExecutionNumber", Source_ExecutionNumber)
+    End Sub
     Protected Sub GetCommonSqlParamsDataSection(ByRef sp As CStoredProcSQL)
         GetExecIDsParam(sp)
         sp.AddIntAsID("n_actiontype_id", _N_ActionTypeID)
@@ -684,13 +691,7 @@ Public Class ExecutionAction
             sp.AddBigIntAsID("action_id", id)
             GetCommonSqlParams(sp)
             ' An incoming action's source side is the one its page edits.
-            If s_IsIncoming Then
-                sp.AddIntAsID("Source_Institution_ID", Source_Institution_ID)
-                sp.AddVarCharNotEmpty("Source_SolutionsNumber", Source_SolutionsNumber, 20)
-                sp.AddSmallDateTime("Source_SolutionsDate", Source_SolutionsDate)
-                sp.AddVarCharNotEmpty("Source_DossierNumber", Source_DossierNumber, 25)
-                sp.AddBigIntAsID("Source_ExecutionNumber", Source_ExecutionNumber)
-            End If
+            If s_IsIncoming Then GetCommonSqlParamsSourceInfo(sp)
             Return sp.Run()
         End If
 
@@ -776,12 +777,8 @@ Public Class ExecutionAction
                 sp.AddRetVal()
                 GetCommonSqlParams(sp)
                 sp.AddBigIntAsID("Source_Action_ID", Source_Action_ID)
-                sp.AddVarCharNotEmpty("Source_DossierNumber", Source_DossierNumber, 25)
                 sp.AddBigIntAsID("Source_ExecutionID", Source_ExecutionID)
-                sp.AddIntAsID("Source_Institution_ID", Source_Institution_ID)
-                sp.AddSmallDateTime("Source_SolutionsDate", Source_SolutionsDate)
-                sp.AddVarCharNotEmpty("Source_SolutionsNumber", Source_SolutionsNumber, 20)
-                sp.AddBigIntAsID("Source_ExecutionNumber", Source_ExecutionNumber)
+                GetCommonSqlParamsSourceInfo(sp)
                 ' The new row's id comes back through this output parameter. It must be read
                 ' before CreateAlertForReceivedAction, which stores Me.id in the alert.
                 sp.AddBigIntOut("action_id")
