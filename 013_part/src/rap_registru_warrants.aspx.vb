@@ -74,9 +74,6 @@ Partial Class rap_registru_warrants
       WcComboComplet.BindWithSql("SELECT id_complet, nume FROM v_complet WHERE activ = 1", Nothing)
 
       GridDatabind()
-      ' -1 means no grid row is in edit mode. RowCommand reads this value before it restores a
-      ' previously edited row.
-      Me.Session.Item("previousRowNumber") = -1
       Me.pnlReferencePeriod.Visible = False
     End If
   End Sub
@@ -93,7 +90,8 @@ Partial Class rap_registru_warrants
 
     CourtsGridView1.DataSource = getWarrantsDocuments(GetFilterString)
     CourtsGridView1.DataBind()
-    ' The rows are bound anew, none of them in edit mode.
+    ' The rows are bound anew, none of them in edit mode: -1 says so. RowCommand reads this value
+    ' before it restores a previously edited row.
     Me.Session.Item("previousRowNumber") = -1
   End Sub
   Protected Sub btnPreview_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnPreview.Click

@@ -228,8 +228,6 @@ Partial Public Class Rap_ExecutareIncheierilorPenalePronuntate
             ' that value.
             id_sedinta = SqlHelper.ExecuteScalar(ConnectionString, CommandType.Text, my_query.ToString)
         Catch ex As Exception
-            Field_DataIncheierii = String.Empty
-            Field_Solutia = String.Empty
         End Try
 
         my_query = New Text.StringBuilder
